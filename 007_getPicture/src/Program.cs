@@ -1,0 +1,23 @@
+using System;
+
+namespace getPicture
+{
+    class Program
+    {
+        static void Main(string[] args)
+        {
+            string[] command_args = System.Environment.GetCommandLineArgs();
+            // GetCommandLineArgs puts the program path at index 0, so this requires two user
+            // arguments.
+            if (command_args.Length > 2)
+            {
+                string url = command_args[1].ToString();
+                string path = command_args[2].ToString();
+                using (System.Net.WebClient webcli = new System.Net.WebClient())
+                {
+                    webcli.DownloadFile(url, path);
+                }
+            }
+        }
+    }
+}

@@ -1,0 +1,67 @@
+namespace BCSLib
+{
+    /// <summary>
+    /// Listed alphabetically, not by value, and the values mix hex and decimal, for example 0x35 is
+    /// 53 and 40 is 0x28. The numbers are what the server uses, so each value must stay fixed and
+    /// unique when members are added or reordered.
+    /// </summary>
+    public enum BCSDeviceTypes
+    {
+        BCS_DEVICE_TYPE_A5XX = 0x35,
+        BCS_DEVICE_TYPE_ADDIDATA_IO = 30,
+        BCS_DEVICE_TYPE_ADDIDATA_IO_MSX_E1516 = 0x31,
+        BCS_DEVICE_TYPE_IXNENOR_IO = 0x1f,
+        BCS_DEVICE_TYPE_BSTP = 0x19,
+        BCS_DEVICE_TYPE_BT = 12,
+        BCS_DEVICE_TYPE_BVS = 0x2e,
+        BCS_DEVICE_TYPE_CT = 13,
+        BCS_DEVICE_TYPE_CWD = 0x30,
+        BCS_DEVICE_TYPE_CWE = 0x25,
+        BCS_DEVICE_TYPE_CWF = 0x34,
+        BCS_DEVICE_TYPE_CWL_ECO = 0x27,
+        BCS_DEVICE_TYPE_CWM = 0x24,
+        BCS_DEVICE_TYPE_CWP = 0x2f,
+        BCS_DEVICE_TYPE_CWS = 0x18,
+        BCS_DEVICE_TYPE_DANSENSOR_CHECKMATE = 0x38,
+        BCS_DEVICE_TYPE_DANSENSOR_LEAKPOINTER = 0x39,
+        BCS_DEVICE_TYPE_EL = 11,
+        BCS_DEVICE_TYPE_ES10 = 0x33,
+        BCS_DEVICE_TYPE_GD = 1,
+        BCS_DEVICE_TYPE_GH = 2,
+        BCS_DEVICE_TYPE_GLF = 40,
+        BCS_DEVICE_TYPE_GLM_B = 0x2a,
+        BCS_DEVICE_TYPE_GLM_E = 0x29,
+        BCS_DEVICE_TYPE_GLM_E_RETAIL = 0x2d,
+        BCS_DEVICE_TYPE_GLM_I = 0x23,
+        BCS_DEVICE_TYPE_GLM_L = 0x2c,
+        BCS_DEVICE_TYPE_GLM_P = 0x2b,
+        BCS_DEVICE_TYPE_GLP = 0x13,
+        BCS_DEVICE_TYPE_GS = 4,
+        BCS_DEVICE_TYPE_GV = 3,
+        BCS_DEVICE_TYPE_HUTSCHIENE = 0x22,
+        BCS_DEVICE_TYPE_HW = 0x15,
+        BCS_DEVICE_TYPE_IS50 = 50,
+        BCS_DEVICE_TYPE_ITC1 = 9,
+        BCS_DEVICE_TYPE_ITC2 = 10,
+        BCS_DEVICE_TYPE_ITCS = 0x26,
+        BCS_DEVICE_TYPE_ITE = 14,
+        BCS_DEVICE_TYPE_ITL = 0x10,
+        BCS_DEVICE_TYPE_ITS = 15,
+        BCS_DEVICE_TYPE_ITU = 8,
+        BCS_DEVICE_TYPE_IXPRINTER = 0x21,
+        BCS_DEVICE_TYPE_MCE = 0x12,
+        BCS_DEVICE_TYPE_MCI = 0x11,
+        BCS_DEVICE_TYPE_METALDETECTOR = 0x36,
+        BCS_DEVICE_TYPE_NO_PROTOKOLL = 20,
+        BCS_DEVICE_TYPE_NT_SCALE = 0x1a,
+        BCS_DEVICE_TYPE_PSS = 0x16,
+        BCS_DEVICE_TYPE_SCANNER = 5,
+        BCS_DEVICE_TYPE_SIEMENS_3964R = 0x17,
+        BCS_DEVICE_TYPE_ST = 7,
+        BCS_DEVICE_TYPE_TERMINAL = 6,
+        BCS_DEVICE_TYPE_WINCIS_COUNTING = 0x1d,
+        BCS_DEVICE_TYPE_WINCIS_KFZ = 0x1c,
+        BCS_DEVICE_TYPE_WINCIS_REZEPTUR = 0x1b,
+        BCS_DEVICE_TYPE_XRAY = 0x37
+    }
+}
