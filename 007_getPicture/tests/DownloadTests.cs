@@ -9,7 +9,7 @@ namespace getPicture.Tests
 {
     public class DownloadTests
     {
-        static readonly string Exe = typeof(getPicture.Program).Assembly.Location;
+        static readonly string Exe = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "getPicture.exe");
 
         static int Run(params string[] args)
         {
