@@ -7,10 +7,12 @@ namespace BCSLib
     /// COM coclass wrapper: instances are created through COM by the registered class id, and the
     /// InternalCall externs forward each call to the native object, so no method body exists in
     /// managed code. The source-interface list lets .NET code subscribe to the server's two event
-    /// interfaces.
+    /// interfaces. Only _ICBCSCommunicationEvents_Event is implemented here: IBcsCommunicationEvent_Event
+    /// has the same event names with other delegate types, and C# cannot declare that second set on a
+    /// ComImport class (explicit events need bodies, ComImport members must be extern).
     /// </summary>
     [ComImport, Guid("47F810E2-2902-11D4-A81E-444553540000"), TypeLibType(TypeLibTypeFlags.FCanCreate), ClassInterface(ClassInterfaceType.None), ComSourceInterfaces("BCSLib._ICBCSCommunicationEvents\0BCSLib.IBcsCommunicationEvent\0\0")]
-    public class BCSCommunicationClass : IBCSCommunication, BCSCommunication, _ICBCSCommunicationEvents_Event, IBcsCommunicationEvent_Event
+    public class BCSCommunicationClass : IBCSCommunication, BCSCommunication, _ICBCSCommunicationEvents_Event
     {
         /// <summary>
         /// The DispId values are part of the COM contract; renumbering or reordering them breaks
@@ -78,5 +80,9 @@ namespace BCSLib
         public virtual extern int IsUnicodeDevice(out short bIsUnicodeDevice);
         [MethodImpl(MethodImplOptions.InternalCall), DispId(0x16)]
         public virtual extern void SetParam(int nKey, [MarshalAs(UnmanagedType.BStr)] string szValue);
+        [method: MethodImpl(MethodImplOptions.InternalCall)]
+        public virtual extern event _ICBCSCommunicationEvents_DataArrivalEventHandler DataArrival;
+        [method: MethodImpl(MethodImplOptions.InternalCall)]
+        public virtual extern event _ICBCSCommunicationEvents_RemoteDataArrivalEventHandler RemoteDataArrival;
     }
 }

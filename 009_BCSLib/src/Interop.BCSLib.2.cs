@@ -4,6 +4,9 @@ namespace BCSLib
     using System.Runtime.CompilerServices;
     using System.Runtime.InteropServices;
 
+    // IBCSInfo is built from Interop.BCSLib.dll.cs; this repeat has the same members, order and
+    // DispIds and differs only in its GUID (958384C1 here, 958384C3 there): one copy is built.
+#if false
     /// <summary>
     /// Dual COM interface for querying the licensing server; the GUID must match the registered
     /// type library, so it cannot be changed here.
@@ -88,6 +91,7 @@ namespace BCSLib
         [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime), DispId(0x17)]
         int GetLicenseExpirationDateForSpecificLicense([In] int licenseType, out DateTime date);
     }
+#endif
 
     /// <summary>
     /// Second dual interface, for authorization request and response exchange and for LW parameter
