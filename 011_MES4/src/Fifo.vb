@@ -25,9 +25,9 @@ Partial Public Class Fifo
     Public Shared fct As New Functions
     Private SendCount As Int32 = 0
 
-    Public Event SendData(ByVal SendBack() As Byte)
-    Public Event RefreshUI(ByVal TcpIpstreamReceive As Main.TcpIpStream)
-    Public Event CallBackEvent(ByVal SendBack() As Byte)
+    Public Event SendData As SendDataEventHandler
+    Public Event RefreshUI As RefreshUIEventHandler
+    Public Event CallBackEvent As CallBackEventEventHandler
     Dim sendbackSpecial As String
     Dim counter As Int32 = 0
 
