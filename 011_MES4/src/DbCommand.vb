@@ -212,7 +212,12 @@ Public Class DbCommand
     Public Function getTables() As DataTable
         Dim tbl As DataTable
         ' Needs an open connection and lists the tables of the connected ODBC source.
-        tbl = Con.GetSchema("Tables")
+        Try
+            tbl = Con.GetSchema("Tables")
+        Catch ex As Exception
+            ' Mono's OdbcConnection has no schema collections; the catalog of the database lists the tables.
+            tbl = SqlCommand("SELECT TABLE_NAME, TABLE_TYPE FROM information_schema.TABLES WHERE TABLE_SCHEMA = DATABASE() ORDER BY TABLE_NAME")
+        End Try
         Return tbl
     End Function
 
@@ -272,6 +277,9 @@ Public Class DbCommand
         Try
             da = New OdbcDataAdapter(SqlString, Con)
             scb = New OdbcCommandBuilder(da)
+            ' Quoted names, so that columns such as E-Mail, Release or Default can be written.
+            scb.QuotePrefix = "["
+            scb.QuoteSuffix = "]"
             Dim dt As DataTable = New DataTable
             da.Fill(dt)
 

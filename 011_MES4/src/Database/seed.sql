@@ -14,3 +14,93 @@ INSERT INTO tblFinStep (WPNo, StepNo, ONo, OPos, Description, OpNo, NextStepNo, 
   (1, 10, 1002, 1, 'Feed part', 210, 20, 1, 0, 0, '2024-01-15 09:00:00', '2024-01-15 09:01:20', '2024-01-15 09:00:00', '2024-01-15 09:01:20', 1, 1, NULL, 0),
   (1, 20, 1002, 1, 'Drill', 510, 30, 0, 0, 0, '2024-01-15 09:01:40', '2024-01-15 09:03:20', '2024-01-15 09:01:40', '2024-01-15 09:03:20', 1, 2, NULL, 0),
   (1, 30, 1002, 1, 'Store part', 211, 0, 0, 0, 0, '2024-01-15 09:04:00', '2024-01-15 09:04:50', '2024-01-15 09:04:00', '2024-01-15 09:04:50', 1, 1, NULL, 0);
+
+-- User roles (Main: status bar; Options: levels below 3 can be chosen).
+INSERT INTO tblUserControl (UserLevel, RoleName) VALUES (0, 'Operator'), (1, 'Planner'), (2, 'Service'), (3, 'Administrator');
+
+-- States and type tables.
+INSERT INTO tblStates (State, Short) VALUES (0, 'new'), (1, 'planned'), (10, 'started'), (90, 'blocked'), (99, 'error'), (100, 'finished');
+INSERT INTO tblErrorCodes (ErrorID, Short) VALUES (0, 'OK'), (1, 'Part missing'), (2, 'Quality check failed');
+INSERT INTO tblPartsType (Type, Description) VALUES (0, 'Raw material'), (3, 'Finished part'), (9, 'Pallet'), (10, 'Box'), (11, 'Carrier'), (99, 'Other');
+INSERT INTO tblMrpType (ID, Description) VALUES (0, 'None'), (1, 'Safety stock');
+INSERT INTO tblWorkPlanType (Type, Description) VALUES (1, 'Production'), (2, 'Transport');
+INSERT INTO tblBufferType (Type, Description) VALUES (10, 'Storage'), (11, 'Input'), (12, 'Output');
+INSERT INTO tblPlcType (Type, Description) VALUES (1, 'CODESYS V3'), (2, 'S7');
+INSERT INTO tblTopologyType (ID, TopologyName) VALUES (1, 'Line'), (2, 'Ring');
+INSERT INTO tblParameterTypes (Type, Description) VALUES (1, 'Fixed'), (2, 'Changeable');
+INSERT INTO tblParameterValueTypes (Type, Description) VALUES (1, 'Number'), (2, 'Text');
+INSERT INTO tblDataType (ID, Description) VALUES (1, 'Int16'), (2, 'Int32'), (3, 'String');
+INSERT INTO tblMClassType (MClass, Description) VALUES (10, 'Buffer'), (11, 'Buffer request'), (100, 'Resource'), (101, 'Order step'), (110, 'Part report'), (151, 'Box'), (200, 'Topology');
+INSERT INTO tblAutoOrderType (ID, Description) VALUES (1, 'Stock level'), (2, 'Request');
+
+-- Customers.
+INSERT INTO tblCustomer (CNo, FirstName, LastName, Address, Phone, `E-Mail`, Company) VALUES
+  (1, 'Anna', 'Berger', 'Main Street 1', '0100 1000', 'anna.berger@example.org', 'Berger Tools'),
+  (2, 'Ben', 'Kraus', 'Station Road 5', '0100 2000', 'ben.kraus@example.org', 'Kraus Metal');
+
+-- Resources with their operations, buffers and buffer positions; topology.
+INSERT INTO tblResource (ResourceID, ResourceName, Description, PlcType, IP, Picture, ParallelProcessing, WebPage, DefaultBrowser, TopologyType) VALUES
+  (1, 'Store', 'High-bay store', 1, '127.0.0.1', '', 0, '', 0, 1),
+  (2, 'Drilling', 'Drilling station', 1, '127.0.0.1', '', 0, '', 0, 1);
+INSERT INTO tblOperation (OpNo, Description, Type, Short) VALUES
+  (210, 'Release part from store', 1, 'Release'), (211, 'Store part', 1, 'Store'), (510, 'Drill', 1, 'Drill'), (1010, 'Injection', 5, 'Inject');
+INSERT INTO tblOperationParameter (OpNo, ParameterNo, Description, DataType, LowLimit, HighLimit, ParameterType, Parameter, QuerryChooseParameter, ValueType, StringLength) VALUES
+  (510, 1, 'Depth', 2, 1, 50, 2, 10, NULL, 1, 0);
+INSERT INTO tblResourceOperation (ResourceID, OpNo, WorkingTime, OffsetTime, ElectricEnergy, CompressedAir) VALUES
+  (1, 210, 60, 5, 0.1, 0.5), (1, 211, 30, 5, 0.1, 0.5), (2, 510, 120, 10, 0.8, 0.2);
+INSERT INTO tblBuffer (ResourceId, BufNo, Description, Type, BeltNo) VALUES (1, 1, 'Store shelf', 10, 0), (2, 1, 'Drilling input', 11, 0);
+INSERT INTO tblBufferPos (ResourceId, BufNo, BufPos, PNo, ONo, OPos, PalletID, BoxID, `TimeStamp`, Type, Zone, PNoGroup, Booked) VALUES
+  (1, 1, 1, 1, 0, 0, 0, 0, '2024-01-15 07:00:00', 0, 1, 1, 0),
+  (1, 1, 2, 1, 0, 0, 0, 0, '2024-01-15 07:00:00', 0, 1, 1, 0),
+  (1, 1, 3, 0, 0, 0, 0, 0, NULL, 0, 1, 1, 0),
+  (2, 1, 1, 0, 0, 0, 0, 0, NULL, 0, 0, 0, 0);
+INSERT INTO tblTopology (SourceId, TargetId, ShuntId, SourcePositionId, TargetPositionId) VALUES (1, 2, 0, 1, 1), (2, 1, 0, 1, 1);
+
+-- Parts, part groups, utilities (box, carrier, pallet).
+INSERT INTO tblParts (PNo, Type, Description, Picture, WPNo, BasePallet, MrpType, SafetyStock, LotSize) VALUES
+  (1, 0, 'Housing blank', '', 0, 0, 1, 2, 1),
+  (10, 3, 'Housing drilled', '', 1, 0, 0, 0, 1),
+  (90, 9, 'Pallet', '', 0, 0, 0, 0, 1),
+  (91, 10, 'Box', '', 0, 0, 0, 0, 1),
+  (92, 11, 'Carrier', '', 0, 0, 0, 0, 1);
+INSERT INTO tblPNoGroupDef (Id, Description) VALUES (1, 'Housings');
+INSERT INTO tblPNoGroup (Id, PNo) VALUES (1, 1), (1, 10);
+INSERT INTO tblBoxDef (BoxPNo, Count, PosCount) VALUES (91, 1, 4);
+INSERT INTO tblBox (BoxPNo, BoxID, ONo, OPos, `Full`) VALUES (91, 1, 0, 0, 0);
+INSERT INTO tblBoxPos (BoxPos, BoxPNo, BoxID, ONo, OPos, PNo, PNoGroup) VALUES (1, 91, 1, 0, 0, 0, 1), (2, 91, 1, 0, 0, 0, 1);
+INSERT INTO tblCarrierDef (CarrierTypeID, PNo, Count, PosCount) VALUES (1, 92, 1, 1);
+INSERT INTO tblCarrier (CarrierTypeID, CarrierID, ONo, OPos, PNo, PNoGroup) VALUES (1, 1, 0, 0, 0, 1);
+INSERT INTO tblPalletDef (PalletPNo, Count, PosCount) VALUES (90, 1, 2);
+INSERT INTO tblPallet (PalletPNo, PalletID, ONo, OPos, PNo) VALUES (90, 1, 0, 0, 0);
+INSERT INTO tblPalletPos (PalletPos, PalletPNo, PalletID, ONo, OPos, PNo) VALUES (1, 90, 1, 0, 0, 0), (2, 90, 1, 0, 0, 0);
+
+-- Work plan 1 (its steps are above) with its changeable drilling depth; a chart of that parameter.
+INSERT INTO tblWorkPlanDef (WPNo, Description, Type, Short, PictureNo, PNo) VALUES (1, 'Drill housing', 1, 'Drill', 0, 10);
+INSERT INTO tblStepParameterDef (WPNo, StepNo, ParameterNo, Parameter, ParameterType, QueryChooseParameter) VALUES (1, 20, 1, 10, 2, NULL);
+INSERT INTO tblChartDef (ChartNo, Description, OpNo, Parameter, UpperLimit, LowerLimit, `Default`) VALUES (1, 'Drilling depth', 510, 1, 1, 1, 1);
+INSERT INTO tblFinStepParameter (WPNo, StepNo, ONo, OPos, ParameterNo, Parameter) VALUES (1, 20, 1001, 1, 1, 10), (1, 20, 1002, 1, 1, 12);
+INSERT INTO tblFinOrder (ONo, PlanedStart, PlanedEnd, `Start`, `End`, CNo, State, Enabled, `Release`) VALUES
+  (1001, '2024-01-15 08:00:00', '2024-01-15 08:05:00', '2024-01-15 08:00:00', '2024-01-15 08:05:00', 1, 100, 1, '2024-01-15 08:00:00'),
+  (1002, '2024-01-15 09:00:00', '2024-01-15 09:05:00', '2024-01-15 09:00:00', '2024-01-15 09:04:50', 2, 100, 1, '2024-01-15 09:00:00');
+INSERT INTO tblFinOrderPos (ONo, OPos, PlanedStart, PlanedEnd, `Start`, `End`, WPNo, StepNo, MainOPos, State, ResourceID, OpNo, WONo, PNo, `Error`, subOrderBlocked) VALUES
+  (1001, 1, '2024-01-15 08:00:00', '2024-01-15 08:05:00', '2024-01-15 08:00:00', '2024-01-15 08:05:00', 1, 30, 0, 100, 1, 211, 0, 10, 0, 0),
+  (1002, 1, '2024-01-15 09:00:00', '2024-01-15 09:05:00', '2024-01-15 09:00:00', '2024-01-15 09:04:50', 1, 30, 0, 100, 1, 211, 0, 10, 0, 0);
+
+-- An automatic order for the housing blank, switched off.
+INSERT INTO tblAutomaticOrder (ID, ResourceID, PNo, LowLimit, HighLimit, MClass, MNo, WPNo, BufNo, Active, Description, NoONo, AutoOrderType, ResourceIdSend, PNoChk, Dispo) VALUES
+  (1, 1, 1, 1, 3, 101, 1, 1, 1, 0, 'Refill housing blanks', 0, 1, 1, 0, 0);
+
+-- Telegram definitions for the PLC messages (PlcSim sends them, Fifo answers them): the classes the code
+-- handles itself carry no SQL; class 2 runs its SQL with the parameters replaced by the received values.
+INSERT INTO tblSqlQueryParameterList (ParameterListId, ParameterListName) VALUES (1, 'Step parameters'), (2, 'Part report');
+INSERT INTO tblSqlQueryParameter (ParameterId, ParameterListId, ParameterName, Type, StringLength, CoDeSysV3_Address, Step7_Address) VALUES
+  (1, 1, 'Parameter1', 2, 0, 0, 0), (2, 1, 'Parameter2', 2, 0, 4, 4),
+  (1, 2, '#PNo', 2, 0, 0, 0), (2, 2, '#ErrorID', 1, 0, 4, 4);
+INSERT INTO tblSqlQuery (MClass, MNo, Short, Description, SqlString, AnswerParameterList, QueryParameterList, MaxRecords) VALUES
+  (2, 1, 'PartReport', 'Report a produced part', 'INSERT INTO tblPartsReport (ResourceID, [TimeStamp], PNo, ErrorID) VALUES (1, Now(), #PNo, #ErrorID)', 0, 2, 0),
+  (10, 1, 'BufferPos', 'Buffer position of a part', '', 1, 0, 0),
+  (100, 20, 'ResourceState', 'State of a resource', '', 0, 0, 0),
+  (101, 1, 'StepParameters', 'Write step parameters', '', 1, 1, 0),
+  (101, 2, 'StepStart', 'Start of a step', '', 1, 0, 0),
+  (101, 3, 'StepEnd', 'End of a step', '', 1, 0, 0),
+  (110, 1, 'PartDone', 'Part finished', '', 0, 0, 0);
