@@ -5,7 +5,7 @@ using System.Runtime.InteropServices;
 using System.Windows;
 using System.Windows.Media;
 
-namespace Mileria.IndustrialCloud
+namespace Mileria.IndustrialCloud.Dialog
 {
     internal static class CloudWindowService
     {

@@ -64,6 +64,10 @@ namespace Mileria.IndustrialCloud {
         /// </summary>
         Success = 0,
         /// <summary>
+        /// No result has been set yet; the same value as Success.
+        /// </summary>
+        NotSet = 0,
+        /// <summary>
         /// The action has been accepted by the server and is being processed.
         /// </summary>
         Accepted = 1,

@@ -146,8 +146,9 @@ namespace Mileria.IndustrialCloud.Environments
 
         /// <summary>
         /// 認証等で使用するDomain
+        /// The CloudDomain setting, when given, replaces the domain of the resource group.
         /// </summary>
-        internal string Domain => ResouceGroupConfiguration[currentGroup].Item1;
+        internal string Domain => string.IsNullOrEmpty(Properties.Settings.Default.CloudDomain) ? ResouceGroupConfiguration[currentGroup].Item1 : Properties.Settings.Default.CloudDomain;
 
         /// <summary>
         /// 認証等で使用するClientID

@@ -10,8 +10,9 @@ namespace Mileria.IndustrialCloud.Exceptions
         /// With showMessage true, the box appears from inside the constructor, before a subclass
         /// constructor has set its own fields.
         /// </summary>
-        public IndustrialCloudHttpResponseException(HttpStatusCode code, bool showMessage = false) : base($"Web API Response Code: {code}") {
+        public IndustrialCloudHttpResponseException(HttpStatusCode code, bool showMessage = false, bool isRetryable = true) : base($"Web API Response Code: {code}") {
             this.StatusCode = code;
+            this.IsRetryable = isRetryable;
             if(showMessage) {
                 ShowMessageBox();
             }
@@ -25,6 +26,11 @@ namespace Mileria.IndustrialCloud.Exceptions
         }
 
         public HttpStatusCode StatusCode { set; get; }
+
+        /// <summary>
+        /// False when trying the same request again cannot help (no tenant, no access).
+        /// </summary>
+        public bool IsRetryable { get; } = true;
 
         public virtual void ShowMessageBox() {
             MessageBox.Show(GetErrorMessage(), Resources.Title, MessageBoxButton.OK, MessageBoxImage.Warning);

@@ -12,5 +12,30 @@ namespace Mileria.IndustrialCloud.Properties {
                 return defaultInstance;
             }
         }
+        
+        /// <summary>
+        /// Address that replaces the domain of the resource group for all service requests, for
+        /// example http://127.0.0.1:5080; empty keeps the domain of the resource group.
+        /// </summary>
+        [global::System.Configuration.ApplicationScopedSettingAttribute()]
+        [global::System.Diagnostics.DebuggerNonUserCodeAttribute()]
+        [global::System.Configuration.DefaultSettingValueAttribute("")]
+        public string CloudDomain {
+            get {
+                return ((string)(this["CloudDomain"]));
+            }
+        }
+        
+        /// <summary>
+        /// Sign-in address (authority) that replaces the tenant's; empty keeps the tenant's.
+        /// </summary>
+        [global::System.Configuration.ApplicationScopedSettingAttribute()]
+        [global::System.Diagnostics.DebuggerNonUserCodeAttribute()]
+        [global::System.Configuration.DefaultSettingValueAttribute("")]
+        public string SignInAuthority {
+            get {
+                return ((string)(this["SignInAuthority"]));
+            }
+        }
     }
 }

@@ -79,7 +79,7 @@ namespace Mileria.IndustrialCloud.Services
                 // folder; e.g. "t/p/a.gtx" becomes "t/p".
                 string[] copiedStrings = new string[strings.Length - 1];
                 System.Array.Copy(strings, copiedStrings, copiedStrings.Length);
-                string pathFromTenantId = String.Join('/', copiedStrings);
+                string pathFromTenantId = String.Join("/", copiedStrings);
                 return new Uri(CloudEnvironment.GetInstance().StorageServiceFeUri + "?path=" + pathFromTenantId);
             }
         }
