@@ -4,8 +4,6 @@ using MelbeFen.Helper;
 using MelbeFen.MainWindow.View;
 using MelbeFen.Properties;
 using MelbeFen.Service;
-using MelbeFen.ToolSettings.View;
-using MelbeFen.ToolSettings.ViewModel;
 using MelbeFen.UserManagement.View;
 using MelbeFen.UserManagement.ViewModel;
 using Logger;
@@ -1099,17 +1097,17 @@ namespace MelbeFen
             bool isFooterInserted = footer != null && ToolSettingsData.Instance.ConfigData.AppSettings.FooterData.InsertFooter;
             if (isHeaderInserted)
             {
-                if (header.LeftHeader && !HeaderFooterSettings.IsLessThanOrEqualTo200Bytes(header.LeftHeaderData))
+                if (header.LeftHeader && !Helper.HeaderFooterSettings.IsLessThanOrEqualTo200Bytes(header.LeftHeaderData))
                 {
                     isHeaderValid = false;
                     position = MelbeFen.Properties.Resources.LeftHeaderM;
                 }
-                else if (header.CenterHeader && !HeaderFooterSettings.IsLessThanOrEqualTo200Bytes(header.CenterHeaderData))
+                else if (header.CenterHeader && !Helper.HeaderFooterSettings.IsLessThanOrEqualTo200Bytes(header.CenterHeaderData))
                 {
                     isHeaderValid = false;
                     position = MelbeFen.Properties.Resources.CenterHeaderM;
                 }
-                else if (header.RightHeader && !HeaderFooterSettings.IsLessThanOrEqualTo200Bytes(header.RightHeaderData))
+                else if (header.RightHeader && !Helper.HeaderFooterSettings.IsLessThanOrEqualTo200Bytes(header.RightHeaderData))
                 {
                     isHeaderValid = false;
                     position = MelbeFen.Properties.Resources.RightHeaderM;
@@ -1135,17 +1133,17 @@ namespace MelbeFen
 
             if (isFooterInserted)
             {
-                if (footer.LeftFooter && !HeaderFooterSettings.IsLessThanOrEqualTo200Bytes(footer.LeftFooterData))
+                if (footer.LeftFooter && !Helper.HeaderFooterSettings.IsLessThanOrEqualTo200Bytes(footer.LeftFooterData))
                 {
                     isFooterValid = false;
                     position = MelbeFen.Properties.Resources.LeftFooterM;
                 }
-                else if (footer.CenterFooter && !HeaderFooterSettings.IsLessThanOrEqualTo200Bytes(footer.CenterFooterData))
+                else if (footer.CenterFooter && !Helper.HeaderFooterSettings.IsLessThanOrEqualTo200Bytes(footer.CenterFooterData))
                 {
                     isFooterValid = false;
                     position = MelbeFen.Properties.Resources.CenterFooterM;
                 }
-                else if (footer.RightFooter && !HeaderFooterSettings.IsLessThanOrEqualTo200Bytes(footer.RightFooterData))
+                else if (footer.RightFooter && !Helper.HeaderFooterSettings.IsLessThanOrEqualTo200Bytes(footer.RightFooterData))
                 {
                     isFooterValid = false;
                     position = MelbeFen.Properties.Resources.RightFooterM;
@@ -1171,17 +1169,17 @@ namespace MelbeFen
             // Checking for max 5 lines
             if (isHeaderValid && isHeaderInserted)
             {
-                if (header.LeftHeader && !HeaderFooterSettings.IsLessThanOrEqualTo5Lines(header.LeftHeaderData))
+                if (header.LeftHeader && !Helper.HeaderFooterSettings.IsLessThanOrEqualTo5Lines(header.LeftHeaderData))
                 {
                     isHeaderValid = false;
                     position = MelbeFen.Properties.Resources.LeftHeaderM;
                 }
-                else if (header.CenterHeader && !HeaderFooterSettings.IsLessThanOrEqualTo5Lines(header.CenterHeaderData))
+                else if (header.CenterHeader && !Helper.HeaderFooterSettings.IsLessThanOrEqualTo5Lines(header.CenterHeaderData))
                 {
                     isHeaderValid = false;
                     position = MelbeFen.Properties.Resources.CenterHeaderM;
                 }
-                else if (header.RightHeader && !HeaderFooterSettings.IsLessThanOrEqualTo5Lines(header.RightHeaderData))
+                else if (header.RightHeader && !Helper.HeaderFooterSettings.IsLessThanOrEqualTo5Lines(header.RightHeaderData))
                 {
                     isHeaderValid = false;
                     position = MelbeFen.Properties.Resources.RightHeaderM;
@@ -1205,17 +1203,17 @@ namespace MelbeFen
 
             if (isFooterValid && isFooterInserted)
             {
-                if (footer.LeftFooter && !HeaderFooterSettings.IsLessThanOrEqualTo5Lines(footer.LeftFooterData))
+                if (footer.LeftFooter && !Helper.HeaderFooterSettings.IsLessThanOrEqualTo5Lines(footer.LeftFooterData))
                 {
                     isFooterValid = false;
                     position = MelbeFen.Properties.Resources.LeftFooterM;
                 }
-                else if (footer.CenterFooter && !HeaderFooterSettings.IsLessThanOrEqualTo5Lines(footer.CenterFooterData))
+                else if (footer.CenterFooter && !Helper.HeaderFooterSettings.IsLessThanOrEqualTo5Lines(footer.CenterFooterData))
                 {
                     isFooterValid = false;
                     position = MelbeFen.Properties.Resources.CenterFooterM;
                 }
-                else if (footer.RightFooter && !HeaderFooterSettings.IsLessThanOrEqualTo5Lines(footer.RightFooterData))
+                else if (footer.RightFooter && !Helper.HeaderFooterSettings.IsLessThanOrEqualTo5Lines(footer.RightFooterData))
                 {
                     isFooterValid = false;
                     position = MelbeFen.Properties.Resources.RightFooterM;
@@ -1241,17 +1239,17 @@ namespace MelbeFen
             // checking max 40 char per line
             if (isHeaderValid && isHeaderInserted)
             {
-                if (header.LeftHeader && !HeaderFooterSettings.DoesAllLinesContainsLessThan40Chars(header.LeftHeaderData))
+                if (header.LeftHeader && !Helper.HeaderFooterSettings.DoesAllLinesContainsLessThan40Chars(header.LeftHeaderData))
                 {
                     isHeaderValid = false;
                     position = MelbeFen.Properties.Resources.LeftHeaderM;
                 }
-                else if (header.CenterHeader && !HeaderFooterSettings.DoesAllLinesContainsLessThan40Chars(header.CenterHeaderData))
+                else if (header.CenterHeader && !Helper.HeaderFooterSettings.DoesAllLinesContainsLessThan40Chars(header.CenterHeaderData))
                 {
                     isHeaderValid = false;
                     position = MelbeFen.Properties.Resources.CenterHeaderM;
                 }
-                else if (header.RightHeader && !HeaderFooterSettings.DoesAllLinesContainsLessThan40Chars(header.RightHeaderData))
+                else if (header.RightHeader && !Helper.HeaderFooterSettings.DoesAllLinesContainsLessThan40Chars(header.RightHeaderData))
                 {
                     isHeaderValid = false;
                     position = MelbeFen.Properties.Resources.RightHeaderM;
@@ -1275,17 +1273,17 @@ namespace MelbeFen
 
             if (isFooterValid && isFooterInserted)
             {
-                if (footer.LeftFooter && !HeaderFooterSettings.DoesAllLinesContainsLessThan40Chars(footer.LeftFooterData))
+                if (footer.LeftFooter && !Helper.HeaderFooterSettings.DoesAllLinesContainsLessThan40Chars(footer.LeftFooterData))
                 {
                     isFooterValid = false;
                     position = MelbeFen.Properties.Resources.LeftFooterM;
                 }
-                else if (footer.CenterFooter && !HeaderFooterSettings.DoesAllLinesContainsLessThan40Chars(footer.CenterFooterData))
+                else if (footer.CenterFooter && !Helper.HeaderFooterSettings.DoesAllLinesContainsLessThan40Chars(footer.CenterFooterData))
                 {
                     isFooterValid = false;
                     position = MelbeFen.Properties.Resources.CenterFooterM;
                 }
-                else if (footer.RightFooter && !HeaderFooterSettings.DoesAllLinesContainsLessThan40Chars(footer.RightFooterData))
+                else if (footer.RightFooter && !Helper.HeaderFooterSettings.DoesAllLinesContainsLessThan40Chars(footer.RightFooterData))
                 {
                     isFooterValid = false;
                     position = MelbeFen.Properties.Resources.RightFooterM;
@@ -1310,17 +1308,17 @@ namespace MelbeFen
 
             if (isHeaderValid && isHeaderInserted)
             {
-                if (header.LeftHeader && !HeaderFooterSettings.IsValidText(header.LeftHeaderData))
+                if (header.LeftHeader && !Helper.HeaderFooterSettings.IsValidText(header.LeftHeaderData))
                 {
                     isHeaderValid = false;
                     position = MelbeFen.Properties.Resources.LeftHeaderM;
                 }
-                else if (header.CenterHeader && !HeaderFooterSettings.IsValidText(header.CenterHeaderData))
+                else if (header.CenterHeader && !Helper.HeaderFooterSettings.IsValidText(header.CenterHeaderData))
                 {
                     isHeaderValid = false;
                     position = MelbeFen.Properties.Resources.CenterHeaderM;
                 }
-                else if (header.RightHeader && !HeaderFooterSettings.IsValidText(header.RightHeaderData))
+                else if (header.RightHeader && !Helper.HeaderFooterSettings.IsValidText(header.RightHeaderData))
                 {
                     isHeaderValid = false;
                     position = MelbeFen.Properties.Resources.RightHeaderM;
@@ -1344,17 +1342,17 @@ namespace MelbeFen
 
             if (isFooterValid && isFooterInserted)
             {
-                if (footer.LeftFooter && !HeaderFooterSettings.IsValidText(footer.LeftFooterData))
+                if (footer.LeftFooter && !Helper.HeaderFooterSettings.IsValidText(footer.LeftFooterData))
                 {
                     isFooterValid = false;
                     position = MelbeFen.Properties.Resources.LeftFooterM;
                 }
-                else if (footer.CenterFooter && !HeaderFooterSettings.IsValidText(footer.CenterFooterData))
+                else if (footer.CenterFooter && !Helper.HeaderFooterSettings.IsValidText(footer.CenterFooterData))
                 {
                     isFooterValid = false;
                     position = MelbeFen.Properties.Resources.CenterFooterM;
                 }
-                else if (footer.RightFooter && !HeaderFooterSettings.IsValidText(footer.RightFooterData))
+                else if (footer.RightFooter && !Helper.HeaderFooterSettings.IsValidText(footer.RightFooterData))
                 {
                     isFooterValid = false;
                     position = MelbeFen.Properties.Resources.RightFooterM;

@@ -1,4 +1,3 @@
-using Common.View.AccessControl;
 using MelbeFen.CommunicateWithGOT.ViewModel;
 using MelbeFen.Service;
 using Logger;

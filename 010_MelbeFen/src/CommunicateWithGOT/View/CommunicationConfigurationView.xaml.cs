@@ -1,4 +1,3 @@
-using Common.View.AccessControl;
 using MelbeFen.CommunicateWithGOT.ViewModel;
 using MelbeFen.Service;
 using Logger;
@@ -8,7 +7,6 @@ using System.Windows;
 using System.Windows.Controls;
 using System.Windows.Input;
 using System.Windows.Markup;
-using Common.VM.AccessControl;
 using C1.WPF;
 
 namespace MelbeFen.CommunicateWithGOT.View

@@ -15,7 +15,6 @@ using MelbeFen.Service;
 using Utilities;
 using Utiities;
 using System.Windows.Controls;
-using MelbeFen.Views;
 
 namespace MelbeFen.ExplorerView.ViewModel
 {

@@ -9,7 +9,7 @@ using System.Windows.Input;
 using System.Windows.Markup;
 using GalaSoft.MvvmLight.Messaging;
 using MelbeFen.G2ASettingsDialog.ViewModel;
-using MelbeFen.Utilities;
+using Utilities;
 using Logger;
 using System.Text.RegularExpressions;
 

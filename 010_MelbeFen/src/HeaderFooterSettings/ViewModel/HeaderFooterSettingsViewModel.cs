@@ -8,7 +8,6 @@ using GalaSoft.MvvmLight.Command;
 using MelbeFen.Helper;
 using MelbeFen.Properties;
 using Logger;
-using Model.Utility;
 using Utilities;
 
 namespace MelbeFen.HeaderFooterSettings.ViewModel
@@ -540,25 +539,25 @@ namespace MelbeFen.HeaderFooterSettings.ViewModel
                 {
                     IsValid = false;
                     dialogService.ShowMessageBox(Resources.NoHeaderPositionsSelectedInfoMsg, MessageTypes.Information);
-                    controls.LeftHeaderCheckBox.Focus();
+                    ((UIElement)controls.LeftHeaderCheckBox).Focus();
                 }
                 else if (LeftHeaderSelected && string.IsNullOrEmpty(LeftHeaderData))
                 {
                     IsValid = false;
                     dialogService.ShowMessageBox(Resources.EmptyLeftHeaderInfoMsg, MessageTypes.Information);
-                    controls.LeftHeaderTextBox.Focus();
+                    ((UIElement)controls.LeftHeaderTextBox).Focus();
                 }
                 else if (CenterHeaderSelected && string.IsNullOrEmpty(CenterHeaderData))
                 {
                     IsValid = false;
                     dialogService.ShowMessageBox(Resources.EmptyCenterHeaderInfoMsg, MessageTypes.Information);
-                    controls.CenterHeaderTextBox.Focus();
+                    ((UIElement)controls.CenterHeaderTextBox).Focus();
                 }
                 else if (RightHeaderSelected && string.IsNullOrEmpty(RightHeaderData))
                 {
                     IsValid = false;
                     dialogService.ShowMessageBox(Resources.EmptyRightHeaderInfoMsg, MessageTypes.Information);
-                    controls.RightHeaderTextBox.Focus();
+                    ((UIElement)controls.RightHeaderTextBox).Focus();
                 }
             }
             if (IsValid && InsertFooter)
@@ -567,25 +566,25 @@ namespace MelbeFen.HeaderFooterSettings.ViewModel
                 {
                     IsValid = false;
                     dialogService.ShowMessageBox(Resources.NoFooterPositionsSelectedInfoMsg, MessageTypes.Information);
-                    controls.LeftFooterCheckBox.Focus();
+                    ((UIElement)controls.LeftFooterCheckBox).Focus();
                 }
                 else if (LeftFooterSelected && string.IsNullOrEmpty(LeftFooterData))
                 {
                     IsValid = false;
                     dialogService.ShowMessageBox(Resources.EmptyLeftFooterInfoMsg, MessageTypes.Information);
-                    controls.LeftFooterTextBox.Focus();
+                    ((UIElement)controls.LeftFooterTextBox).Focus();
                 }
                 else if (CenterFooterSelected && string.IsNullOrEmpty(CenterFooterData))
                 {
                     IsValid = false;
                     dialogService.ShowMessageBox(Resources.EmptyCenterFooterInfoMsg, MessageTypes.Information);
-                    controls.CenterFooterTextBox.Focus();
+                    ((UIElement)controls.CenterFooterTextBox).Focus();
                 }
                 else if (RightFooterSelected && string.IsNullOrEmpty(RightFooterData))
                 {
                     IsValid = false;
                     dialogService.ShowMessageBox(Resources.EmptyRightFooterInfoMsg, MessageTypes.Information);
-                    controls.RightFooterTextBox.Focus();
+                    ((UIElement)controls.RightFooterTextBox).Focus();
                 }
             }
             // Size is checked before line count and line length. A text that breaks several limits
@@ -600,21 +599,21 @@ namespace MelbeFen.HeaderFooterSettings.ViewModel
                     // so each resource must keep that exact token.
                     string str = Resources.MaxTextReachedInfoMsg.Replace("[Position]", Resources.LeftHeaderM);
                     dialogService.ShowMessageBox(str, MessageTypes.Information);
-                    controls.LeftHeaderTextBox.Focus();
+                    ((UIElement)controls.LeftHeaderTextBox).Focus();
                 }
                 else if (CenterHeaderSelected && !Helper.HeaderFooterSettings.IsLessThanOrEqualTo200Bytes(CenterHeaderData))
                 {
                     IsValid = false;
                     string str = Resources.MaxTextReachedInfoMsg.Replace("[Position]", Resources.CenterHeaderM);
                     dialogService.ShowMessageBox(str, MessageTypes.Information);
-                    controls.CenterHeaderTextBox.Focus();
+                    ((UIElement)controls.CenterHeaderTextBox).Focus();
                 }
                 else if (RightHeaderSelected && !Helper.HeaderFooterSettings.IsLessThanOrEqualTo200Bytes(RightHeaderData))
                 {
                     IsValid = false;
                     string str = Resources.MaxTextReachedInfoMsg.Replace("[Position]", Resources.RightHeaderM);
                     dialogService.ShowMessageBox(str, MessageTypes.Information);
-                    controls.RightHeaderTextBox.Focus();
+                    ((UIElement)controls.RightHeaderTextBox).Focus();
                 }
             }
             if (IsValid && InsertFooter)
@@ -624,21 +623,21 @@ namespace MelbeFen.HeaderFooterSettings.ViewModel
                     IsValid = false;
                     string str = Resources.MaxTextReachedInfoMsg.Replace("[Position]", Resources.LeftFooterM);
                     dialogService.ShowMessageBox(str, MessageTypes.Information);
-                    controls.LeftFooterTextBox.Focus();
+                    ((UIElement)controls.LeftFooterTextBox).Focus();
                 }
                 else if (CenterFooterSelected && !Helper.HeaderFooterSettings.IsLessThanOrEqualTo200Bytes(CenterFooterData))
                 {
                     IsValid = false;
                     string str = Resources.MaxTextReachedInfoMsg.Replace("[Position]", Resources.CenterFooterM);
                     dialogService.ShowMessageBox(str, MessageTypes.Information);
-                    controls.CenterFooterTextBox.Focus();
+                    ((UIElement)controls.CenterFooterTextBox).Focus();
                 }
                 else if (RightFooterSelected && !Helper.HeaderFooterSettings.IsLessThanOrEqualTo200Bytes(RightFooterData))
                 {
                     IsValid = false;
                     string str = Resources.MaxTextReachedInfoMsg.Replace("[Position]", Resources.RightFooterM);
                     dialogService.ShowMessageBox(str, MessageTypes.Information);
-                    controls.RightFooterTextBox.Focus();
+                    ((UIElement)controls.RightFooterTextBox).Focus();
                 }
             }
             // This stage is reached only when every selected slot on both sides has passed the
@@ -650,21 +649,21 @@ namespace MelbeFen.HeaderFooterSettings.ViewModel
                     IsValid = false;
                     string str = Resources.MaxLinesReachedInfoMsg.Replace("[Position]", Resources.LeftHeaderM);
                     dialogService.ShowMessageBox(str, MessageTypes.Information);
-                    controls.LeftHeaderTextBox.Focus();
+                    ((UIElement)controls.LeftHeaderTextBox).Focus();
                 }
                 else if (CenterHeaderSelected && !Helper.HeaderFooterSettings.IsLessThanOrEqualTo5Lines(CenterHeaderData))
                 {
                     IsValid = false;
                     string str = Resources.MaxLinesReachedInfoMsg.Replace("[Position]", Resources.CenterHeaderM);
                     dialogService.ShowMessageBox(str, MessageTypes.Information);
-                    controls.CenterHeaderTextBox.Focus();
+                    ((UIElement)controls.CenterHeaderTextBox).Focus();
                 }
                 else if (RightHeaderSelected && !Helper.HeaderFooterSettings.IsLessThanOrEqualTo5Lines(RightHeaderData))
                 {
                     IsValid = false;
                     string str = Resources.MaxLinesReachedInfoMsg.Replace("[Position]", Resources.RightHeaderM);
                     dialogService.ShowMessageBox(str, MessageTypes.Information);
-                    controls.RightHeaderTextBox.Focus();
+                    ((UIElement)controls.RightHeaderTextBox).Focus();
                 }
             }
             if (IsValid && InsertFooter)
@@ -674,21 +673,21 @@ namespace MelbeFen.HeaderFooterSettings.ViewModel
                     IsValid = false;
                     string str = Resources.MaxLinesReachedInfoMsg.Replace("[Position]", Resources.LeftFooterM);
                     dialogService.ShowMessageBox(str, MessageTypes.Information);
-                    controls.LeftFooterTextBox.Focus();
+                    ((UIElement)controls.LeftFooterTextBox).Focus();
                 }
                 else if (CenterFooterSelected && !Helper.HeaderFooterSettings.IsLessThanOrEqualTo5Lines(CenterFooterData))
                 {
                     IsValid = false;
                     string str = Resources.MaxLinesReachedInfoMsg.Replace("[Position]", Resources.CenterFooterM);
                     dialogService.ShowMessageBox(str, MessageTypes.Information);
-                    controls.CenterFooterTextBox.Focus();
+                    ((UIElement)controls.CenterFooterTextBox).Focus();
                 }
                 else if (RightFooterSelected && !Helper.HeaderFooterSettings.IsLessThanOrEqualTo5Lines(RightFooterData))
                 {
                     IsValid = false;
                     string str = Resources.MaxLinesReachedInfoMsg.Replace("[Position]", Resources.RightFooterM);
                     dialogService.ShowMessageBox(str, MessageTypes.Information);
-                    controls.RightFooterTextBox.Focus();
+                    ((UIElement)controls.RightFooterTextBox).Focus();
                 }
             }
             // This stage runs after the line-count check, so it only sees texts that already fit
@@ -700,21 +699,21 @@ namespace MelbeFen.HeaderFooterSettings.ViewModel
                     IsValid = false;
                     string str = Resources.MaxTextReachedPerLineInfoMsg.Replace("[Position]", Resources.LeftHeaderM);
                     dialogService.ShowMessageBox(str, MessageTypes.Information);
-                    controls.LeftHeaderTextBox.Focus();
+                    ((UIElement)controls.LeftHeaderTextBox).Focus();
                 }
                 else if (CenterHeaderSelected && !Helper.HeaderFooterSettings.DoesAllLinesContainsLessThan40Chars(CenterHeaderData))
                 {
                     IsValid = false;
                     string str = Resources.MaxTextReachedPerLineInfoMsg.Replace("[Position]", Resources.CenterHeaderM);
                     dialogService.ShowMessageBox(str, MessageTypes.Information);
-                    controls.CenterHeaderTextBox.Focus();
+                    ((UIElement)controls.CenterHeaderTextBox).Focus();
                 }
                 else if (RightHeaderSelected && !Helper.HeaderFooterSettings.DoesAllLinesContainsLessThan40Chars(RightHeaderData))
                 {
                     IsValid = false;
                     string str = Resources.MaxTextReachedPerLineInfoMsg.Replace("[Position]", Resources.RightHeaderM);
                     dialogService.ShowMessageBox(str, MessageTypes.Information);
-                    controls.RightHeaderTextBox.Focus();
+                    ((UIElement)controls.RightHeaderTextBox).Focus();
                 }
             }
             if (IsValid && InsertFooter)
@@ -724,21 +723,21 @@ namespace MelbeFen.HeaderFooterSettings.ViewModel
                     IsValid = false;
                     string str = Resources.MaxTextReachedPerLineInfoMsg.Replace("[Position]", Resources.LeftFooterM);
                     dialogService.ShowMessageBox(str, MessageTypes.Information);
-                    controls.LeftFooterTextBox.Focus();
+                    ((UIElement)controls.LeftFooterTextBox).Focus();
                 }
                 else if (CenterFooterSelected && !Helper.HeaderFooterSettings.DoesAllLinesContainsLessThan40Chars(CenterFooterData))
                 {
                     IsValid = false;
                     string str = Resources.MaxTextReachedPerLineInfoMsg.Replace("[Position]", Resources.CenterFooterM);
                     dialogService.ShowMessageBox(str, MessageTypes.Information);
-                    controls.CenterFooterTextBox.Focus();
+                    ((UIElement)controls.CenterFooterTextBox).Focus();
                 }
                 else if (RightFooterSelected && !Helper.HeaderFooterSettings.DoesAllLinesContainsLessThan40Chars(RightFooterData))
                 {
                     IsValid = false;
                     string str = Resources.MaxTextReachedPerLineInfoMsg.Replace("[Position]", Resources.RightFooterM);
                     dialogService.ShowMessageBox(str, MessageTypes.Information);
-                    controls.RightFooterTextBox.Focus();
+                    ((UIElement)controls.RightFooterTextBox).Focus();
                 }
             }
             // The character check runs last, so a text with disallowed characters that is also too
@@ -750,21 +749,21 @@ namespace MelbeFen.HeaderFooterSettings.ViewModel
                     IsValid = false;
                     string str = Resources.InvalidTextInfoMsg.Replace("[Position]", Resources.LeftHeaderM);
                     dialogService.ShowMessageBox(str, MessageTypes.Information);
-                    controls.LeftHeaderTextBox.Focus();
+                    ((UIElement)controls.LeftHeaderTextBox).Focus();
                 }
                 else if (CenterHeaderSelected && !Helper.HeaderFooterSettings.IsValidText(CenterHeaderData))
                 {
                     IsValid = false;
                     string str = Resources.InvalidTextInfoMsg.Replace("[Position]", Resources.CenterHeaderM);
                     dialogService.ShowMessageBox(str, MessageTypes.Information);
-                    controls.CenterHeaderTextBox.Focus();
+                    ((UIElement)controls.CenterHeaderTextBox).Focus();
                 }
                 else if (RightHeaderSelected && !Helper.HeaderFooterSettings.IsValidText(RightHeaderData))
                 {
                     IsValid = false;
                     string str = Resources.InvalidTextInfoMsg.Replace("[Position]", Resources.RightHeaderM);
                     dialogService.ShowMessageBox(str, MessageTypes.Information);
-                    controls.RightHeaderTextBox.Focus();
+                    ((UIElement)controls.RightHeaderTextBox).Focus();
                 }
             }
             if (IsValid && InsertFooter)
@@ -774,21 +773,21 @@ namespace MelbeFen.HeaderFooterSettings.ViewModel
                     IsValid = false;
                     string str = Resources.InvalidTextInfoMsg.Replace("[Position]", Resources.LeftFooterM);
                     dialogService.ShowMessageBox(str, MessageTypes.Information);
-                    controls.LeftFooterTextBox.Focus();
+                    ((UIElement)controls.LeftFooterTextBox).Focus();
                 }
                 else if (CenterFooterSelected && !Helper.HeaderFooterSettings.IsValidText(CenterFooterData))
                 {
                     IsValid = false;
                     string str = Resources.InvalidTextInfoMsg.Replace("[Position]", Resources.CenterFooterM);
                     dialogService.ShowMessageBox(str, MessageTypes.Information);
-                    controls.CenterFooterTextBox.Focus();
+                    ((UIElement)controls.CenterFooterTextBox).Focus();
                 }
                 else if (RightFooterSelected && !Helper.HeaderFooterSettings.IsValidText(RightFooterData))
                 {
                     IsValid = false;
                     string str = Resources.InvalidTextInfoMsg.Replace("[Position]", Resources.RightFooterM);
                     dialogService.ShowMessageBox(str, MessageTypes.Information);
-                    controls.RightFooterTextBox.Focus();
+                    ((UIElement)controls.RightFooterTextBox).Focus();
                 }
             }
             return IsValid;

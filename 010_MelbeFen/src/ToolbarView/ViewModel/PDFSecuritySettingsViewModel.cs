@@ -2,7 +2,6 @@ using GalaSoft.MvvmLight;
 using GalaSoft.MvvmLight.Command;
 using GalaSoft.MvvmLight.Messaging;
 using MelbeFen.Helper;
-using MelbeFen.Validation;
 using System;
 using System.Collections.Generic;
 using System.IO;

@@ -1,7 +1,6 @@
 using GalaSoft.MvvmLight;
 using GalaSoft.MvvmLight.Command;
 using MelbeFen.Helper;
-using MelbeFen.Validation;
 using System;
 using System.Windows;
 using System.Windows.Input;

@@ -10,7 +10,7 @@ using System.Windows.Controls.Primitives;
 using System.Windows.Input;
 using System.Windows.Media;
 using GalaSoft.MvvmLight.Messaging;
-using MelbeFen.UserManagement.Model;
+using Model.UserManager.Dto_s;
 using MelbeFen.UserManagement.ViewModel;
 using Utilities;
 
