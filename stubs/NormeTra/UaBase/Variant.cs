@@ -1,0 +1,355 @@
+// Stand-in for the missing NormeTra UA SDK: values (BuiltInType, TypeInfo, ValueRanks, Variant, DataValue,
+// TypeUtils), written from the callers in 012, 014, 015, 017, 018 and 020.
+using System;
+using System.Collections;
+using System.Collections.Generic;
+using System.Xml;
+
+namespace NormeTra.UaBase
+{
+    #region BuiltInType Enumeration
+    /// <summary>
+    /// The UA built-in data types (numbered as on the wire); the abstract types follow.
+    /// </summary>
+    public enum BuiltInType
+    {
+        Null = 0,
+        Boolean = 1,
+        SByte = 2,
+        Byte = 3,
+        Int16 = 4,
+        UInt16 = 5,
+        Int32 = 6,
+        UInt32 = 7,
+        Int64 = 8,
+        UInt64 = 9,
+        Float = 10,
+        Double = 11,
+        String = 12,
+        DateTime = 13,
+        Guid = 14,
+        ByteString = 15,
+        XmlElement = 16,
+        NodeId = 17,
+        ExpandedNodeId = 18,
+        StatusCode = 19,
+        QualifiedName = 20,
+        LocalizedText = 21,
+        ExtensionObject = 22,
+        DataValue = 23,
+        Variant = 24,
+        DiagnosticInfo = 25,
+        Number = 26,
+        Integer = 27,
+        UInteger = 28,
+        Enumeration = 29
+    }
+    #endregion
+
+    #region ValueRanks Class
+    /// <summary>
+    /// The value ranks of variables.
+    /// </summary>
+    public static class ValueRanks
+    {
+        public const int ScalarOrOneDimension = -3;
+        public const int Any = -2;
+        public const int Scalar = -1;
+        public const int OneOrMoreDimensions = 0;
+        public const int OneDimension = 1;
+        public const int TwoDimensions = 2;
+
+        /// <summary>
+        /// True if a value of rank 'actual' is allowed where rank 'expected' is declared.
+        /// </summary>
+        public static bool IsValid(int actual, int expected)
+        {
+            if (actual == expected || expected == Any)
+            {
+                return true;
+            }
+
+            switch (expected)
+            {
+                case ScalarOrOneDimension: return actual == Scalar || actual == OneDimension;
+                case OneOrMoreDimensions: return actual >= OneDimension;
+            }
+
+            return false;
+        }
+    }
+    #endregion
+
+    #region TypeInfo Class
+    /// <summary>
+    /// The built-in type and value rank of a value.
+    /// </summary>
+    public class TypeInfo
+    {
+        public TypeInfo(BuiltInType builtInType, int valueRank)
+        {
+            BuiltInType = builtInType;
+            ValueRank = valueRank;
+        }
+
+        public BuiltInType BuiltInType { get; private set; }
+
+        public int ValueRank { get; private set; }
+
+        /// <summary>
+        /// Works out the type info of a .NET value (arrays give rank 1, or the array's rank).
+        /// </summary>
+        public static TypeInfo Construct(object value)
+        {
+            if (value == null)
+            {
+                return new TypeInfo(BuiltInType.Null, ValueRanks.Any);
+            }
+
+            Type type = value.GetType();
+
+            if (type.IsArray && type != typeof(byte[]))
+            {
+                Array array = (Array)value;
+                return new TypeInfo(TypeUtils.GetBuiltInType(type.GetElementType()), array.Rank);
+            }
+
+            if (value is IList && type.IsGenericType)
+            {
+                return new TypeInfo(TypeUtils.GetBuiltInType(type.GetGenericArguments()[0]), ValueRanks.OneDimension);
+            }
+
+            return new TypeInfo(TypeUtils.GetBuiltInType(type), ValueRanks.Scalar);
+        }
+
+        public override string ToString()
+        {
+            return (ValueRank >= 0) ? BuiltInType + "[]" : BuiltInType.ToString();
+        }
+    }
+    #endregion
+
+    #region Variant Struct
+    /// <summary>
+    /// A value of any built-in type, scalar or array.
+    /// </summary>
+    public struct Variant
+    {
+        public Variant(object value)
+        {
+            m_value = value;
+            m_typeInfo = TypeInfo.Construct(value);
+        }
+
+        public Variant(double value) : this((object)value)
+        {
+        }
+
+        /// <summary>
+        /// The wrapped value.
+        /// </summary>
+        public object Value
+        {
+            get { return m_value; }
+        }
+
+        /// <summary>
+        /// The type info of the value.
+        /// </summary>
+        public TypeInfo TypeInfo
+        {
+            get { return m_typeInfo ?? TypeInfo.Construct(m_value); }
+        }
+
+        /// <summary>
+        /// The built-in type of the value (of its elements for arrays).
+        /// </summary>
+        public BuiltInType DataType
+        {
+            get { return TypeInfo.BuiltInType; }
+        }
+
+        /// <summary>
+        /// True if the value is an array.
+        /// </summary>
+        public bool IsArray
+        {
+            get { return TypeInfo.ValueRank >= ValueRanks.OneDimension; }
+        }
+
+        /// <summary>
+        /// The number of elements of an array (-1 for a scalar).
+        /// </summary>
+        public int ArrayLength
+        {
+            get
+            {
+                ICollection collection = m_value as ICollection;
+                return (IsArray && collection != null) ? collection.Count : -1;
+            }
+        }
+
+        public override string ToString()
+        {
+            if (m_value == null)
+            {
+                return String.Empty;
+            }
+
+            IEnumerable enumerable = m_value as IEnumerable;
+
+            if (enumerable != null && !(m_value is string) && !(m_value is byte[]))
+            {
+                List<string> items = new List<string>();
+
+                foreach (object item in enumerable)
+                {
+                    items.Add(Convert.ToString(item, System.Globalization.CultureInfo.InvariantCulture));
+                }
+
+                return "{" + String.Join("|", items.ToArray()) + "}";
+            }
+
+            return Convert.ToString(m_value, System.Globalization.CultureInfo.InvariantCulture);
+        }
+
+        private object m_value;
+        private TypeInfo m_typeInfo;
+    }
+    #endregion
+
+    #region DataValue Class
+    /// <summary>
+    /// A value with its status and timestamps.
+    /// </summary>
+    public class DataValue
+    {
+        public DataValue()
+        {
+        }
+
+        public DataValue(Variant value) : this(value, DateTime.MinValue)
+        {
+        }
+
+        public DataValue(StatusCode statusCode)
+        {
+            StatusCode = statusCode;
+        }
+
+        public DataValue(Variant value, DateTime sourceTimestamp)
+        {
+            WrappedValue = value;
+            SourceTimestamp = sourceTimestamp;
+        }
+
+        /// <summary>
+        /// The value as a Variant.
+        /// </summary>
+        public Variant WrappedValue { get; set; }
+
+        /// <summary>
+        /// The value itself.
+        /// </summary>
+        public object Value
+        {
+            get { return WrappedValue.Value; }
+            set { WrappedValue = new Variant(value); }
+        }
+
+        public StatusCode StatusCode { get; set; }
+
+        public DateTime SourceTimestamp { get; set; }
+
+        public DateTime ServerTimestamp { get; set; }
+
+        /// <summary>
+        /// The text of the value (so a DataType attribute reads as "i=11").
+        /// </summary>
+        public override string ToString()
+        {
+            return WrappedValue.ToString();
+        }
+    }
+    #endregion
+
+    #region TypeUtils Class
+    /// <summary>
+    /// Helpers for UA values.
+    /// </summary>
+    public static class TypeUtils
+    {
+        /// <summary>
+        /// Returns the built-in type that a .NET type is carried as.
+        /// </summary>
+        public static BuiltInType GetBuiltInType(Type type)
+        {
+            if (type == null) return BuiltInType.Null;
+            if (type.IsEnum) return BuiltInType.Enumeration;
+            if (type == typeof(bool)) return BuiltInType.Boolean;
+            if (type == typeof(sbyte)) return BuiltInType.SByte;
+            if (type == typeof(byte)) return BuiltInType.Byte;
+            if (type == typeof(short)) return BuiltInType.Int16;
+            if (type == typeof(ushort)) return BuiltInType.UInt16;
+            if (type == typeof(int)) return BuiltInType.Int32;
+            if (type == typeof(uint)) return BuiltInType.UInt32;
+            if (type == typeof(long)) return BuiltInType.Int64;
+            if (type == typeof(ulong)) return BuiltInType.UInt64;
+            if (type == typeof(float)) return BuiltInType.Float;
+            if (type == typeof(double)) return BuiltInType.Double;
+            if (type == typeof(string)) return BuiltInType.String;
+            if (type == typeof(DateTime)) return BuiltInType.DateTime;
+            if (type == typeof(Guid)) return BuiltInType.Guid;
+            if (type == typeof(byte[])) return BuiltInType.ByteString;
+            if (type == typeof(XmlElement)) return BuiltInType.XmlElement;
+            if (type == typeof(NodeId)) return BuiltInType.NodeId;
+            if (type == typeof(ExpandedNodeId)) return BuiltInType.ExpandedNodeId;
+            if (type == typeof(StatusCode)) return BuiltInType.StatusCode;
+            if (type == typeof(QualifiedName)) return BuiltInType.QualifiedName;
+            if (type == typeof(LocalizedText)) return BuiltInType.LocalizedText;
+            if (type == typeof(DataValue)) return BuiltInType.DataValue;
+            if (type == typeof(Variant)) return BuiltInType.Variant;
+            if (type == typeof(object)) return BuiltInType.Variant;
+            return BuiltInType.ExtensionObject;
+        }
+
+        /// <summary>
+        /// Returns a deep copy of a value: ICloneable values are cloned, arrays element by element,
+        /// immutable values are returned as they are.
+        /// </summary>
+        public static object Clone(object value)
+        {
+            if (value == null)
+            {
+                return null;
+            }
+
+            Array array = value as Array;
+
+            if (array != null)
+            {
+                Array copy = (Array)array.Clone();
+
+                if (!array.GetType().GetElementType().IsValueType)
+                {
+                    for (int ii = 0; ii < array.Length; ii++)
+                    {
+                        copy.SetValue(Clone(array.GetValue(ii)), ii);
+                    }
+                }
+
+                return copy;
+            }
+
+            ICloneable cloneable = value as ICloneable;
+
+            if (cloneable != null && !(value is string))
+            {
+                return cloneable.Clone();
+            }
+
+            return value;
+        }
+    }
+    #endregion
+}
