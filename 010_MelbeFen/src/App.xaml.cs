@@ -67,7 +67,7 @@ namespace MelbeFen
             // The out value is true only when this process created the named mutex. So the
             // !ifNotCreated branch below runs only when another running instance already holds "GT
             // Reporting Tool".
-            _mutex = new System.Threading.Mutex(true, "GT Reporting Tool", out ifNotCreated);
+            _mutex = SingleInstance.Take(out ifNotCreated);
                       
             try
             {
@@ -119,6 +119,9 @@ namespace MelbeFen
                 }
                 else
                 {
+                    // A first start puts the shipped settings files in place.
+                    ConfigFileIo.InstallDefaultSettingsFiles();
+
                     // The first instance needs all three settings files. If any is missing, it
                     // shows the operating-environment message (interactive launches only) and
                     // exits before any window is created.

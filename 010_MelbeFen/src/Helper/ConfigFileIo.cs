@@ -28,7 +28,7 @@ namespace MelbeFen.Helper
 
         /// <summary>
         /// Puts each shipped settings file that is missing into the user settings folder, so a
-        /// first start finds the files it requires.
+        /// first start finds the files it requires; an existing file is kept.
         /// </summary>
         public static void InstallDefaultSettingsFiles()
         {
@@ -36,10 +36,18 @@ namespace MelbeFen.Helper
             foreach (string name in new[] { CommonUtilityData.UserManagementFile, CommonUtilityData.UserDataFile, CommonUtilityData.AutoModeSettingFile })
             {
                 string source = Path.Combine(DefaultSettingsFolder, name);
-                if (!File.Exists(folder + name) && File.Exists(source))
+                try
                 {
-                    Directory.CreateDirectory(folder);
-                    File.Copy(source, folder + name);
+                    if (!File.Exists(folder + name) && File.Exists(source))
+                    {
+                        Directory.CreateDirectory(folder);
+                        File.Copy(source, folder + name);
+                    }
+                }
+                catch (System.Exception ex) when (ex is IOException || ex is System.UnauthorizedAccessException)
+                {
+                    // The start then finds the file missing and reports the operating environment.
+                    Logger.Logger.Log(ex);
                 }
             }
         }
