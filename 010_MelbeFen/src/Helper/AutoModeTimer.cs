@@ -36,7 +36,7 @@ namespace MelbeFen.Helper
                 Logger.Logger.Log(ex);
             }
 
-            dialogService.ShowMessageBox(Properties.Resources.ToolSettingFileErrMsg, MessageTypes.Error);
+            dialogService.ShowMessageBox(Properties.Resources.AutoModeServiceNotRunning_ErrMsg, MessageTypes.Error);
             return false;
         }
 

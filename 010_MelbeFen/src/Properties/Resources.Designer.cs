@@ -42,6 +42,8 @@ namespace MelbeFen.Properties
 
         internal static System.Drawing.Icon AutoModeON => (System.Drawing.Icon)ResourceManager.GetObject("AutoModeON", Culture);
 
+        internal static string AutoModeServiceNotRunning_ErrMsg => ResourceManager.GetString("AutoModeServiceNotRunning_ErrMsg", Culture);
+
         internal static string AutoModeSelected => ResourceManager.GetString("AutoModeSelected", Culture);
 
         internal static string BottomCenter => ResourceManager.GetString("BottomCenter", Culture);
