@@ -6,7 +6,7 @@
 #   stubs/AccessDb/start.sh [--reset]      (--reset: drop the database and load schema and seed again)
 # Then: source run/accessdb/env.sh   (exports ODBCINI and ODBCSYSINI; the script prints the same lines)
 set -euo pipefail
-REPO=$(cd "$(dirname "$0")/../.." && pwd)
+REPO=$(cd -P "$(dirname "$0")/../.." && pwd)
 RUN="$REPO/run/accessdb"
 DB_PORT=${ACCESSDB_DB_PORT:-33061}
 RELAY_PORT=${ACCESSDB_PORT:-33062}
@@ -20,8 +20,8 @@ listening() { (exec 3<>"/dev/tcp/127.0.0.1/$1") 2>/dev/null; }
 wait_for() { for _ in $(seq 1 60); do "$@" && return 0; sleep 0.5; done; echo "start.sh: timed out: $*" >&2; return 1; }
 sql() { mariadb --no-defaults --socket="$SOCK" -uroot "$@"; }
 
-if [ ! -f "$RUN/my.cnf" ]; then
-  cat > "$RUN/my.cnf" <<EOF
+# SIMULTANEOUS_ASSIGNMENT: every assignment of UPDATE ... SET reads the old values, as in the original engine.
+cat > "$RUN/my.cnf" <<EOF
 [mysqld]
 user=$(id -un)
 datadir=$RUN/data
@@ -32,10 +32,9 @@ port=$DB_PORT
 bind-address=127.0.0.1
 skip-name-resolve
 lower_case_table_names=1
-sql_mode=STRICT_TRANS_TABLES,NO_BACKSLASH_ESCAPES,NO_ENGINE_SUBSTITUTION
+sql_mode=STRICT_TRANS_TABLES,NO_BACKSLASH_ESCAPES,NO_ENGINE_SUBSTITUTION,SIMULTANEOUS_ASSIGNMENT
 character-set-server=utf8mb4
 EOF
-fi
 if [ ! -d "$RUN/data/mysql" ]; then
   mariadb-install-db --defaults-file="$RUN/my.cnf" --auth-root-authentication-method=socket --skip-test-db > "$RUN/install.log" 2>&1
 fi
