@@ -47,8 +47,10 @@ if [ "${1:-}" = "--reset" ]; then sql -e "DROP DATABASE IF EXISTS mes4"; fi
 if [ -z "$(sql -N -e "SHOW DATABASES LIKE 'mes4'")" ]; then
   sql -e "CREATE DATABASE mes4 CHARACTER SET utf8mb4;
     CREATE USER IF NOT EXISTS 'mes4'@'127.0.0.1'; GRANT ALL ON mes4.* TO 'mes4'@'127.0.0.1';"
-  sql mes4 < "$REPO/011_MES4/src/Database/schema.sql"
-  sql mes4 < "$REPO/011_MES4/src/Database/seed.sql"
+  if ! { sql mes4 < "$REPO/011_MES4/src/Database/schema.sql" && sql mes4 < "$REPO/011_MES4/src/Database/seed.sql"; }; then
+    sql -e "DROP DATABASE mes4"
+    exit 1
+  fi
 fi
 
 cat > "$RUN/odbcinst.ini" <<EOF
