@@ -173,12 +173,12 @@ namespace NormeTra.UaBase
         {
             get
             {
-                string algorithm = m_parsed.SigAlgName.ToUpperInvariant();
+                string algorithm = m_parsed.SigAlgName.ToUpperInvariant().Replace("-", String.Empty);
 
                 if (algorithm.Contains("SHA512")) return 512;
                 if (algorithm.Contains("SHA384")) return 384;
                 if (algorithm.Contains("SHA256")) return 256;
-                if (algorithm.Contains("SHA1") || algorithm.Contains("SHA-1")) return 160;
+                if (algorithm.Contains("SHA1")) return 160;
                 return 0;
             }
         }
