@@ -56,10 +56,27 @@ namespace CalculateWorkingtime.Tests
             }
         }
 
+        // The seeded finished steps (seed.sql) with empty results; MES4 may have deleted finished orders meanwhile.
         static void ClearResults()
         {
             Query("UPDATE tblStepDef SET WorkingTimeCalc = NULL, TransportTime = 0 WHERE WPNo = 1");
-            Query("UPDATE tblFinStep SET TransportTime = NULL WHERE WPNo = 1");
+            Query("DELETE FROM tblFinStep WHERE WPNo = 1");
+            int[] seconds = { 0, 60, 90, 210, 270, 300, 3600, 3680, 3700, 3800, 3840, 3890 };
+            using (var con = new OdbcConnection("Dsn=ZalleviaMES"))
+            using (var cmd = new OdbcCommand("INSERT INTO tblFinStep (WPNo, StepNo, ONo, OPos, NextStepNo, [Start], [End]) VALUES (1, ?, ?, 1, ?, ?, ?)", con))
+            {
+                con.Open();
+                for (int i = 0; i < 6; i++)
+                {
+                    cmd.Parameters.Clear();
+                    cmd.Parameters.AddWithValue("@StepNo", (i % 3 + 1) * 10);
+                    cmd.Parameters.AddWithValue("@ONo", 1001 + i / 3);
+                    cmd.Parameters.AddWithValue("@NextStepNo", new[] { 20, 30, 0 }[i % 3]);
+                    cmd.Parameters.AddWithValue("@Start", new DateTime(2024, 1, 15, 8, 0, 0).AddSeconds(seconds[2 * i]));
+                    cmd.Parameters.AddWithValue("@End", new DateTime(2024, 1, 15, 8, 0, 0).AddSeconds(seconds[2 * i + 1]));
+                    cmd.ExecuteNonQuery();
+                }
+            }
         }
 
         static string Values(string sql) =>
