@@ -61,9 +61,9 @@ namespace YourCompany.GettingStarted
                 m_system.Initialize();
 
                 // ExternalPolled sends value requests for this node to the Read and Write
-                // overrides below. No user data is attached, so writes to it return
-                // BadNodeIdUnknown.
-                SetVariableConfiguration(new NodeId(6010, 2), NodeHandleType.ExternalPolled, null);
+                // overrides below. The attached address tells Write where the value lives in the
+                // underlying system.
+                SetVariableConfiguration(new NodeId(6010, 2), NodeHandleType.ExternalPolled, new SystemAddress() { Address = UnderlyingSystem.ControllerAddress, Offset = UnderlyingSystem.ValueOffset });
             }
             catch (Exception ex)
             {
