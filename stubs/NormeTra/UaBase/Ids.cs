@@ -31,6 +31,42 @@ namespace NormeTra.UaBase
         public const uint Historizing = 20;
         public const uint Executable = 21;
         public const uint UserExecutable = 22;
+
+        /// <summary>
+        /// The name of an attribute id (its number if unknown).
+        /// </summary>
+        public static string GetDisplayText(uint attributeId)
+        {
+            foreach (System.Reflection.FieldInfo field in typeof(Attributes).GetFields())
+            {
+                if (field.IsLiteral && (uint)field.GetValue(null) == attributeId)
+                {
+                    return field.Name;
+                }
+            }
+
+            return attributeId.ToString(System.Globalization.CultureInfo.InvariantCulture);
+        }
+
+        /// <summary>
+        /// The type of an attribute's value.
+        /// </summary>
+        public static TypeInfo GetTypeInfo(uint attributeId)
+        {
+            switch (attributeId)
+            {
+                case NodeId: case DataType: return new TypeInfo(BuiltInType.NodeId, ValueRanks.Scalar);
+                case NodeClass: case ValueRank: return new TypeInfo(BuiltInType.Int32, ValueRanks.Scalar);
+                case BrowseName: return new TypeInfo(BuiltInType.QualifiedName, ValueRanks.Scalar);
+                case DisplayName: case Description: case InverseName: return new TypeInfo(BuiltInType.LocalizedText, ValueRanks.Scalar);
+                case WriteMask: case UserWriteMask: return new TypeInfo(BuiltInType.UInt32, ValueRanks.Scalar);
+                case ArrayDimensions: return new TypeInfo(BuiltInType.UInt32, ValueRanks.OneDimension);
+                case EventNotifier: case AccessLevel: case UserAccessLevel: return new TypeInfo(BuiltInType.Byte, ValueRanks.Scalar);
+                case MinimumSamplingInterval: return new TypeInfo(BuiltInType.Double, ValueRanks.Scalar);
+                case Value: return new TypeInfo(BuiltInType.Variant, ValueRanks.Any);
+                default: return new TypeInfo(BuiltInType.Boolean, ValueRanks.Scalar);
+            }
+        }
     }
 
     /// <summary>
@@ -85,6 +121,19 @@ namespace NormeTra.UaBase
         public static readonly NodeId BaseDataVariableType = new NodeId(63);
         public static readonly NodeId PropertyType = new NodeId(68);
         public static readonly NodeId DataItemType = new NodeId(2365);
+    }
+
+    /// <summary>
+    /// Variables of the base model.
+    /// </summary>
+    public static class VariableIds
+    {
+        public static readonly NodeId Server_ServerStatus = new NodeId(2256);
+        public static readonly NodeId Server_ServerStatus_BuildInfo_ProductName = new NodeId(2261);
+        public static readonly NodeId Server_ServerStatus_BuildInfo_ManufacturerName = new NodeId(2263);
+        public static readonly NodeId Server_ServerStatus_BuildInfo_SoftwareVersion = new NodeId(2264);
+        public static readonly NodeId Server_ServerStatus_BuildInfo_BuildNumber = new NodeId(2265);
+        public static readonly NodeId Server_ServerStatus_BuildInfo_BuildDate = new NodeId(2266);
     }
 
     /// <summary>

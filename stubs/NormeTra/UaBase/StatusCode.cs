@@ -254,6 +254,7 @@ namespace NormeTra.UaBase
         public const uint BadUserAccessDenied = 0x801F0000;
         public const uint BadIdentityTokenInvalid = 0x80200000;
         public const uint BadIdentityTokenRejected = 0x80210000;
+        public const uint BadSecurityModeRejected = 0x80540000;
         public const uint BadSessionIdInvalid = 0x80250000;
         public const uint BadSessionClosed = 0x80260000;
         public const uint BadSessionNotActivated = 0x80270000;

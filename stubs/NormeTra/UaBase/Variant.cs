@@ -189,6 +189,69 @@ namespace NormeTra.UaBase
             }
         }
 
+        /// <summary>
+        /// True if the value is an array of two or more dimensions.
+        /// </summary>
+        public bool IsMatrix
+        {
+            get { return TypeInfo.ValueRank >= ValueRanks.TwoDimensions; }
+        }
+
+        /// <summary>
+        /// The length of each dimension of an array (null for a scalar).
+        /// </summary>
+        public int[] Dimensions
+        {
+            get
+            {
+                Array array = m_value as Array;
+
+                if (IsArray && array != null)
+                {
+                    int[] dimensions = new int[array.Rank];
+
+                    for (int ii = 0; ii < dimensions.Length; ii++)
+                    {
+                        dimensions[ii] = array.GetLength(ii);
+                    }
+
+                    return dimensions;
+                }
+
+                return IsArray ? new int[] { ArrayLength } : null;
+            }
+        }
+
+        /// <summary>
+        /// Converts the elements of an array (numbers or booleans) to floats.
+        /// </summary>
+        public float[] ToFloatArray()
+        {
+            List<float> values = new List<float>();
+
+            foreach (object item in (IEnumerable)m_value)
+            {
+                values.Add(Convert.ToSingle(item, System.Globalization.CultureInfo.InvariantCulture));
+            }
+
+            return values.ToArray();
+        }
+
+        /// <summary>
+        /// Converts the elements of an array to their text.
+        /// </summary>
+        public string[] ToStringArray()
+        {
+            List<string> values = new List<string>();
+
+            foreach (object item in (IEnumerable)m_value)
+            {
+                values.Add(Convert.ToString(item, System.Globalization.CultureInfo.InvariantCulture));
+            }
+
+            return values.ToArray();
+        }
+
         public override string ToString()
         {
             if (m_value == null)
@@ -311,6 +374,161 @@ namespace NormeTra.UaBase
             if (type == typeof(Variant)) return BuiltInType.Variant;
             if (type == typeof(object)) return BuiltInType.Variant;
             return BuiltInType.ExtensionObject;
+        }
+
+        /// <summary>
+        /// Returns the built-in type of a data type id (namespace 0 ids 1 to 25); other ids give Null.
+        /// </summary>
+        public static BuiltInType GetBuiltInType(NodeId dataTypeId)
+        {
+            if (!NodeId.IsNull(dataTypeId) && dataTypeId.NamespaceIndex == 0 && dataTypeId.IdType == IdType.Numeric)
+            {
+                uint id = (uint)dataTypeId.Identifier;
+
+                if (id <= (uint)BuiltInType.DiagnosticInfo)
+                {
+                    return (BuiltInType)id;
+                }
+            }
+
+            return BuiltInType.Null;
+        }
+
+        /// <summary>
+        /// True for the integer and floating point types and the abstract number types.
+        /// </summary>
+        public static bool IsNumericType(BuiltInType builtInType)
+        {
+            return (builtInType >= BuiltInType.SByte && builtInType <= BuiltInType.Double)
+                || (builtInType >= BuiltInType.Number && builtInType <= BuiltInType.UInteger);
+        }
+
+        /// <summary>
+        /// The .NET type a built-in type is carried as (null if none).
+        /// </summary>
+        public static Type GetSystemType(BuiltInType builtInType)
+        {
+            switch (builtInType)
+            {
+                case BuiltInType.Boolean: return typeof(bool);
+                case BuiltInType.SByte: return typeof(sbyte);
+                case BuiltInType.Byte: return typeof(byte);
+                case BuiltInType.Int16: return typeof(short);
+                case BuiltInType.UInt16: return typeof(ushort);
+                case BuiltInType.Int32: return typeof(int);
+                case BuiltInType.UInt32: return typeof(uint);
+                case BuiltInType.Int64: return typeof(long);
+                case BuiltInType.UInt64: return typeof(ulong);
+                case BuiltInType.Float: return typeof(float);
+                case BuiltInType.Double: return typeof(double);
+                case BuiltInType.String: return typeof(string);
+                case BuiltInType.DateTime: return typeof(DateTime);
+                case BuiltInType.Guid: return typeof(Guid);
+                case BuiltInType.ByteString: return typeof(byte[]);
+                case BuiltInType.NodeId: return typeof(NodeId);
+                case BuiltInType.StatusCode: return typeof(StatusCode);
+                case BuiltInType.QualifiedName: return typeof(QualifiedName);
+                case BuiltInType.LocalizedText: return typeof(LocalizedText);
+                default: return null;
+            }
+        }
+
+        /// <summary>
+        /// The default value of a built-in type (zero, false, empty ids; null for reference types).
+        /// </summary>
+        public static object GetDefaultValue(BuiltInType builtInType)
+        {
+            if (builtInType == BuiltInType.NodeId)
+            {
+                return NodeId.Null;
+            }
+
+            Type type = GetSystemType(builtInType);
+            return (type != null && type.IsValueType) ? Activator.CreateInstance(type) : null;
+        }
+
+        /// <summary>
+        /// Converts a value to the .NET type of a built-in type; throws InvalidCastException if it cannot.
+        /// </summary>
+        public static object Cast(object value, BuiltInType builtInType)
+        {
+            Type type = GetSystemType(builtInType);
+
+            if (value == null || type == null || type.IsInstanceOfType(value))
+            {
+                return value;
+            }
+
+            try
+            {
+                switch (builtInType)
+                {
+                    case BuiltInType.Guid: return new Guid(value.ToString());
+                    case BuiltInType.NodeId: return NodeId.Parse(value.ToString());
+                    case BuiltInType.QualifiedName: return QualifiedName.Parse(value.ToString());
+                    case BuiltInType.LocalizedText: return new LocalizedText(value.ToString());
+                    case BuiltInType.StatusCode: return new StatusCode(Convert.ToUInt32(value, System.Globalization.CultureInfo.InvariantCulture));
+                    default: return Convert.ChangeType(value, type, System.Globalization.CultureInfo.InvariantCulture);
+                }
+            }
+            catch (Exception e)
+            {
+                throw new InvalidCastException("Cannot cast " + value + " to " + builtInType + ".", e);
+            }
+        }
+
+        /// <summary>
+        /// True if two values are equal; arrays and lists element by element.
+        /// </summary>
+        public static bool IsEqual(object value1, object value2)
+        {
+            if (Object.ReferenceEquals(value1, value2))
+            {
+                return true;
+            }
+
+            if (value1 == null || value2 == null)
+            {
+                return false;
+            }
+
+            IEncodeable encodeable = value1 as IEncodeable;
+
+            if (encodeable != null)
+            {
+                return encodeable.IsEqual(value2 as IEncodeable);
+            }
+
+            IEnumerable list1 = value1 as IEnumerable;
+            IEnumerable list2 = value2 as IEnumerable;
+
+            if (list1 != null && list2 != null && !(value1 is string))
+            {
+                IEnumerator e1 = list1.GetEnumerator();
+                IEnumerator e2 = list2.GetEnumerator();
+
+                while (true)
+                {
+                    bool more1 = e1.MoveNext();
+
+                    if (more1 != e2.MoveNext())
+                    {
+                        return false;
+                    }
+
+                    if (!more1)
+                    {
+                        return true;
+                    }
+
+                    if (!IsEqual(e1.Current, e2.Current))
+                    {
+                        return false;
+                    }
+                }
+            }
+
+            return value1.Equals(value2);
         }
 
         /// <summary>
