@@ -25,7 +25,7 @@ namespace NormeTra.Tests
             }
         }
 
-        private ConfigurationInMemory CreateServerConfiguration()
+        private ConfigurationInMemory CreateServerConfiguration(string pki = "pki")
         {
             ConfigurationInMemory configuration = new ConfigurationInMemory()
             {
@@ -36,7 +36,7 @@ namespace NormeTra.Tests
                 BaseAddresses = new ListOfBaseAddresses() { BaseAddress }
             };
 
-            configuration.SetSecurity(Path.Combine(m_folder, "pki"), "CN=TestServer/O=NormeTra/DC=localhost");
+            configuration.SetSecurity(Path.Combine(m_folder, pki), "CN=TestServer/O=NormeTra/DC=localhost");
             return configuration;
         }
 
@@ -141,6 +141,36 @@ namespace NormeTra.Tests
             Assert.Equal(created.Thumbprint, second.ApplicationCertificate.Thumbprint);
             Assert.True(second.ApplicationCertificate.HasPrivateKey);
             Assert.Single(Directory.GetFiles(Path.Combine(m_folder, "pki", "own", "certs"), "*.der"));
+        }
+
+        private ApplicationInstance StartWithCertificate(string pki)
+        {
+            ApplicationInstance application = new ApplicationInstance() { AutoCreateCertificate = true };
+            application.SetApplicationSettings(CreateServerConfiguration(pki));
+            application.Start();
+            return application;
+        }
+
+        [Fact]
+        public void UntrustedCertificateIsRejectedUntilAcceptedAndPersisted()
+        {
+            ApplicationInstance server = StartWithCertificate("pki");
+            ICertificate peer = StartWithCertificate("peer").ApplicationCertificate;
+
+            StatusException rejected = Assert.Throws<StatusException>(() => server.ValidateCertificate(peer));
+            Assert.Equal(StatusCodes.BadCertificateUntrusted, rejected.StatusCode.Code);
+            Assert.NotNull(server.RejectedStore.Find(peer.Thumbprint, false));
+            Assert.Null(server.TrustedStore.Find(peer.Thumbprint, false));
+
+            int prompts = 0;
+            server.UntrustedCertificate += (sender, e) => { prompts++; e.Accept = true; e.Persist = true; };
+            server.ValidateCertificate(peer);
+
+            Assert.Equal(1, prompts);
+            Assert.NotNull(server.TrustedStore.Find(peer.Thumbprint, false));
+
+            // the next start of the application trusts the certificate without asking.
+            StartWithCertificate("pki").ValidateCertificate(peer);
         }
 
         [Fact]
