@@ -405,6 +405,47 @@ namespace NormeTra.UaBase
             return new Certificate(certificate).DomainNames.Any(name => AreDomainsEqual(name, url.DnsSafeHost));
         }
 
+        /// <summary>
+        /// True for a system store path ("LocalMachine\Name" or "CurrentUser\Name").
+        /// </summary>
+        public static bool IsWindowStorePath(string storePath)
+        {
+            return WindowsCertificateStore.Parse(storePath, true) != null;
+        }
+
+        /// <summary>
+        /// Opens a system store or, for any other path, a store of the security provider.
+        /// </summary>
+        /// <param name="provider">The security provider.</param>
+        /// <param name="storePath">The store path.</param>
+        /// <param name="noPrivateKeys">Loads the certificates without their private keys.</param>
+        /// <param name="mustExist">Throws if a directory store does not exist yet (else it is made).</param>
+        public static ICertificateStore CreateStore(ISecurityProvider provider, string storePath, bool noPrivateKeys, bool mustExist)
+        {
+            WindowsCertificateStore windowsStore = WindowsCertificateStore.Parse(storePath, noPrivateKeys);
+
+            if (windowsStore != null)
+            {
+                return windowsStore;
+            }
+
+            if (mustExist)
+            {
+                FilePathUtils.GetAbsoluteDirectoryPath(storePath, new FilePathSettings());
+            }
+
+            return provider.CreateCertificateStore(new CertificateStoreSettings() { StorePath = storePath, NoPrivateKeys = noPrivateKeys });
+        }
+
+        /// <summary>
+        /// Reads a certificate from its DER encoding (or a PKCS#12 file if it holds the private key).
+        /// </summary>
+        public static ICertificate LoadCertificate(byte[] data, bool withPrivateKey)
+        {
+            X509Certificate2 certificate = withPrivateKey ? new X509Certificate2(data, String.Empty, X509KeyStorageFlags.Exportable) : new X509Certificate2(data);
+            return new Certificate(certificate);
+        }
+
         public static int GetHashSize(ICertificate certificate)
         {
             return new Certificate(certificate.InternalCertificate).HashSize;
