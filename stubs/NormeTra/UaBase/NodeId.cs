@@ -24,7 +24,7 @@ namespace NormeTra.UaBase
     /// Identifies a node in a server address space: a namespace index and an identifier.
     /// </summary>
     [DataContract(Namespace = Namespaces.OpcUaXsd)]
-    public class NodeId : IEquatable<NodeId>, IComparable
+    public class NodeId : IEquatable<NodeId>
     {
         #region Constructors
         /// <summary>
@@ -157,6 +157,14 @@ namespace NormeTra.UaBase
         }
 
         /// <summary>
+        /// True if the expanded node id is null.
+        /// </summary>
+        public static bool IsNull(ExpandedNodeId nodeId)
+        {
+            return ExpandedNodeId.IsNull(nodeId);
+        }
+
+        /// <summary>
         /// Parses the text form "[ns=n;]i=|s=|g=|b=value"; a plain number is taken as i=.
         /// </summary>
         public static NodeId Parse(string text)
@@ -270,12 +278,6 @@ namespace NormeTra.UaBase
         public override int GetHashCode()
         {
             return ToString().GetHashCode();
-        }
-
-        /// <inheritdoc/>
-        public int CompareTo(object obj)
-        {
-            return String.CompareOrdinal(ToString(), (obj != null) ? obj.ToString() : String.Empty);
         }
 
         public static bool operator ==(NodeId a, NodeId b)
