@@ -141,10 +141,6 @@ namespace NormeTra.UaBase
             m_typeInfo = TypeInfo.Construct(value);
         }
 
-        public Variant(double value) : this((object)value)
-        {
-        }
-
         /// <summary>
         /// The wrapped value.
         /// </summary>
