@@ -44,6 +44,19 @@ namespace NormeTra.UaBase
     public static class ApplicationLicenseManager
     {
         /// <summary>
+        /// How long an application without licence runs in demo mode; then its sessions report LicenseExpired.
+        /// </summary>
+        public static readonly TimeSpan DemoPeriod = TimeSpan.FromHours(1);
+
+        /// <summary>
+        /// True when the demo period of the process is over (the stand-in never has a licence).
+        /// </summary>
+        public static bool IsDemoPeriodExpired
+        {
+            get { return DateTime.UtcNow - s_demoStarted > DemoPeriod; }
+        }
+
+        /// <summary>
         /// Prepares the licence manager (once per process).
         /// </summary>
         public static void Initialize()
@@ -83,6 +96,8 @@ namespace NormeTra.UaBase
             Initialize();
             return null;
         }
+
+        private static readonly DateTime s_demoStarted = DateTime.UtcNow;
     }
     #endregion
 
