@@ -301,7 +301,6 @@ Public Class DbCommand
         Try
 
             Dim objDBEngine As DAO.DBEngine
-            objDBEngine = Activator.CreateInstance(Type.GetTypeFromCLSID(New Guid("{00000100-0000-0010-8000-00AA006D2EA4}")))
             objDBEngine = CreateObject("DAO.DBEngine.120")
             'Convert the Db
             Dim NewLocation As String

@@ -20,7 +20,6 @@ Public Class ShowActualOrders
     ''' Stops the tree from redrawing while it is rebuilt. Only one window can be locked at a time,
     ''' and passing 0 unlocks it.
     ''' </summary>
-    Declare Function LockWindowUpdate Lib "user32" (ByVal hWndLock As Int32) As Int32
 
     Public Sub startLoadData()
         ' The flag is cleared only after a rebuild that did not throw, so a failed rebuild is

@@ -7,7 +7,6 @@ Public Class ShowFinishedOrders
     ''' <summary>
     ''' Passing a window handle freezes its redraw; passing 0 releases it.
     ''' </summary>
-    Declare Function LockWindowUpdate Lib "user32" (ByVal hWndLock As Integer) As Integer
 
     ''' <summary>
     ''' Färbt die Zeilen eines DataGrid entsprechend des ordner/Produktions-Zustands

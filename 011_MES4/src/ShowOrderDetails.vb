@@ -23,7 +23,6 @@ Public Class ShowOrderDetails
     ''' <summary>
     ''' Blocks redrawing of one window while the tree is rebuilt. Passing 0 lets it draw again.
     ''' </summary>
-    Public Declare Function LockWindowUpdate Lib "user32" (ByVal hWndLock As Integer) As Integer
 
     Sub New(ByVal ONo As Integer, ByVal OPos As Integer)
 

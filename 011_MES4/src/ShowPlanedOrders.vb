@@ -21,7 +21,6 @@ Public Class ShowPlanedOrders
     ''' Passing a window handle stops that window from redrawing; passing 0 lets it redraw again.
     ''' Windows allows only one locked window at a time.
     ''' </summary>
-    Public Declare Function LockWindowUpdate Lib "user32" (ByVal hWndLock As Integer) As Integer
 
 
     ''' <summary>

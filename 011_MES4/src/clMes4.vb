@@ -314,8 +314,7 @@ Public Class Key
         ConcatValue &= Hex(Environ("PROCESSOR_ARCHITECTURE").GetHashCode)
         ConcatValue &= Hex(Environ("SYSTEMROOT").GetHashCode)
         ConcatValue &= Hex(Environ("NUMBER_OF_PROCESSORS").GetHashCode)
-        ' A missing key or value here throws. chkActulaLicense calls this before its Try, so that
-        ' exception reaches the caller.
+        ' A missing key or value here throws; chkActulaLicense then returns False.
         ConcatValue &= Hex(My.Computer.Registry.LocalMachine.OpenSubKey("HARDWARE\DESCRIPTION\System\CentralProcessor\0\").GetValue("~MHZ").GetHashCode)
         ConcatValue &= Hex(My.Computer.Registry.LocalMachine.OpenSubKey("HARDWARE\DESCRIPTION\System\BIOS\").GetValue("SystemManufacturer").GetHashCode)
 
@@ -329,9 +328,9 @@ Public Class Key
     ''' lower case. A missing or undecryptable file gives False.
     ''' </summary>
     Public Function chkActulaLicense() As Boolean
-        Dim UniquePcId As String = getUniquePcId()
-
         Try
+            ' A machine id that cannot be computed here fails the check like any invalid licence.
+            Dim UniquePcId As String = getUniquePcId()
             'Open Licensfile
             Dim fs As New FileStream("data.bin", FileMode.Open)
             ' Disposing the reader also closes fs.
