@@ -128,10 +128,10 @@ namespace NormeTra.UaBase
             }
 
             LoopbackMessage response;
+            Send(request);
 
             lock (m_responses)
             {
-                Send(request);
                 DateTime deadline = DateTime.UtcNow.AddMilliseconds(timeout);
 
                 while (!m_responses.TryGetValue(request.RequestId, out response))

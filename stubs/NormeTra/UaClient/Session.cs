@@ -4,6 +4,7 @@
 using System;
 using System.Collections.Generic;
 using System.Linq;
+using System.Threading;
 using NormeTra.UaBase;
 
 namespace NormeTra.UaClient
@@ -42,9 +43,31 @@ namespace NormeTra.UaClient
         /// </summary>
         public StringCollection NamespaceUris { get; private set; }
 
+        /// <summary>
+        /// Gets the connection state; LicenseExpired once the demo period of the application is over.
+        /// </summary>
         public ServerConnectionStatus ConnectionStatus
         {
-            get { return m_status; }
+            get
+            {
+                CheckDemoPeriod();
+                return m_status;
+            }
+        }
+
+        /// <summary>
+        /// Without a licence the SDK runs in demo mode: after the demo period the session is dropped.
+        /// </summary>
+        private bool CheckDemoPeriod()
+        {
+            if (m_connection == null || !ApplicationLicenseManager.IsDemoPeriodExpired)
+            {
+                return false;
+            }
+
+            CloseConnection();
+            SetStatus(ServerConnectionStatus.LicenseExpired);
+            return true;
         }
 
         public event ServerConnectionStatusUpdateEventHandler ConnectionStatusUpdate;
@@ -73,7 +96,7 @@ namespace NormeTra.UaClient
 
             if (endpoint == null)
             {
-                throw new StatusException(StatusCodes.BadSecurityChecksFailed, "The server at " + discoveryUrl + " has no endpoint for " + securitySelection + ".");
+                throw new StatusException(StatusCodes.BadSecurityModeRejected, "The server at " + discoveryUrl + " has no endpoint for " + securitySelection + ".");
             }
 
             if (UseDnsNameAndPortFromDiscoveryUrl)
@@ -97,7 +120,7 @@ namespace NormeTra.UaClient
 
             if (endpoint.SecurityMode != MessageSecurityMode.None)
             {
-                throw new StatusException(StatusCodes.BadSecurityChecksFailed, "The loopback transport has no secure channel; use an endpoint without security.");
+                throw new StatusException(StatusCodes.BadSecurityModeRejected, "The loopback transport has no secure channel; use an endpoint without security.");
             }
 
             Disconnect();
@@ -218,7 +241,6 @@ namespace NormeTra.UaClient
             LoopbackMessage request = CreateRequest(LoopbackService.BrowseNext);
             request.WriteValue(continuationPoint);
             request.Writer.Write(false);
-            request.Writer.Write(0u);
             return ReadReferences(Invoke(request, settings), out continuationPoint);
         }
 
@@ -270,7 +292,7 @@ namespace NormeTra.UaClient
         #region Requests and Notifications
         internal LoopbackMessage CreateRequest(LoopbackService service)
         {
-            LoopbackConnection connection = m_connection;
+            LoopbackConnection connection = CheckDemoPeriod() ? null : m_connection;
 
             if (connection == null)
             {
@@ -318,7 +340,8 @@ namespace NormeTra.UaClient
                 if (!m_subscriptions.TryGetValue(message.Reader.ReadUInt32(), out subscription)) return;
             }
 
-            subscription.OnNotification(message);
+            // handlers may call the session, whose responses arrive on this (the reading) thread.
+            ThreadPool.QueueUserWorkItem(state => subscription.OnNotification(message));
         }
         #endregion
 

@@ -11,7 +11,7 @@ namespace NormeTra.UaServer
     internal sealed class ServerSession
     {
         private readonly ServerManager m_server;
-        private readonly Dictionary<Guid, List<ReferenceDescription>> m_continuationPoints = new Dictionary<Guid, List<ReferenceDescription>>();
+        private readonly Dictionary<Guid, Tuple<List<ReferenceDescription>, uint>> m_continuationPoints = new Dictionary<Guid, Tuple<List<ReferenceDescription>, uint>>();
 
         public ServerSession(ServerManager server, LoopbackConnection connection)
         {
@@ -69,7 +69,7 @@ namespace NormeTra.UaServer
         }
 
         /// <summary>
-        /// Browse (node, direction, reference type, subtypes, node class mask, result mask, maximum) or
+        /// Browse (node, direction, reference type, subtypes, node class mask, maximum per call) or
         /// BrowseNext (continuation point, release); answers references and a continuation point.
         /// </summary>
         public void Browse(LoopbackMessage request, LoopbackMessage response)
@@ -81,11 +81,11 @@ namespace NormeTra.UaServer
             {
                 byte[] point = (byte[])request.ReadValue();
                 bool release = request.Reader.ReadBoolean();
-                maxReferences = request.Reader.ReadUInt32();
+                Tuple<List<ReferenceDescription>, uint> rest;
 
                 lock (m_continuationPoints)
                 {
-                    if (point == null || point.Length != 16 || !m_continuationPoints.TryGetValue(new Guid(point), out references))
+                    if (point == null || point.Length != 16 || !m_continuationPoints.TryGetValue(new Guid(point), out rest))
                     {
                         throw new StatusException(StatusCodes.BadContinuationPointInvalid, "Unknown continuation point.");
                     }
@@ -93,7 +93,8 @@ namespace NormeTra.UaServer
                     m_continuationPoints.Remove(new Guid(point));
                 }
 
-                if (release) references = new List<ReferenceDescription>();
+                references = release ? new List<ReferenceDescription>() : rest.Item1;
+                maxReferences = rest.Item2;
             }
             else
             {
@@ -111,7 +112,7 @@ namespace NormeTra.UaServer
             if (maxReferences > 0 && references.Count > maxReferences)
             {
                 Guid id = Guid.NewGuid();
-                lock (m_continuationPoints) m_continuationPoints[id] = references.Skip((int)maxReferences).ToList();
+                lock (m_continuationPoints) m_continuationPoints[id] = Tuple.Create(references.Skip((int)maxReferences).ToList(), maxReferences);
                 references = references.Take((int)maxReferences).ToList();
                 continuationPoint = id.ToByteArray();
             }
