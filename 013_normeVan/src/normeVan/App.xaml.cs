@@ -1,0 +1,11 @@
+using System.Windows;
+
+namespace normeVan
+{
+	//-------------------------------------------------------------------
+	// Classname: App
+	//-------------------------------------------------------------------
+	public partial class App : Application
+	{
+	}
+}
