@@ -77,7 +77,7 @@ namespace SignIn
 
         /// <summary>
         /// Mono's HttpListener takes the certificate of a port from ~/.config/.mono/httplistener;
-        /// it is made once with openssl for "localhost" and added to Mono's trusted roots of the user.
+        /// it is made once with openssl for "localhost" and added to the user's trusted roots of Mono.
         /// </summary>
         private void EnsureCertificate()
         {
@@ -93,21 +93,28 @@ namespace SignIn
             var key = Path.Combine(folder, port + ".key");
             Run("openssl", $"req -x509 -newkey rsa:2048 -nodes -days 3650 -subj /CN=localhost -addext subjectAltName=DNS:localhost -keyout \"{key}\" -out \"{pem}\"");
             Run("openssl", $"rsa -in \"{key}\" -outform PVK -pvk-none -out \"{Path.Combine(folder, port + ".pvk")}\"");
-            Run("cert-sync", $"--quiet --user \"{pem}\"");
             Run("openssl", $"x509 -in \"{pem}\" -outform DER -out \"{certificate}\"");
+
+            // Mono's TLS client looks its trusted roots up by subject hash in new-certs/Trust.
+            var trust = Directory.CreateDirectory(Path.Combine(folder, "..", "new-certs", "Trust")).FullName;
+            var hash = Run("openssl", $"x509 -hash -noout -in \"{pem}\"").Trim();
+            var index = 0;
+            while (File.Exists(Path.Combine(trust, hash + "." + index)))
+            {
+                index++;
+            }
+
+            File.Copy(pem, Path.Combine(trust, hash + "." + index));
         }
 
-        private static void Run(string program, string arguments)
+        private static string Run(string program, string arguments)
         {
             using (var process = Process.Start(new ProcessStartInfo(program, arguments) { UseShellExecute = false, RedirectStandardOutput = true, RedirectStandardError = true }))
             {
-                process.StandardOutput.ReadToEnd();
+                var output = process.StandardOutput.ReadToEnd();
                 process.StandardError.ReadToEnd();
                 process.WaitForExit();
-                if (process.ExitCode != 0)
-                {
-                    throw new InvalidOperationException(program + " " + arguments + " failed");
-                }
+                return process.ExitCode == 0 ? output : throw new InvalidOperationException(program + " " + arguments + " failed");
             }
         }
 
