@@ -77,7 +77,7 @@ Public Class BufferWatchWindow
                     Dim img As Image = Image.FromFile(CStr(mRow.Item("Picture")))
                     dgvBuffer.Rows.Item(CounterRow).Cells("MyImageColumn").Value = img
                 Else
-                    Dim img As Image = Image.FromFile("Pictures\Default\empty.png")
+                    Dim img As Image = Image.FromFile("Pictures/Default/empty.png")
                     dgvBuffer.Rows.Item(CounterRow).Cells("MyImageColumn").Value = img
                 End If
                 CounterRow = CounterRow + 1
@@ -140,7 +140,7 @@ Public Class BufferWatchWindow
                     ' index 11; adding a column to the query shifts it.
                     dgvBuffer.Rows.Item(CounterRow).Cells(11).Value = img
                 Else
-                    Dim img As Image = Image.FromFile("Pictures\Default\empty.png")
+                    Dim img As Image = Image.FromFile("Pictures/Default/empty.png")
                     dgvBuffer.Rows.Item(CounterRow).Cells(11).Value = img
                 End If
                 CounterRow = CounterRow + 1

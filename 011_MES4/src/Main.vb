@@ -335,8 +335,8 @@ Public Class Main
 
         ' New rows start with MESMode and Connected shown in red and all other states in grey,
         ' until state data replaces them.
-        Dim picGrey As Image = Image.FromFile("Pictures\Default\grey.png")
-        Dim picRed As Image = Image.FromFile("Pictures\Default\red.png")
+        Dim picGrey As Image = Image.FromFile("Pictures/Default/grey.png")
+        Dim picRed As Image = Image.FromFile("Pictures/Default/red.png")
         Dim Tools As New Tools
         For Each dtRow As DataRow In dt.Rows
             Dim pic As Image
@@ -345,7 +345,7 @@ Public Class Main
                 ' height of 40 for the grid.
                 pic = Image.FromFile(CStr(dtRow.Item("Picture")))
             Catch ex As Exception
-                pic = Image.FromFile("Pictures\Default\Empty.png")
+                pic = Image.FromFile("Pictures/Default/Empty.png")
             End Try
             Dim picResized As Image = Tools.PicResizeByHeight(pic, 40)
             dtMachineStates.Rows.Add(picResized, dtRow.Item("ResourceID"), dtRow.Item("ResourceName"), picRed, picGrey, picGrey, picGrey, picGrey, picGrey, picGrey, picGrey, dtRow.Item("IP"), picRed)
@@ -362,7 +362,7 @@ Public Class Main
             Try
                 pic = Image.FromFile(CStr(dtRow.Item("Picture")))
             Catch ex As Exception
-                pic = Image.FromFile("Pictures\Default\Empty.png")
+                pic = Image.FromFile("Pictures/Default/Empty.png")
             End Try
             Dim picResized As Image = Tools.PicResizeByHeight(pic, 40)
             ' Expects a row in dtMachineStates for each resource. Only the picture and name are

@@ -42,7 +42,7 @@ Public Class MeasuredCharts
                 Try
                     imgListImage = Image.FromFile(row("Picture"))
                 Catch ex As Exception
-                    imgListImage = Image.FromFile("Pictures\Default\empty.png")
+                    imgListImage = Image.FromFile("Pictures/Default/empty.png")
                 End Try
                 images.Images.Add(PNo, imgListImage)
             Next

@@ -98,14 +98,14 @@ Public Class NewCustomerPos
                         dgvParameter.Rows.Add(dr("StepDesc"), dr("ParDesc"), dr("Parameter"), newilmagelist.Images(drWP(0)("PNo").ToString), dr("ParameterNo"), dr("StepNo"), dr("QueryChooseParameter"), dr("LowLimit"), dr("HighLimit"), dr("ValueType"))
                     Else
                         ' A workplan number not found in tblWorkPlanDef gets the empty picture.
-                        Dim imgEmpty As Image = Image.FromFile("Pictures\Default\empty.png")
+                        Dim imgEmpty As Image = Image.FromFile("Pictures/Default/empty.png")
                         dgvParameter.Rows.Add(dr("StepDesc"), dr("ParDesc"), dr("Parameter"), imgEmpty, dr("ParameterNo"), dr("StepNo"), dr("QueryChooseParameter"), dr("LowLimit"), dr("HighLimit"), dr("ValueType"))
 
                     End If
                 Else
 
 
-                    Dim imgEmpty As Image = Image.FromFile("Pictures\Default\empty.png")
+                    Dim imgEmpty As Image = Image.FromFile("Pictures/Default/empty.png")
 
                     dgvParameter.Rows.Add(dr("StepDesc"), dr("ParDesc"), dr("Parameter"), imgEmpty, dr("ParameterNo"), dr("StepNo"), dr("QueryChooseParameter"), dr("LowLimit"), dr("HighLimit"), dr("ValueType"))
                 End If
@@ -205,7 +205,7 @@ Public Class NewCustomerPos
                     Try
                         ImageBig = newilmagelist.Images(Value.ToString)
                     Catch ex As Exception
-                        ImageBig = Image.FromFile("Pictures\Default\empty.png")
+                        ImageBig = Image.FromFile("Pictures/Default/empty.png")
                     End Try
                     Dim newTool As New Tools
                     ' Tool pictures are scaled to 32 px height to fit the 44 px grid rows.
@@ -218,12 +218,12 @@ Public Class NewCustomerPos
                         dgvParameter.Rows(RowIndex).Cells("cValue").Value = Value
                         dgvParameter.Rows(RowIndex).Cells("cPicture").Value = newilmagelist.Images(drWP(0)("PNo").ToString)
                     Else
-                        Dim imgEmpty As Image = Image.FromFile("Pictures\Default\empty.png")
+                        Dim imgEmpty As Image = Image.FromFile("Pictures/Default/empty.png")
                         dgvParameter.Rows(RowIndex).Cells("cValue").Value = Value
                         dgvParameter.Rows(RowIndex).Cells("cPicture").Value = imgEmpty
                     End If
                 Case Else
-                    Dim imgEmpty As Image = Image.FromFile("Pictures\Default\empty.png")
+                    Dim imgEmpty As Image = Image.FromFile("Pictures/Default/empty.png")
                     dgvParameter.Rows(RowIndex).Cells("cValue").Value = Value
                     dgvParameter.Rows(RowIndex).Cells("cPicture").Value = imgEmpty
             End Select

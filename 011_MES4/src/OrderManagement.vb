@@ -47,7 +47,7 @@ Public Class OrderManagement
             Try
                 Image = Image.FromFile(DataRow.Item("Picture"))
             Catch ex As Exception
-                Image = Image.FromFile("Pictures\Default\empty.png")
+                Image = Image.FromFile("Pictures/Default/empty.png")
             End Try
             Image = tools.PicResizeByHeight(Image, 32)
             Picturelist.Images.Add(Pno, Image)

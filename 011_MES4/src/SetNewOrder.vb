@@ -45,7 +45,7 @@ Public Class SetNewOrder
         dtPlanedStartPos.CustomFormat = Main.DateTimeFormat
         dtDelivery.CustomFormat = Main.DateTimeFormat
 
-        pbPart.ImageLocation = "Pictures\Default\empty.png"
+        pbPart.ImageLocation = "Pictures/Default/empty.png"
 
         'Set Config ONo
         txtONo.DataBindings.Clear()
@@ -320,7 +320,7 @@ Public Class SetNewOrder
                     bsSetOrderPos.Item(bsSetOrderPos.Position)("WPNo") = WPNo
                     ' LoadPicture
                     If dr(0)("Picture").ToString = "" Then
-                        Dim img = Image.FromFile("Pictures\Default\empty.png")
+                        Dim img = Image.FromFile("Pictures/Default/empty.png")
                         pbPart.Image = img
                     Else
                         Dim img = Image.FromFile(dr(0)("Picture"))
@@ -424,7 +424,7 @@ Public Class SetNewOrder
                 Try
                     Dim dr() As DataRow = dtParts.Select("PNo = " & cbPart.SelectedValue)
                     If dr(0)("Picture").ToString = "" Then
-                        Dim img = Image.FromFile("Pictures\Default\empty.png")
+                        Dim img = Image.FromFile("Pictures/Default/empty.png")
                         pbPart.Image = img
                     Else
                         Dim img = Image.FromFile(dr(0)("Picture"))
@@ -559,7 +559,7 @@ Public Class SetNewOrder
             Dim NewNode As Integer = tvOrder.Nodes.Count + 1
 
             dtSetOrderPos.Rows.Add(ONo, NewNode, dateRow2, Nothing, "0", "0", "0", "0", "0", "0", "0", "0", False)
-            pbPart.ImageLocation = "Pictures\Default\empty.png"
+            pbPart.ImageLocation = "Pictures/Default/empty.png"
             tvOrder.Nodes.Add(NewNode, NewNode & " | nothing")
 
             ' OPos is 1-based and the node index is 0-based.
@@ -1276,7 +1276,7 @@ Public Class SetNewOrder
 
                         Dim Filename As String
                         If dr(0).Item("Picture") = "" Then
-                            Filename = "Pictures\Default\empty.png"
+                            Filename = "Pictures/Default/empty.png"
                         Else
                             Filename = dr(0).Item("Picture")
                         End If

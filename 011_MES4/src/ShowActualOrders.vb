@@ -504,10 +504,10 @@ Public Class ShowActualOrders
         Dim MyImageList As ImageList = myOrderManagement.GetPicturelistPNo
 
         ' Add Service Pictures into imagelist
-        Dim img As Image = Image.FromFile("Pictures\Default\Orders.png")
+        Dim img As Image = Image.FromFile("Pictures/Default/Orders.png")
         ' "ProdOrder" and "Service" are the literal keys genTreeView assigns to order nodes.
         MyImageList.Images.Add("ProdOrder", img)
-        img = Image.FromFile("Pictures\Default\Service.png")
+        img = Image.FromFile("Pictures/Default/Service.png")
         MyImageList.Images.Add("Service", img)
 
         MyImageList.ImageSize = New Size(24, 24)

@@ -218,7 +218,7 @@ Public Class ShowBuffer
                     Dim icon As Image = Image.FromFile(DataRow.Item("Picture"))
                     dgvBuffer.Rows(i).Cells(11).Value = icon
                 Else
-                    Dim icon As Image = Image.FromFile("Pictures\Default\empty.png")
+                    Dim icon As Image = Image.FromFile("Pictures/Default/empty.png")
                     dgvBuffer.Rows(i).Cells(11).Value = icon
                 End If
                 i += 1
@@ -280,7 +280,7 @@ Public Class ShowBuffer
                     Dim icon As Image = Image.FromFile(DataRow.Item("Picture"))
                     dgvBuffer.Rows(i).Cells(12).Value = icon
                 Else
-                    Dim icon As Image = Image.FromFile("Pictures\Default\empty.png")
+                    Dim icon As Image = Image.FromFile("Pictures/Default/empty.png")
                     dgvBuffer.Rows(i).Cells(12).Value = icon
                 End If
                 i += 1

@@ -271,10 +271,10 @@ Public Class ShowFinishedOrders
         Dim myImageList As ImageList = myOrderManagement.GetPicturelistPNo()
         Dim Image As Image
 
-        Image = Image.FromFile("Pictures\Default\Orders.png")
+        Image = Image.FromFile("Pictures/Default/Orders.png")
         myImageList.Images.Add("ProdOrder", Image)
 
-        Image = Image.FromFile("Pictures\Default\Service.png")
+        Image = Image.FromFile("Pictures/Default/Service.png")
         myImageList.Images.Add("Service", Image)
 
         ' genTreeView and the export read the range back with CDate(dtStart.Text), so

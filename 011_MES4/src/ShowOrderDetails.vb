@@ -366,7 +366,7 @@ Public Class ShowOrderDetails
                 ' An empty Picture field falls back to the default image, loaded by a path
                 ' relative to the working directory.
                 If dRow(0)("Picture").ToString = "" Then
-                    Dim picdefault As Image = Image.FromFile("Pictures\Default\empty.png")
+                    Dim picdefault As Image = Image.FromFile("Pictures/Default/empty.png")
                     pbPart.Image = picdefault
 
                 Else

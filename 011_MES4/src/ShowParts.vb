@@ -372,7 +372,7 @@ Public Class ShowParts
                 pbPart.ImageLocation = Nothing
                 txtDescription.Text = ""
                 ' New parts start with this path, relative to the program folder.
-                txtPicture.Text = "Pictures\Default\NoPicture.png"
+                txtPicture.Text = "Pictures/Default/NoPicture.png"
                 txtPNo.Text = ""
                 txtPNo.Enabled = True
                 cbType.SelectedValue = tvParts.SelectedNode.Name
@@ -386,7 +386,7 @@ Public Class ShowParts
                 PNoOld = 0
                 pbPart.ImageLocation = Nothing
                 txtDescription.Text = ""
-                txtPicture.Text = "Pictures\Default\NoPicture.png"
+                txtPicture.Text = "Pictures/Default/NoPicture.png"
                 txtPNo.Text = ""
                 txtPNo.Enabled = True
                 cbType.SelectedValue = tvParts.SelectedNode.Parent.Name
@@ -400,7 +400,7 @@ Public Class ShowParts
             PNoOld = 0
             pbPart.ImageLocation = Nothing
             txtDescription.Text = ""
-            txtPicture.Text = "Pictures\Default\NoPicture.png"
+            txtPicture.Text = "Pictures/Default/NoPicture.png"
             txtPNo.Text = ""
             txtPNo.Enabled = True
             cbType.SelectedIndex = 0

@@ -324,9 +324,9 @@ Public Class ShowPlanedOrders
         tempImageList = myOrderManagement.GetPicturelistPNo()
         ' The image paths are relative, so they resolve against the working directory;
         ' Bitmap.FromFile throws if a file is missing.
-        Dim Image1 As Image = Bitmap.FromFile("Pictures\Default\Orders.png")
+        Dim Image1 As Image = Bitmap.FromFile("Pictures/Default/Orders.png")
         tempImageList.Images.Add("ProdOrder", Image1)
-        Image1 = Bitmap.FromFile("Pictures\Default\Service.png")
+        Image1 = Bitmap.FromFile("Pictures/Default/Service.png")
         tempImageList.Images.Add("Service", Image1)
 
         tempImageList.ImageSize = New System.Drawing.Size(24, 24)

@@ -529,7 +529,7 @@ Public Class ShowResources
     ''' </summary>
     Private Sub Clear()
         txtIPAddress.Text = ""
-        txtPicture.Text = "Pictures\Default\NoPicture.png"
+        txtPicture.Text = "Pictures/Default/NoPicture.png"
         txtResourceDescription.Text = ""
         txtResourceId.Text = ""
         txtResourceName.Text = ""

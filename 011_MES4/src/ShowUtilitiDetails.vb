@@ -44,7 +44,7 @@ Public Class ShowUtilitiDetails
         txtDescription.Text = dtParts(0)("Description")
 
         If dtParts(0)("Picture") = "" Then
-            Dim NoImage As Image = Image.FromFile("Pictures\Default\empty.png")
+            Dim NoImage As Image = Image.FromFile("Pictures/Default/empty.png")
             PictureBox1.Image = NoImage
         Else
             Dim ImageFileName As Image = Image.FromFile(dtParts(0)("Picture"))
@@ -65,7 +65,7 @@ Public Class ShowUtilitiDetails
                 If file_name = "" Then
                     ' Height 44 matches the grid's row template height, so thumbnails fill each
                     ' row.
-                    Dim NoImage As Image = Tools.PicResizeByHeight(Image.FromFile("Pictures\Default\empty.png"), 44)
+                    Dim NoImage As Image = Tools.PicResizeByHeight(Image.FromFile("Pictures/Default/empty.png"), 44)
                     dr("Image") = NoImage
                 Else
                     Dim ImageFileName As Image = Tools.PicResizeByHeight(Image.FromFile(file_name), 44)

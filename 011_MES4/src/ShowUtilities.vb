@@ -276,7 +276,7 @@ Public Class ShowUtilities
                             Dim i As Image = Image.FromFile(PicFile)
                             dgvUtility.Rows(iRowNo).Cells(4).Value = i
                         Else
-                            Dim Pic As Image = Image.FromFile("Pictures\Default\empty.png")
+                            Dim Pic As Image = Image.FromFile("Pictures/Default/empty.png")
                             dgvUtility.Rows(iRowNo).Cells(4).Value = Pic
                         End If
                         iRowNo += 1
@@ -411,7 +411,7 @@ Public Class ShowUtilities
                                     Dim i As Image = Image.FromFile(path)
                                     dgvPositions.Rows(iRowNo).Cells(5).Value = i
                                 Else
-                                    Dim img As Image = Image.FromFile("Pictures\Default\empty.png")
+                                    Dim img As Image = Image.FromFile("Pictures/Default/empty.png")
                                     dgvPositions.Rows(iRowNo).Cells(5).Value = img
                                 End If
                                 iRowNo += 1
@@ -423,7 +423,7 @@ Public Class ShowUtilities
                                     Dim i As Image = Image.FromFile(path)
                                     dgvPositions.Rows(iRowNo).Cells(5).Value = i
                                 Else
-                                    Dim img As Image = Image.FromFile("Pictures\Default\empty.png")
+                                    Dim img As Image = Image.FromFile("Pictures/Default/empty.png")
                                     dgvPositions.Rows(iRowNo).Cells(5).Value = img
                                 End If
                                 iRowNo += 1

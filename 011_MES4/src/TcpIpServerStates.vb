@@ -72,10 +72,10 @@ Public Class TcpIpServerStates
         ' Lamp states are later tested by reference against these four instances, so every lamp
         ' must be set from these fields and not from a freshly loaded image. The paths are
         ' relative to the working directory.
-        imgGray = Image.FromFile("Pictures\Default\grey.png")
-        imgGreen = Image.FromFile("Pictures\Default\green.png")
-        imgYellow = Image.FromFile("Pictures\Default\yellow.png")
-        imgRed = Image.FromFile("Pictures\Default\red.png")
+        imgGray = Image.FromFile("Pictures/Default/grey.png")
+        imgGreen = Image.FromFile("Pictures/Default/green.png")
+        imgYellow = Image.FromFile("Pictures/Default/yellow.png")
+        imgRed = Image.FromFile("Pictures/Default/red.png")
 
 
         Try
