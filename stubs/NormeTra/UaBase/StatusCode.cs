@@ -268,6 +268,8 @@ namespace NormeTra.UaBase
         public const uint BadOutOfRange = 0x803C0000;
         public const uint BadNoData = 0x809B0000;
         public const uint BadTypeMismatch = 0x80740000;
+        public const uint BadMethodInvalid = 0x80750000;
+        public const uint BadInvalidArgument = 0x80AB0000;
         public const uint BadContinuationPointInvalid = 0x804A0000;
         public const uint BadSubscriptionIdInvalid = 0x80280000;
         public const uint BadMonitoredItemIdInvalid = 0x80420000;

@@ -287,6 +287,24 @@ namespace NormeTra.UaClient
             for (int count = response.Reader.ReadInt32(); count > 0; count--) results.Add(new StatusCode(response.Reader.ReadUInt32()));
             return results;
         }
+
+        /// <summary>
+        /// Calls a method of an object with its input arguments and returns the output arguments; a bad
+        /// result of the method is thrown as StatusException.
+        /// </summary>
+        public List<Variant> Call(NodeId objectId, NodeId methodId, List<Variant> inputArguments, RequestSettings settings)
+        {
+            LoopbackMessage request = CreateRequest(LoopbackService.Call);
+            request.WriteNodeId(objectId);
+            request.WriteNodeId(methodId);
+            request.Writer.Write(inputArguments.Count);
+            inputArguments.ForEach(argument => request.WriteValue(argument.Value));
+
+            LoopbackMessage response = Invoke(request, settings);
+            List<Variant> outputArguments = new List<Variant>();
+            for (int count = response.Reader.ReadInt32(); count > 0; count--) outputArguments.Add(new Variant(response.ReadValue()));
+            return outputArguments;
+        }
         #endregion
 
         #region Requests and Notifications

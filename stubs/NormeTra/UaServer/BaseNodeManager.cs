@@ -159,6 +159,20 @@ namespace NormeTra.UaServer
             }
         }
 
+        /// <summary>
+        /// Runs a method of an object that the node manager imported; fills the output arguments. By default
+        /// the node manager has no methods.
+        /// </summary>
+        protected virtual StatusCode Call(RequestContext context, NodeId objectId, NodeId methodId, IList<Variant> inputArguments, IList<Variant> outputArguments)
+        {
+            return StatusCodes.BadMethodInvalid;
+        }
+
+        internal StatusCode CallMethod(RequestContext context, NodeId objectId, NodeId methodId, IList<Variant> inputArguments, IList<Variant> outputArguments)
+        {
+            return Call(context, objectId, methodId, inputArguments, outputArguments);
+        }
+
         internal void CallRead(RequestContext context, TransactionHandle transaction, IList<NodeAttributeOperationHandle> operationHandles, IList<ReadValueId> settings)
         {
             Read(context, transaction, operationHandles, settings);

@@ -271,6 +271,12 @@ namespace NormeTra.UaServer
                     foreach (StatusCode result in results) response.Writer.Write(result.Code);
                     return;
 
+                case LoopbackService.Call:
+                    List<Variant> outputArguments = Call(session.Context, request);
+                    response.Writer.Write(outputArguments.Count);
+                    outputArguments.ForEach(argument => response.WriteValue(argument.Value));
+                    return;
+
                 case LoopbackService.CreateSubscription:
                     ServerSubscription subscription = new ServerSubscription(this, session, (uint)Interlocked.Increment(ref m_lastSubscriptionId));
                     subscription.Modify(request, response);
@@ -281,6 +287,34 @@ namespace NormeTra.UaServer
                     session.FindSubscription(request.Reader.ReadUInt32()).Process(request, response);
                     return;
             }
+        }
+
+        /// <summary>
+        /// Call (object, method, input arguments): the node manager of the method runs it; a bad result is thrown.
+        /// </summary>
+        private List<Variant> Call(RequestContext context, LoopbackMessage request)
+        {
+            NodeId objectId = request.ReadNodeId();
+            NodeId methodId = request.ReadNodeId();
+            List<Variant> inputArguments = new List<Variant>();
+            for (int count = request.Reader.ReadInt32(); count > 0; count--) inputArguments.Add(new Variant(request.ReadValue()));
+
+            UaNode method = AddressSpace.Find(methodId);
+
+            if (AddressSpace.Find(objectId) == null || method == null || method.NodeClass != NodeClass.Method || method.NodeManager == null)
+            {
+                throw new StatusException(StatusCodes.BadMethodInvalid, "No method " + methodId + " of " + objectId + ".");
+            }
+
+            List<Variant> outputArguments = new List<Variant>();
+            StatusCode status = method.NodeManager.CallMethod(context, objectId, methodId, inputArguments, outputArguments);
+
+            if (status.IsBad())
+            {
+                throw new StatusException(status, "The method " + methodId + " returned " + status + ".");
+            }
+
+            return outputArguments;
         }
 
         private static DataValue ApplyTimestamps(DataValue value, TimestampsToReturn timestamps)
