@@ -83,25 +83,28 @@ namespace SignIn
         {
             var folder = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData), ".mono", "httplistener");
             var certificate = Path.Combine(folder, port + ".cer");
-            if (File.Exists(certificate))
+            var pem = Path.Combine(folder, port + ".pem");
+            if (!File.Exists(certificate))
             {
-                return;
+                Directory.CreateDirectory(folder);
+                var key = Path.Combine(folder, port + ".key");
+                Run("openssl", $"req -x509 -newkey rsa:2048 -nodes -days 3650 -subj /CN=localhost -addext subjectAltName=DNS:localhost -keyout \"{key}\" -out \"{pem}\"");
+                Run("openssl", $"rsa -in \"{key}\" -outform PVK -pvk-none -out \"{Path.Combine(folder, port + ".pvk")}\"");
+                Run("openssl", $"x509 -in \"{pem}\" -outform DER -out \"{certificate}\"");
             }
 
-            Directory.CreateDirectory(folder);
-            var pem = Path.Combine(folder, port + ".pem");
-            var key = Path.Combine(folder, port + ".key");
-            Run("openssl", $"req -x509 -newkey rsa:2048 -nodes -days 3650 -subj /CN=localhost -addext subjectAltName=DNS:localhost -keyout \"{key}\" -out \"{pem}\"");
-            Run("openssl", $"rsa -in \"{key}\" -outform PVK -pvk-none -out \"{Path.Combine(folder, port + ".pvk")}\"");
-            Run("openssl", $"x509 -in \"{pem}\" -outform DER -out \"{certificate}\"");
-
-            // Mono's TLS client looks its trusted roots up by subject hash in new-certs/Trust.
+            // Mono's TLS client looks its trusted roots up by subject hash in new-certs/Trust; the
+            // certificate is added again when that folder lost it.
             var trust = Directory.CreateDirectory(Path.Combine(folder, "..", "new-certs", "Trust")).FullName;
             var hash = Run("openssl", $"x509 -hash -noout -in \"{pem}\"").Trim();
+            var text = File.ReadAllText(pem);
             var index = 0;
-            while (File.Exists(Path.Combine(trust, hash + "." + index)))
+            for (; File.Exists(Path.Combine(trust, hash + "." + index)); index++)
             {
-                index++;
+                if (File.ReadAllText(Path.Combine(trust, hash + "." + index)).Contains(text.Trim()))
+                {
+                    return;
+                }
             }
 
             File.Copy(pem, Path.Combine(trust, hash + "." + index));
