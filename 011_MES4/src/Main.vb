@@ -204,9 +204,9 @@ Public Class Main
         Dim Width As New DataColumn("Width")
         Width.DataType = GetType(Integer)
         Dim X As New DataColumn("X")
-        Width.DataType = GetType(Integer)
+        X.DataType = GetType(Integer)
         Dim Y As New DataColumn("Y")
-        Width.DataType = GetType(Integer)
+        Y.DataType = GetType(Integer)
         dtWindowsPos = New DataTable
         dtWindowsPos.Columns.Add(Name)
         dtWindowsPos.Columns.Add(Height)
