@@ -16,7 +16,7 @@ namespace NormeTra.UaBase
     {
         Response, Notification, ReverseHello, GetEndpoints, FindServers, ActivateSession, CloseSession,
         Browse, BrowseNext, Read, Write, CreateSubscription, ModifySubscription, DeleteSubscription,
-        CreateMonitoredItems, ModifyMonitoredItems, DeleteMonitoredItems, Call
+        CreateMonitoredItems, ModifyMonitoredItems, DeleteMonitoredItems, Call, HistoryReadRaw
     }
 
     /// <summary>

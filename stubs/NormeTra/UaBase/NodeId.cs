@@ -498,6 +498,16 @@ namespace NormeTra.UaBase
             return ToString().GetHashCode();
         }
 
+        public static bool operator ==(ExpandedNodeId a, ExpandedNodeId b)
+        {
+            return (object)a == null ? (object)b == null : a.Equals(b);
+        }
+
+        public static bool operator !=(ExpandedNodeId a, ExpandedNodeId b)
+        {
+            return !(a == b);
+        }
+
         /// <summary>
         /// Wraps a node id.
         /// </summary>
@@ -684,6 +694,16 @@ namespace NormeTra.UaBase
         public override int GetHashCode()
         {
             return (Text ?? String.Empty).GetHashCode();
+        }
+
+        public static bool operator ==(LocalizedText a, LocalizedText b)
+        {
+            return (object)a == null ? (object)b == null : a.Equals(b);
+        }
+
+        public static bool operator !=(LocalizedText a, LocalizedText b)
+        {
+            return !(a == b);
         }
 
         public static implicit operator LocalizedText(string text)

@@ -267,6 +267,7 @@ namespace NormeTra.UaBase
         public const uint BadNotWritable = 0x803B0000;
         public const uint BadOutOfRange = 0x803C0000;
         public const uint BadNoData = 0x809B0000;
+        public const uint BadHistoryOperationUnsupported = 0x80720000;
         public const uint BadTypeMismatch = 0x80740000;
         public const uint BadMethodInvalid = 0x80750000;
         public const uint BadInvalidArgument = 0x80AB0000;

@@ -18,6 +18,7 @@ namespace NormeTra.UaClient
         private readonly Dictionary<uint, Subscription> m_subscriptions = new Dictionary<uint, Subscription>();
         private LoopbackConnection m_connection;
         private ServerConnectionStatus m_status = ServerConnectionStatus.Disconnected;
+        private CacheManager m_cache;
 
         public Session(ApplicationInstanceBase application)
         {
@@ -32,6 +33,14 @@ namespace NormeTra.UaClient
         public EndpointDescription EndpointDescription { get; private set; }
 
         public UserIdentity UserIdentity { get; set; }
+
+        /// <summary>
+        /// Gets the cache of the server's nodes and types.
+        /// </summary>
+        public CacheManager Cache
+        {
+            get { return m_cache ?? (m_cache = new CacheManager(this)); }
+        }
 
         /// <summary>
         /// Connect to the host and port of the URL given to Connect rather than those of the endpoint the server reports.
@@ -271,16 +280,16 @@ namespace NormeTra.UaClient
             return results;
         }
 
-        public List<StatusCode> Write(List<WriteValue> nodesToWrite)
+        public List<StatusCode> Write(IList<WriteValue> nodesToWrite)
         {
             return Write(nodesToWrite, null);
         }
 
-        public List<StatusCode> Write(List<WriteValue> nodesToWrite, RequestSettings settings)
+        public List<StatusCode> Write(IList<WriteValue> nodesToWrite, RequestSettings settings)
         {
             LoopbackMessage request = CreateRequest(LoopbackService.Write);
             request.Writer.Write(nodesToWrite.Count);
-            nodesToWrite.ForEach(request.WriteWriteValue);
+            foreach (WriteValue nodeToWrite in nodesToWrite) request.WriteWriteValue(nodeToWrite);
 
             LoopbackMessage response = Invoke(request, settings);
             List<StatusCode> results = new List<StatusCode>();
@@ -304,6 +313,40 @@ namespace NormeTra.UaClient
             List<Variant> outputArguments = new List<Variant>();
             for (int count = response.Reader.ReadInt32(); count > 0; count--) outputArguments.Add(new Variant(response.ReadValue()));
             return outputArguments;
+        }
+
+        /// <summary>
+        /// Reads the raw values of a time range from the history of the nodes; a result with a continuation point
+        /// is continued by the next call with that point in its HistoryReadValueId.
+        /// </summary>
+        public List<HistoryDataReadResult> HistoryReadRaw(List<HistoryReadValueId> nodesToRead, ReadRawModifiedDetails details, TimestampsToReturn timestampsToReturn, RequestSettings settings)
+        {
+            LoopbackMessage request = CreateRequest(LoopbackService.HistoryReadRaw);
+            request.Writer.Write(details.StartTime.Ticks);
+            request.Writer.Write(details.EndTime.Ticks);
+            request.Writer.Write(details.NumValuesPerNode);
+            request.Writer.Write(details.ReturnBounds);
+            request.Writer.Write((int)timestampsToReturn);
+            request.Writer.Write(nodesToRead.Count);
+
+            foreach (HistoryReadValueId nodeToRead in nodesToRead)
+            {
+                request.WriteNodeId(nodeToRead.NodeId);
+                request.WriteValue(nodeToRead.ContinuationPoint);
+            }
+
+            LoopbackMessage response = Invoke(request, settings);
+            List<HistoryDataReadResult> results = new List<HistoryDataReadResult>();
+
+            for (int count = response.Reader.ReadInt32(); count > 0; count--)
+            {
+                HistoryDataReadResult result = new HistoryDataReadResult { StatusCode = new StatusCode(response.Reader.ReadUInt32()) };
+                result.ContinuationPoint = (byte[])response.ReadValue();
+                for (int values = response.Reader.ReadInt32(); values > 0; values--) result.DataValues.Add(response.ReadDataValue());
+                results.Add(result);
+            }
+
+            return results;
         }
         #endregion
 

@@ -277,6 +277,23 @@ namespace NormeTra.UaServer
                     outputArguments.ForEach(argument => response.WriteValue(argument.Value));
                     return;
 
+                case LoopbackService.HistoryReadRaw:
+                    // time range, values per node, bounds, timestamps: the address space keeps no history.
+                    request.Reader.ReadBytes(8 + 8 + 4 + 1 + 4);
+                    int count = request.Reader.ReadInt32();
+                    response.Writer.Write(count);
+
+                    for (int ii = 0; ii < count; ii++)
+                    {
+                        UaNode node = AddressSpace.Find(request.ReadNodeId());
+                        request.ReadValue();
+                        // no variable is Historizing (see AddressSpace.ReadAttribute).
+                        response.Writer.Write(node == null ? StatusCodes.BadNodeIdUnknown : StatusCodes.BadHistoryOperationUnsupported);
+                        response.WriteValue(null);
+                        response.Writer.Write(0);
+                    }
+                    return;
+
                 case LoopbackService.CreateSubscription:
                     ServerSubscription subscription = new ServerSubscription(this, session, (uint)Interlocked.Increment(ref m_lastSubscriptionId));
                     subscription.Modify(request, response);
