@@ -5,6 +5,7 @@ using System.Reflection;
 using OpcUaSimApi.Base;
 using OpcUaSimApi.OpcUaContract;
 using NormeTra.UaBase;
+using BrowseReferenceType = OpcUaSimApi.Adapter.ReferenceType;
 
 namespace OpcUaSimApi.Adapter
 {
@@ -324,6 +325,8 @@ namespace OpcUaSimApi.Adapter
 			{
 				return new OpcUa.OpcUaConnection();
 			}
+
+			public IOpcUaConnection GetOpcUaConnection() => CreateOpcUaConnection();
 		}
 
 		private static IOpcUaConnection OpenConnection(IOpcUaConnection opcConnection, ILogger logger, ConnectionSettings connectionSettings)

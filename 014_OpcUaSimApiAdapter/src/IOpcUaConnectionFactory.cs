@@ -1,7 +1,7 @@
 using OpcUaSimApi.OpcUaContract;
 namespace OpcUaSimApi.Adapter
 {
-    public interface IOpcUaConnectionFactory
+    public interface IOpcUaConnectionFactory : OpcUaContract.IOpcUaConnectionFactory
     {
         /// <summary>
         /// Callers get a connection without knowing how it is created.

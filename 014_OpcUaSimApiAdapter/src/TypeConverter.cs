@@ -147,7 +147,7 @@ namespace OpcUaSimApi.Adapter
         /// </summary>
         private static void LogIfStatusNotGood(DataValue value, NodeId nodeId, ILogger? logger)
         {
-            if (StatusCode.IsNotGood(value.StatusCode))
+            if (value.StatusCode.IsNotGood)
             {
                 logger?.LogWarningMessage($"{nameof(TypeConverter)}.{nameof(CheckStatusAndConvertToExpectedType)}",
                     $"Node {nodeId}, value {value.Value} has StatusCode {value.StatusCode.Message}. Returning value to caller anyway.");

@@ -7,6 +7,12 @@ namespace OpcUaSimApi.OpcUaContract
         /// <summary>
         /// The connection is open, but a licence is missing.
         /// </summary>
-        WarningLicenceMissing
+        WarningLicenceMissing,
+
+        // The names the connection and the adapter use for the same results.
+        Ok = SuccessfullyOpened,
+        ConnectionFailed = FailureNotConnected,
+        NotEnoughFreeLicenses = WarningLicenceMissing,
+        EvaluationMode = WarningLicenceMissing
     }
 }
