@@ -1,5 +1,6 @@
 // Stand-in for the UA SDK's client-side node cache (the SDK is not available): attributes and type relations
 // are read from the server through the session once and kept.
+using System;
 using System.Collections.Generic;
 using NormeTra.UaBase;
 
@@ -17,6 +18,11 @@ namespace NormeTra.UaClient
         public CacheManager(Session session)
         {
             m_session = session;
+        }
+
+        public T GetAttribute<T>(NodeId nodeId, uint attributeId)
+        {
+            return GetAttribute(nodeId, attributeId, default(T));
         }
 
         /// <summary>
@@ -37,7 +43,27 @@ namespace NormeTra.UaClient
                 }
             }
 
+            // enumerations (NodeClass) travel as integers.
+            if (typeof(T).IsEnum && value is int)
+            {
+                return (T)Enum.ToObject(typeof(T), value);
+            }
+
             return value is T ? (T)value : defaultValue;
+        }
+
+        /// <summary>
+        /// Returns the display name of a node, or the text of its id when it has none; empty for a null id.
+        /// </summary>
+        public string GetDisplayText(ExpandedNodeId nodeId)
+        {
+            if (ExpandedNodeId.IsNull(nodeId))
+            {
+                return String.Empty;
+            }
+
+            LocalizedText displayName = nodeId.IsAbsolute ? null : GetAttribute<LocalizedText>((NodeId)nodeId, Attributes.DisplayName);
+            return LocalizedText.IsNullOrEmpty(displayName) ? nodeId.ToString() : displayName.Text;
         }
 
         /// <summary>

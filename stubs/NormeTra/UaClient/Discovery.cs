@@ -9,7 +9,7 @@ namespace NormeTra.UaClient
     /// <summary>
     /// Finds servers and their endpoints.
     /// </summary>
-    public class Discovery : IDisposable
+    public partial class Discovery : IDisposable
     {
         private const int Timeout = 10000;
 

@@ -12,7 +12,7 @@ namespace NormeTra.UaClient
     /// <summary>
     /// A session with a server.
     /// </summary>
-    public class Session : IDisposable
+    public partial class Session : IDisposable
     {
         private const int DefaultTimeout = 60000;
         private readonly Dictionary<uint, Subscription> m_subscriptions = new Dictionary<uint, Subscription>();
