@@ -21,13 +21,13 @@ INSERT INTO tblUserControl (UserLevel, RoleName) VALUES (0, 'Operator'), (1, 'Pl
 -- States and type tables.
 INSERT INTO tblStates (State, Short) VALUES (0, 'new'), (1, 'planned'), (10, 'started'), (90, 'blocked'), (99, 'error'), (100, 'finished');
 INSERT INTO tblErrorCodes (ErrorID, Short) VALUES (0, 'OK'), (1, 'Part missing'), (2, 'Quality check failed');
-INSERT INTO tblPartsType (Type, Description) VALUES (0, 'Raw material'), (3, 'Finished part'), (9, 'Pallet'), (10, 'Box'), (11, 'Carrier'), (99, 'Other');
+INSERT INTO tblPartsType (Type, Description) VALUES (0, 'Raw material'), (3, 'Finished part'), (9, 'Box'), (10, 'Carrier'), (11, 'Pallet'), (99, 'Other');
 INSERT INTO tblMrpType (ID, Description) VALUES (0, 'None'), (1, 'Safety stock');
 INSERT INTO tblWorkPlanType (Type, Description) VALUES (1, 'Production'), (2, 'Transport');
-INSERT INTO tblBufferType (Type, Description) VALUES (10, 'Storage'), (11, 'Input'), (12, 'Output');
+INSERT INTO tblBufferType (Type, Description) VALUES (1, 'storage'), (2, 'fifo'), (3, 'stack'), (10, 'to AGV'), (11, 'from AGV'), (12, 'from to AGV');
 INSERT INTO tblPlcType (Type, Description) VALUES (1, 'CODESYS V3'), (2, 'S7');
 INSERT INTO tblTopologyType (ID, TopologyName) VALUES (1, 'Line'), (2, 'Ring');
-INSERT INTO tblParameterTypes (Type, Description) VALUES (1, 'Fixed'), (2, 'Changeable');
+INSERT INTO tblParameterTypes (Type, Description) VALUES (1, 'Fixed'), (2, 'Changeable'), (3, 'Automatic');
 INSERT INTO tblParameterValueTypes (Type, Description) VALUES (1, 'Number'), (2, 'Text');
 INSERT INTO tblDataType (ID, Description) VALUES (1, 'Int16'), (2, 'Int32'), (3, 'String');
 INSERT INTO tblMClassType (MClass, Description) VALUES (10, 'Buffer'), (11, 'Buffer request'), (100, 'Resource'), (101, 'Order step'), (110, 'Part report'), (151, 'Box'), (200, 'Topology');
@@ -48,7 +48,7 @@ INSERT INTO tblOperationParameter (OpNo, ParameterNo, Description, DataType, Low
   (510, 1, 'Depth', 2, 1, 50, 2, 10, NULL, 1, 0);
 INSERT INTO tblResourceOperation (ResourceID, OpNo, WorkingTime, OffsetTime, ElectricEnergy, CompressedAir) VALUES
   (1, 210, 60, 5, 0.1, 0.5), (1, 211, 30, 5, 0.1, 0.5), (2, 510, 120, 10, 0.8, 0.2);
-INSERT INTO tblBuffer (ResourceId, BufNo, Description, Type, BeltNo) VALUES (1, 1, 'Store shelf', 10, 0), (2, 1, 'Drilling input', 11, 0);
+INSERT INTO tblBuffer (ResourceId, BufNo, Description, Type, BeltNo) VALUES (1, 1, 'Store shelf', 1, 0), (2, 1, 'Drilling input', 2, 0);
 INSERT INTO tblBufferPos (ResourceId, BufNo, BufPos, PNo, ONo, OPos, PalletID, BoxID, `TimeStamp`, Type, Zone, PNoGroup, Booked) VALUES
   (1, 1, 1, 1, 0, 0, 0, 0, '2024-01-15 07:00:00', 0, 1, 1, 0),
   (1, 1, 2, 1, 0, 0, 0, 0, '2024-01-15 07:00:00', 0, 1, 1, 0),
@@ -58,18 +58,19 @@ INSERT INTO tblTopology (SourceId, TargetId, ShuntId, SourcePositionId, TargetPo
 
 -- Parts, part groups, utilities (box, carrier, pallet).
 INSERT INTO tblParts (PNo, Type, Description, Picture, WPNo, BasePallet, MrpType, SafetyStock, LotSize) VALUES
+  (0, 99, 'No part', '', 0, 0, 0, 0, 0),
   (1, 0, 'Housing blank', '', 0, 0, 1, 2, 1),
   (10, 3, 'Housing drilled', '', 1, 0, 0, 0, 1),
-  (90, 9, 'Pallet', '', 0, 0, 0, 0, 1),
-  (91, 10, 'Box', '', 0, 0, 0, 0, 1),
-  (92, 11, 'Carrier', '', 0, 0, 0, 0, 1);
+  (90, 11, 'Pallet', '', 0, 0, 0, 0, 1),
+  (91, 9, 'Box', '', 0, 0, 0, 0, 1),
+  (92, 10, 'Carrier', '', 0, 0, 0, 0, 1);
 INSERT INTO tblPNoGroupDef (Id, Description) VALUES (1, 'Housings');
 INSERT INTO tblPNoGroup (Id, PNo) VALUES (1, 1), (1, 10);
 INSERT INTO tblBoxDef (BoxPNo, Count, PosCount) VALUES (91, 1, 4);
 INSERT INTO tblBox (BoxPNo, BoxID, ONo, OPos, `Full`) VALUES (91, 1, 0, 0, 0);
 INSERT INTO tblBoxPos (BoxPos, BoxPNo, BoxID, ONo, OPos, PNo, PNoGroup) VALUES (1, 91, 1, 0, 0, 0, 1), (2, 91, 1, 0, 0, 0, 1);
-INSERT INTO tblCarrierDef (CarrierTypeID, PNo, Count, PosCount) VALUES (1, 92, 1, 1);
-INSERT INTO tblCarrier (CarrierTypeID, CarrierID, ONo, OPos, PNo, PNoGroup) VALUES (1, 1, 0, 0, 0, 1);
+INSERT INTO tblCarrierDef (CarrierTypeID, PNo, Count, PosCount) VALUES (92, 92, 1, 1);
+INSERT INTO tblCarrier (CarrierTypeID, CarrierID, ONo, OPos, PNo, PNoGroup) VALUES (92, 1, 0, 0, 0, 1);
 INSERT INTO tblPalletDef (PalletPNo, Count, PosCount) VALUES (90, 1, 2);
 INSERT INTO tblPallet (PalletPNo, PalletID, ONo, OPos, PNo) VALUES (90, 1, 0, 0, 0);
 INSERT INTO tblPalletPos (PalletPos, PalletPNo, PalletID, ONo, OPos, PNo) VALUES (1, 90, 1, 0, 0, 0), (2, 90, 1, 0, 0, 0);
@@ -91,13 +92,14 @@ INSERT INTO tblAutomaticOrder (ID, ResourceID, PNo, LowLimit, HighLimit, MClass,
   (1, 1, 1, 1, 3, 101, 1, 1, 1, 0, 'Refill housing blanks', 0, 1, 1, 0, 0);
 
 -- Telegram definitions for the PLC messages (PlcSim sends them, Fifo answers them): the classes the code
--- handles itself carry no SQL; class 2 runs its SQL with the parameters replaced by the received values.
+-- handles itself carry no SQL; class 2 runs its SQL with the header fields (#ResourceID, #PNo; Configuration\HeaderGet.xml)
+-- and its data parameters (@ErrorID) replaced by the received values.
 INSERT INTO tblSqlQueryParameterList (ParameterListId, ParameterListName) VALUES (1, 'Step parameters'), (2, 'Part report');
 INSERT INTO tblSqlQueryParameter (ParameterId, ParameterListId, ParameterName, Type, StringLength, CoDeSysV3_Address, Step7_Address) VALUES
   (1, 1, 'Parameter1', 2, 0, 0, 0), (2, 1, 'Parameter2', 2, 0, 4, 4),
-  (1, 2, '#PNo', 2, 0, 0, 0), (2, 2, '#ErrorID', 1, 0, 4, 4);
+  (1, 2, '@ErrorID', 1, 0, 0, 0);
 INSERT INTO tblSqlQuery (MClass, MNo, Short, Description, SqlString, AnswerParameterList, QueryParameterList, MaxRecords) VALUES
-  (2, 1, 'PartReport', 'Report a produced part', 'INSERT INTO tblPartsReport (ResourceID, [TimeStamp], PNo, ErrorID) VALUES (1, Now(), #PNo, #ErrorID)', 0, 2, 0),
+  (2, 1, 'PartReport', 'Report a produced part', 'INSERT INTO tblPartsReport (ResourceID, [TimeStamp], PNo, ErrorID) VALUES (#ResourceID, Now(), #PNo, @ErrorID)', 0, 2, 0),
   (10, 1, 'BufferPos', 'Buffer position of a part', '', 1, 0, 0),
   (100, 20, 'ResourceState', 'State of a resource', '', 0, 0, 0),
   (101, 1, 'StepParameters', 'Write step parameters', '', 1, 1, 0),
