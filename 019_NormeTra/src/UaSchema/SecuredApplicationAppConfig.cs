@@ -70,7 +70,7 @@ namespace NormeTra.UaSchema
                 }
 
                 XmlDocument document = new XmlDocument();
-                document.InnerXml = section.SectionInformation.GetRawXml();
+                document.InnerXml = GetRawXml(section);
 
                 // Skips comments, whitespace and other non-element nodes to reach the first
                 // element inside the section.
@@ -109,6 +109,24 @@ namespace NormeTra.UaSchema
             }
 
             return null;
+        }
+
+        /// <summary>
+        /// The XML of the section. Mono keeps it only inside the section object (GetRawXml returns
+        /// null there), so it is then read from the application's configuration file.
+        /// </summary>
+        private static string GetRawXml(ConfigurationSection section)
+        {
+            string rawXml = section.SectionInformation.GetRawXml();
+
+            if (rawXml == null)
+            {
+                XmlDocument file = new XmlDocument();
+                file.Load(AppDomain.CurrentDomain.SetupInformation.ConfigurationFile);
+                rawXml = file.SelectSingleNode("/configuration/UaApplicationConfiguration").OuterXml;
+            }
+
+            return rawXml;
         }
         /// <summary>
         /// Saves this instance.
