@@ -272,6 +272,25 @@ namespace NormeTra.UaBase
             return Convert.ToString(m_value, System.Globalization.CultureInfo.InvariantCulture);
         }
 
+        /// <summary>
+        /// Values of the built-in scalar types and arrays convert to a Variant implicitly.
+        /// </summary>
+        public static implicit operator Variant(bool value) { return new Variant(value); }
+        public static implicit operator Variant(sbyte value) { return new Variant(value); }
+        public static implicit operator Variant(byte value) { return new Variant(value); }
+        public static implicit operator Variant(short value) { return new Variant(value); }
+        public static implicit operator Variant(ushort value) { return new Variant(value); }
+        public static implicit operator Variant(int value) { return new Variant(value); }
+        public static implicit operator Variant(uint value) { return new Variant(value); }
+        public static implicit operator Variant(long value) { return new Variant(value); }
+        public static implicit operator Variant(ulong value) { return new Variant(value); }
+        public static implicit operator Variant(float value) { return new Variant(value); }
+        public static implicit operator Variant(double value) { return new Variant(value); }
+        public static implicit operator Variant(string value) { return new Variant(value); }
+        public static implicit operator Variant(DateTime value) { return new Variant(value); }
+        public static implicit operator Variant(Array value) { return new Variant(value); }
+        public static implicit operator Variant(StatusCode value) { return new Variant(value); }
+
         private object m_value;
         private TypeInfo m_typeInfo;
     }
