@@ -165,7 +165,7 @@ namespace NormeTra.UaBase
         }
 
         /// <summary>
-        /// Parses the text form "[ns=n;]i=|s=|g=|b=value"; a plain number is taken as i=.
+        /// Parses the text form "[ns=n;]i=|s=|g=|b=value"; a plain number is taken as i=. Other text throws FormatException.
         /// </summary>
         public static NodeId Parse(string text)
         {
@@ -183,7 +183,7 @@ namespace NormeTra.UaBase
 
                 if (index < 0 || !UInt16.TryParse(rest.Substring(3, index - 3), NumberStyles.None, CultureInfo.InvariantCulture, out namespaceIndex))
                 {
-                    throw new StatusException(StatusCodes.BadNodeIdInvalid, "Invalid namespace index in NodeId '{0}'.", text);
+                    throw new FormatException(String.Format("Invalid namespace index in NodeId '{0}'.", text));
                 }
 
                 rest = rest.Substring(index + 1);
@@ -231,7 +231,7 @@ namespace NormeTra.UaBase
                 return new NodeId(numeric, namespaceIndex);
             }
 
-            throw new StatusException(StatusCodes.BadNodeIdInvalid, "Cannot parse NodeId '{0}'.", text);
+            throw new FormatException(String.Format("Cannot parse NodeId '{0}'.", text));
         }
 
         /// <summary>
