@@ -55,7 +55,6 @@ namespace NormeTra.UaClient.Controls.Tests
 
     public class ServerControlsTests : IClassFixture<ServerFixture>
     {
-        private static readonly NodeId TestDevice = new NodeId(5001, 2);
         private static readonly NodeId TestValue = new NodeId(6010, 2);
         private readonly Session m_session;
         private readonly ServerProcess m_server;
@@ -114,47 +113,44 @@ namespace NormeTra.UaClient.Controls.Tests
             return browseCtrl.GetSelectedHierarchy(false).Select(reference => reference.ToString()).ToArray();
         }
 
+        /// <summary>
+        /// Shows the node in the control and returns the rows of its list (sub-items joined by '|').
+        /// </summary>
+        private string[] DisplayNode(UserControl control, Action<ExpandedNodeId> displayNode, string listName, int rowCount)
+        {
+            using (Ui.Show(control))
+            {
+                ((ISessionControl)control).ChangeSession(m_session);
+                displayNode(TestValue);
+
+                ListView list = Ui.Find<ListView>(control, listName);
+                Ui.WaitFor(() => list.Items.Count >= rowCount, listName);
+                return list.Items.Cast<ListViewItem>().Select(item => String.Join("|", item.SubItems.Cast<ListViewItem.ListViewSubItem>().Select(s => s.Text))).ToArray();
+            }
+        }
+
         [Fact]
         public void AttributesCtrlListsTheAttributesOfTheNode()
         {
             AttributesCtrl attributesCtrl = new AttributesCtrl();
+            string[] rows = DisplayNode(attributesCtrl, attributesCtrl.DisplayNode, "AttributesLV", 1);
 
-            using (Ui.Show(attributesCtrl))
-            {
-                attributesCtrl.ChangeSession(m_session);
-                attributesCtrl.DisplayNode(TestValue);
+            Assert.Contains(rows, row => row.StartsWith("NodeId|") && row.EndsWith("|ns=2;i=6010"));
+            Assert.Contains(rows, row => row.StartsWith("DisplayName|") && row.EndsWith("|Value"));
+            Assert.Contains(rows, row => row.StartsWith("Value|"));
 
-                ListView list = Ui.Find<ListView>(attributesCtrl, "AttributesLV");
-                Ui.WaitFor(() => list.Items.Count > 0, "the attributes");
-
-                var rows = list.Items.Cast<ListViewItem>().ToDictionary(item => item.Text, item => item.SubItems[2].Text);
-                Assert.Equal("ns=2;i=6010", rows["NodeId"]);
-                Assert.Equal("Value", rows["DisplayName"]);
-                Assert.Contains("Value", rows.Keys);
-
-                // attributes a variable does not have are left out.
-                Assert.DoesNotContain("IsAbstract", rows.Keys);
-                Assert.DoesNotContain("Executable", rows.Keys);
-            }
+            // attributes a variable does not have are left out.
+            Assert.DoesNotContain(rows, row => row.StartsWith("IsAbstract|") || row.StartsWith("Executable|"));
         }
 
         [Fact]
         public void ReferencesCtrlListsReferencesInBothDirections()
         {
             ReferencesCtrl referencesCtrl = new ReferencesCtrl();
+            string[] rows = DisplayNode(referencesCtrl, referencesCtrl.DisplayNode, "ReferencesLV", 2);
 
-            using (Ui.Show(referencesCtrl))
-            {
-                referencesCtrl.ChangeSession(m_session);
-                referencesCtrl.DisplayNode(TestValue);
-
-                ListView list = Ui.Find<ListView>(referencesCtrl, "ReferencesLV");
-                Ui.WaitFor(() => list.Items.Count >= 2, "the references");
-
-                string[] rows = list.Items.Cast<ListViewItem>().Select(item => String.Join("|", item.SubItems.Cast<ListViewItem.ListViewSubItem>().Take(3).Select(s => s.Text))).ToArray();
-                Assert.Contains("HasComponent|False|TestDevice", rows);
-                Assert.Contains("HasTypeDefinition|True|BaseDataVariableType", rows);
-            }
+            Assert.Contains(rows, row => row.StartsWith("HasComponent|False|TestDevice|"));
+            Assert.Contains(rows, row => row.StartsWith("HasTypeDefinition|True|BaseDataVariableType|"));
         }
 
         [Fact]
