@@ -79,17 +79,17 @@ namespace NormeTra.UaBase
     {
         public UntrustedCertificateEventArgs(ApplicationInstanceBase application, CertificateValidationEventArgs e)
         {
-            Application = application;
+            Application = application as ApplicationInstance;
             Certificate = e.Certificate;
-            Issuers = e.Issuers;
+            Issuers = (e.Issuers != null) ? new List<ICertificate>(e.Issuers).ToArray() : null;
             ValidationError = e.Error;
         }
 
-        public ApplicationInstanceBase Application { get; private set; }
+        public ApplicationInstance Application { get; private set; }
 
         public ICertificate Certificate { get; private set; }
 
-        public IList<ICertificate> Issuers { get; private set; }
+        public ICertificate[] Issuers { get; private set; }
 
         public StatusCode ValidationError { get; private set; }
 
