@@ -3,6 +3,7 @@ using System.Collections.Generic;
 using System.Windows.Forms;
 using NormeTra.UaBase;
 using NormeTra.UaClient;
+using NormeTra.UaClient.Controls;
 using galteTo.Common;
 using galteTo.Properties;
 
