@@ -57,31 +57,57 @@ namespace NormeTra.UaClient.Controls.Tests
 
         /// <summary>
         /// Runs the answer on the first open form of the type once its condition holds; a form still open after
-        /// 20 s is cancelled. Dispose stops answering.
+        /// 20 s is cancelled. Dispose stops answering and throws what the answer threw.
         /// </summary>
         public static IDisposable Answer<T>(Func<T, bool> ready, Action<T> answer) where T : Form
         {
-            DateTime deadline = DateTime.UtcNow.AddSeconds(20);
-            System.Windows.Forms.Timer timer = new System.Windows.Forms.Timer { Interval = 50 };
+            return new Answerer<T>(ready, answer);
+        }
 
-            timer.Tick += (sender, e) =>
+        private sealed class Answerer<T> : IDisposable where T : Form
+        {
+            private readonly System.Windows.Forms.Timer m_timer = new System.Windows.Forms.Timer { Interval = 50 };
+            private readonly DateTime m_deadline = DateTime.UtcNow.AddSeconds(20);
+            private Exception m_error;
+
+            public Answerer(Func<T, bool> ready, Action<T> answer)
             {
-                T form = Application.OpenForms.OfType<T>().FirstOrDefault(f => f.Visible);
-
-                if (form == null) return;
-
-                if (ready(form))
+                m_timer.Tick += (sender, e) =>
                 {
-                    answer(form);
-                }
-                else if (DateTime.UtcNow > deadline)
-                {
-                    form.DialogResult = DialogResult.Cancel;
-                }
-            };
+                    T form = Application.OpenForms.OfType<T>().FirstOrDefault(f => f.Visible);
 
-            timer.Start();
-            return timer;
+                    if (form == null) return;
+
+                    try
+                    {
+                        if (ready(form))
+                        {
+                            answer(form);
+                        }
+                        else if (DateTime.UtcNow > m_deadline)
+                        {
+                            form.DialogResult = DialogResult.Cancel;
+                        }
+                    }
+                    catch (Exception exception)
+                    {
+                        m_error = m_error ?? exception;
+                        form.DialogResult = DialogResult.Abort;
+                    }
+                };
+
+                m_timer.Start();
+            }
+
+            public void Dispose()
+            {
+                m_timer.Dispose();
+
+                if (m_error != null)
+                {
+                    throw new InvalidOperationException("The answer to the dialog failed.", m_error);
+                }
+            }
         }
     }
 }
