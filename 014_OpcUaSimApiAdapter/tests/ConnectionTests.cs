@@ -42,7 +42,7 @@ namespace OpcUaSimApi.AdapterIntegrationTest
                 var reactor = Assert.Single(connection.Nodes);
                 Assert.Equal("Reactor", reactor.Name);
                 // the property Unit of Temperature and the empty folder are left out; the array gets a node of its own.
-                Assert.Equal(new[] { "Temperature", "Batch", "Running", "Started", "Setpoint", "Note" }, reactor.Tags.Select(tag => tag.Name));
+                Assert.Equal(new[] { "Temperature", "Name", "Running", "Started", "Setpoint", "Note" }, reactor.Tags.Select(tag => tag.Name));
                 var levels = Assert.Single(reactor.Nodes);
                 Assert.Equal("Levels", levels.Name);
                 Assert.Equal(new[] { "[0]", "[1]", "[2]" }, levels.Tags.Select(tag => tag.Name));
@@ -65,7 +65,7 @@ namespace OpcUaSimApi.AdapterIntegrationTest
             using (var connection = Open())
             {
                 var reactor = connection.Nodes[0];
-                var tags = new[] { "Temperature", "Batch", "Running", "Started" }.Select(name => Tag(reactor, name)).ToList();
+                var tags = new[] { "Temperature", "Name", "Running", "Started" }.Select(name => Tag(reactor, name)).ToList();
                 tags.Add(reactor.Nodes[0].Tags[1]);
                 tags.Add(new Tag("Missing", tags[0].TagIO, new NodeId("Missing", 2)));
                 var data = new object[tags.Count];

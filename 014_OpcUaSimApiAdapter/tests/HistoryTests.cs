@@ -65,14 +65,20 @@ namespace OpcUaSimApi.AdapterIntegrationTest
             public void Dispose() => connection.Dispose();
         }
 
+        private Connection Open(RecordedHistory history, Configuration configuration)
+        {
+            configuration.ServerAddress = server.Url;
+            configuration.TopLevelNodeIds.Add("ns=2;s=Reactor");
+            return new Connection(history, configuration);
+        }
+
         [Fact]
         public void ReadHistoricalDataPlacesValuesOnGrid()
         {
             var history = new RecordedHistory();
-            var configuration = new Configuration("AdapterIntegrationTestHistory") { ServerAddress = server.Url, NumValuesPerRead = 2 };
-            configuration.TopLevelNodeIds.Add("ns=2;s=Reactor");
+            var configuration = new Configuration("AdapterIntegrationTestHistory") { NumValuesPerRead = 2 };
 
-            using (var connection = new Connection(history, configuration))
+            using (var connection = Open(history, configuration))
             {
                 var tags = new[] { connection.Nodes[0].Tags[0] };
                 var data = Enumerable.Range(0, 4).Select(row => new object[1]).ToArray();
@@ -88,6 +94,19 @@ namespace OpcUaSimApi.AdapterIntegrationTest
                 var current = new object[1];
                 connection.ReadCurrentData(tags, current);
                 Assert.Equal(3f, current[0]);
+            }
+        }
+
+        [Fact]
+        public void ActiveBatchesFollowTheNameTag()
+        {
+            using (var connection = Open(new RecordedHistory(), new Configuration("AdapterIntegrationTestHistory")))
+            {
+                var batches = connection.Nodes[0].GetActiveBatches(Begin, Begin.AddMinutes(1));
+
+                Assert.Equal(new[] { "1", "2", "3" }, batches.Select(batch => batch.BatchId));
+                Assert.Equal(new[] { Begin.AddSeconds(-5), Begin.AddSeconds(10), Begin.AddSeconds(25) }, batches.Select(batch => batch.StartTime));
+                Assert.Equal(new[] { Begin.AddSeconds(10), Begin.AddSeconds(25), DateTime.MinValue }, batches.Select(batch => batch.EndTime));
             }
         }
     }
