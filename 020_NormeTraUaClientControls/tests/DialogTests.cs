@@ -136,5 +136,34 @@ namespace NormeTra.UaClient.Controls.Tests
                 Directory.Delete(folder, true);
             }
         }
+
+        [Fact]
+        public void CertificateStoresDlgFindsTheDirectoryStoreOfAPath()
+        {
+            string folder = Path.Combine(Path.GetTempPath(), "stores-" + Guid.NewGuid().ToString("N"));
+            string data = Environment.GetEnvironmentVariable("XDG_DATA_HOME");
+            DefaultSecurityProvider provider = new DefaultSecurityProvider();
+
+            try
+            {
+                // the user's data folder (LocalApplicationData) is the temporary folder; it holds one store.
+                Environment.SetEnvironmentVariable("XDG_DATA_HOME", folder);
+                string storePath = Path.Combine(folder, "pki", "trusted");
+                SecurityUtils.CreateStore(provider, storePath, false, false).Dispose();
+                Directory.CreateDirectory(Path.Combine(folder, "pki", "other"));
+
+                using (CertificateStoresDlg dialog = new CertificateStoresDlg())
+                using (Ui.Answer<CertificateStoresDlg>(form => Ui.Find<Button>(form, "OkBTN").Enabled, form => Ui.Click(form, "OK")))
+                {
+                    ICertificateStore store = dialog.ShowDialog(provider, "Directory", storePath);
+                    Assert.Equal(storePath, store.StorePath);
+                }
+            }
+            finally
+            {
+                Environment.SetEnvironmentVariable("XDG_DATA_HOME", data);
+                Directory.Delete(folder, true);
+            }
+        }
     }
 }
