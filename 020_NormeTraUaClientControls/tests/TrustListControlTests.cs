@@ -56,6 +56,21 @@ namespace NormeTra.UaClient.Controls.Tests
                 Assert.NotNull(application.TrustedStore.Find(peer.Thumbprint, false));
                 Assert.Null(application.RejectedStore.Find(peer.Thumbprint, false));
 
+                // View shows the certificate's data members.
+                string view = null;
+
+                using (Ui.Answer<EditComplexValueDlg>(form => true, form =>
+                {
+                    view = Ui.FindAll<TextBox>(form).Single().Text;
+                    Ui.Click(form, "OK");
+                }))
+                {
+                    MenuItem(control, "ViewMenuItem").PerformClick();
+                }
+
+                Assert.Contains("CommonName: Peer", view);
+                Assert.Contains("Thumbprint: " + peer.Thumbprint, view);
+
                 // delete takes it out of every store.
                 MenuItem(control, "DeleteMenuItem").PerformClick();
                 Assert.Empty(grid.Rows);

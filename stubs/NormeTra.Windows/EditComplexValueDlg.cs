@@ -1,18 +1,17 @@
 // Stand-in for the GUI assembly of the missing NormeTra UA SDK: the dialogs that show or edit a value
 // (a structure, a content filter element). Compiled into 020's NormeTra.UaClient.Controls assembly.
 using System;
-using System.IO;
+using System.Collections;
 using System.Linq;
 using System.Runtime.Serialization;
 using System.Windows.Forms;
-using System.Xml;
 using NormeTra.UaBase;
 using NormeTra.UaBase.Windows;
 
 namespace NormeTra.UaClient.Controls
 {
     /// <summary>
-    /// Shows a value (as XML for a data contract, else as text) or edits its properties.
+    /// Shows a value (the data members of a data contract, else its text) or edits its properties.
     /// </summary>
     public class EditComplexValueDlg : DialogForm, ISessionControl
     {
@@ -52,6 +51,9 @@ namespace NormeTra.UaClient.Controls
             return structure ? new ExtensionObject(value) : value;
         }
 
+        /// <summary>
+        /// The data members of a data contract, one "Name: value" a line; other values as text.
+        /// </summary>
         private static string Describe(object value)
         {
             if (value == null || !value.GetType().GetCustomAttributes(typeof(DataContractAttribute), true).Any())
@@ -59,15 +61,18 @@ namespace NormeTra.UaClient.Controls
                 return Convert.ToString(value);
             }
 
-            using (StringWriter text = new StringWriter())
-            {
-                using (XmlWriter writer = XmlWriter.Create(text, new XmlWriterSettings { Indent = true, OmitXmlDeclaration = true }))
-                {
-                    new DataContractSerializer(value.GetType()).WriteObject(writer, value);
-                }
+            var members = value.GetType().GetProperties()
+                .Select(property => new { Property = property, Member = (DataMemberAttribute)property.GetCustomAttributes(typeof(DataMemberAttribute), true).FirstOrDefault() })
+                .Where(item => item.Member != null)
+                .OrderBy(item => item.Member.Order);
 
-                return text.ToString();
-            }
+            return String.Join(Environment.NewLine, members.Select(item => item.Property.Name + ": " + Format(item.Property.GetValue(value, null))));
+        }
+
+        private static string Format(object value)
+        {
+            IEnumerable list = value as IEnumerable;
+            return (list != null && !(value is string)) ? String.Join(", ", list.Cast<object>()) : Convert.ToString(value);
         }
     }
 
