@@ -55,14 +55,17 @@ namespace galteTo.Tests
                         Assert.Equal("1234.56", Encoding.ASCII.GetString(client.Request(Item, 1)));
                         Assert.Equal("", Encoding.ASCII.GetString(client.Request("DDE3.Unknown", 1)));
 
-                        // header (value count 1 in fReserved), then one NUM record: format 1, 8 bytes, a double.
-                        byte[] poke = new byte[20];
-                        BitConverter.GetBytes((ushort)1).CopyTo(poke, 4);
-                        BitConverter.GetBytes((ushort)1).CopyTo(poke, 8);
-                        BitConverter.GetBytes((ushort)8).CopyTo(poke, 10);
-                        BitConverter.GetBytes(7.25).CopyTo(poke, 12);
-                        client.Poke(Item, poke, 1);
+                        // a number, then a value count that does not fit (nothing written), then a text.
+                        client.Poke(Item, PokeData(1, 1, BitConverter.GetBytes(7.25)), 1);
                         Assert.True(server.WaitForOutput("Write Value: 7.25, NodeId: ns=2;i=6010", 10000), server.Output);
+                        client.Poke(Item, PokeData(2, 1, BitConverter.GetBytes(9.5)), 1);
+                        client.Poke(Item, PokeData(1, 2, new byte[] { 3, (byte)'8', (byte)'.', (byte)'5' }), 1);
+                        Assert.True(server.WaitForOutput("Write Value: 8.5, NodeId: ns=2;i=6010", 10000), server.Output);
+                        Assert.DoesNotContain("Write Value: 9.5", server.Output);
+                        // a record longer than the data is refused.
+                        byte[] truncated = PokeData(1, 1, BitConverter.GetBytes(1.5));
+                        BitConverter.GetBytes((ushort)16).CopyTo(truncated, 10);
+                        Assert.Throws<InvalidOperationException>(() => client.Poke(Item, truncated, 1));
 
                         // the export writes what is connected and served now; the saved DDE id stays.
                         string exportPath = Path.Combine(folder, "export.xml");
@@ -83,6 +86,19 @@ namespace galteTo.Tests
                     Directory.Delete(folder, true);
                 }
             }
+        }
+
+        /// <summary>
+        /// A poke block: the 8-byte header with the value count in fReserved, then one record (format, byte count, data).
+        /// </summary>
+        private static byte[] PokeData(int count, int format, byte[] values)
+        {
+            byte[] data = new byte[12 + values.Length];
+            BitConverter.GetBytes((ushort)count).CopyTo(data, 4);
+            BitConverter.GetBytes((ushort)format).CopyTo(data, 8);
+            BitConverter.GetBytes((ushort)values.Length).CopyTo(data, 10);
+            values.CopyTo(data, 12);
+            return data;
         }
 
         private static bool PumpUntil(Func<bool> condition, int timeout)
