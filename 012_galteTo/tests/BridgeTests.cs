@@ -1,5 +1,6 @@
 using System;
 using System.IO;
+using System.Reflection;
 using System.Text;
 using System.Threading;
 using System.Windows.Forms;
@@ -14,8 +15,8 @@ namespace galteTo.Tests
 {
     /// <summary>
     /// The main window against 017's valberel server (a Mono process on a free loopback port): a saved DDE configuration
-    /// is loaded at start (-dpath), connects and subscribes its item; a DDE client in the test receives the value by
-    /// advise and request, and a poke writes a value to the server.
+    /// is loaded at start (-dpath), connects and subscribes its item; a DDE client in the test talks to the window's
+    /// DDE server.
     /// </summary>
     public class BridgeTests
     {
@@ -24,68 +25,92 @@ namespace galteTo.Tests
         [Fact]
         public void SavedConfigurationConnectsAndServesTheValueToDdeClients()
         {
-            using (ServerProcess server = new ServerProcess("valberel.exe", 2))
+            using (Bridge bridge = new Bridge())
             {
-                string folder = Directory.CreateDirectory(Path.Combine(Path.GetTempPath(), "galteto-" + Guid.NewGuid().ToString("N"))).FullName;
-                string configPath = Path.Combine(folder, "ClnDdeConfigInfo.xml");
-                CClnDdeConfigMgr saved = new CClnDdeConfigMgr();
-                CDdeSetting setting = new CDdeSetting { OpenUri = server.Url, OpenEndPoints = "valberel [None, None]" };
-                CDdeGroup group = new CDdeGroup { DdeHeader = "DDE3", VarNodeID = "ns=2;i=5001" };
-                group.DdeData.Add(new CDdeData { DdeId = Item, TagNodeID = "ns=2;i=6010" });
-                setting.DdeGroup.Add(group);
-                saved.cClnDdeConfig.DdeSetting.Add(setting);
-                Assert.True(saved.fnWriteXmlSetting(configPath));
+                string advised = null;
+                bridge.Client.Advise += (sender, e) => advised = Encoding.ASCII.GetString(e.Data);
+                bridge.Client.StartAdvise(Item, 1);
 
-                Program.m_options = new Program.mnCommandOptions { stOptDPath = configPath };
-                MainForm form = new MainForm(TestApplication.Started);
+                bridge.Show();
+                Assert.True(PumpUntil(() => advised != null), "no advise:\n" + bridge.Server.Output);
 
-                try
-                {
-                    using (DdeClient client = new DdeClient(mnOPCDDEServer.SERVICE_NAME, mnOPCDDEServer.TOPIC_TAGVALUE))
-                    {
-                        string advised = null;
-                        client.Connect();
-                        client.Advise += (sender, e) => advised = Encoding.ASCII.GetString(e.Data);
-                        client.StartAdvise(Item, 1);
+                Assert.Equal("1234.56", advised);
+                Assert.Equal("1234.56", Encoding.ASCII.GetString(bridge.Client.Request(Item, 1)));
+                Assert.Equal("", Encoding.ASCII.GetString(bridge.Client.Request("DDE3.Unknown", 1)));
 
-                        form.Show();
-                        Assert.True(PumpUntil(() => advised != null, 30000), "no advise:\n" + server.Output);
-
-                        Assert.Equal("1234.56", advised);
-                        Assert.Equal("1234.56", Encoding.ASCII.GetString(client.Request(Item, 1)));
-                        Assert.Equal("", Encoding.ASCII.GetString(client.Request("DDE3.Unknown", 1)));
-
-                        // a number, then a value count that does not fit (nothing written), then a text.
-                        client.Poke(Item, PokeData(1, 1, BitConverter.GetBytes(7.25)), 1);
-                        Assert.True(server.WaitForOutput("Write Value: 7.25, NodeId: ns=2;i=6010", 10000), server.Output);
-                        client.Poke(Item, PokeData(2, 1, BitConverter.GetBytes(9.5)), 1);
-                        client.Poke(Item, PokeData(1, 2, new byte[] { 3, (byte)'8', (byte)'.', (byte)'5' }), 1);
-                        Assert.True(server.WaitForOutput("Write Value: 8.5, NodeId: ns=2;i=6010", 10000), server.Output);
-                        Assert.DoesNotContain("Write Value: 9.5", server.Output);
-                        // a record longer than the data is refused.
-                        byte[] truncated = PokeData(1, 1, BitConverter.GetBytes(1.5));
-                        BitConverter.GetBytes((ushort)16).CopyTo(truncated, 10);
-                        Assert.Throws<InvalidOperationException>(() => client.Poke(Item, truncated, 1));
-
-                        // the export writes what is connected and served now; the saved DDE id stays.
-                        string exportPath = Path.Combine(folder, "export.xml");
-                        Assert.True(form.SaveDDeSettings(exportPath));
-                        CClnDdeConfigMgr exported = new CClnDdeConfigMgr();
-                        Assert.True(exported.fnLoadXmlSetting(exportPath));
-                        Assert.Equal(server.Url, exported.GetUri());
-                        Assert.StartsWith("valberel [None, None] [", exported.GetEndPoints());
-                        CDdeData data = exported.cClnDdeConfig.DdeSetting[0].DdeGroup[0].DdeData[0];
-                        Assert.Equal(Item, data.DdeId);
-                        Assert.Equal("ns=2;i=6010", data.TagNodeID);
-                    }
-                }
-                finally
-                {
-                    form.m_DDESvr.Unregister();
-                    form.Dispose();
-                    Directory.Delete(folder, true);
-                }
+                // the export writes what is connected and served now; the saved DDE id stays.
+                string exportPath = Path.Combine(bridge.Folder, "export.xml");
+                Assert.True(bridge.Form.SaveDDeSettings(exportPath));
+                CClnDdeConfigMgr exported = new CClnDdeConfigMgr();
+                Assert.True(exported.fnLoadXmlSetting(exportPath));
+                Assert.Equal(bridge.Server.Url, exported.GetUri());
+                Assert.StartsWith("valberel [None, None] [", exported.GetEndPoints());
+                CDdeData data = exported.cClnDdeConfig.DdeSetting[0].DdeGroup[0].DdeData[0];
+                Assert.Equal(Item, data.DdeId);
+                Assert.Equal("ns=2;i=6010", data.TagNodeID);
             }
+        }
+
+        [Fact]
+        public void PokedValuesAreWrittenToTheServer()
+        {
+            using (Bridge bridge = new Bridge())
+            {
+                bridge.Show();
+                Assert.True(PumpUntil(() => bridge.Client.Request(Item, 1).Length > 0), "no data:\n" + bridge.Server.Output);
+
+                // a number, then a value count that does not fit (nothing written), then a text.
+                bridge.Client.Poke(Item, PokeData(1, 1, BitConverter.GetBytes(7.25)), 1);
+                Assert.True(bridge.Server.WaitForOutput("Write Value: 7.25, NodeId: ns=2;i=6010", 10000), bridge.Server.Output);
+                bridge.Client.Poke(Item, PokeData(2, 1, BitConverter.GetBytes(9.5)), 1);
+                bridge.Client.Poke(Item, PokeData(1, 2, new byte[] { 3, (byte)'8', (byte)'.', (byte)'5' }), 1);
+                Assert.True(bridge.Server.WaitForOutput("Write Value: 8.5, NodeId: ns=2;i=6010", 10000), bridge.Server.Output);
+                Assert.DoesNotContain("Write Value: 9.5", bridge.Server.Output);
+
+                // a record longer than the data is refused.
+                byte[] truncated = PokeData(1, 1, BitConverter.GetBytes(1.5));
+                BitConverter.GetBytes((ushort)16).CopyTo(truncated, 10);
+                Assert.Throws<InvalidOperationException>(() => bridge.Client.Poke(Item, truncated, 1));
+            }
+        }
+
+        [Fact]
+        public void ActivatedVariableInTheBrowseTreeBecomesADdeItem()
+        {
+            using (Bridge bridge = new Bridge())
+            {
+                string advised = null;
+                bridge.Client.Advise += (sender, e) => advised = Encoding.ASCII.GetString(e.Data);
+                // the saved head DDE3 moved the counter on: the next node gets DDE4.
+                bridge.Client.StartAdvise("DDE4.NamespaceArray", 1);
+
+                bridge.Show();
+                TreeView tree = ((BrowseControl)bridge.Form.Controls.Find("browseControl", true)[0]).BrowseTree;
+                // the saved items are set up (anew) once connected; then the tree is there too.
+                Assert.True(PumpUntil(() => bridge.Client.Request(Item, 1).Length > 0), "no data:\n" + bridge.Server.Output);
+                TreeNode server = Find(tree.Nodes, "Server");
+                server.Expand();
+                TreeNode variable = Find(server.Nodes, "NamespaceArray");
+
+                // a double click on the variable.
+                typeof(TreeView).GetMethod("OnNodeMouseDoubleClick", BindingFlags.Instance | BindingFlags.NonPublic)
+                    .Invoke(tree, new object[] { new TreeNodeMouseClickEventArgs(variable, MouseButtons.Left, 2, 0, 0) });
+
+                // an array goes out one element a line.
+                Assert.True(PumpUntil(() => advised != null), "no advise:\n" + bridge.Server.Output);
+                Assert.StartsWith("http://opcfoundation.org/UA/\n", advised);
+                Assert.Equal(advised.Split('\n').Length, bridge.Form.m_DDESvr.GetDataArrayLength("DDE4.NamespaceArray"));
+            }
+        }
+
+        private static TreeNode Find(TreeNodeCollection nodes, string text)
+        {
+            foreach (TreeNode node in nodes)
+            {
+                if (node.Text == text) return node;
+            }
+
+            return null;
         }
 
         /// <summary>
@@ -101,9 +126,9 @@ namespace galteTo.Tests
             return data;
         }
 
-        private static bool PumpUntil(Func<bool> condition, int timeout)
+        private static bool PumpUntil(Func<bool> condition)
         {
-            DateTime deadline = DateTime.UtcNow.AddMilliseconds(timeout);
+            DateTime deadline = DateTime.UtcNow.AddSeconds(30);
 
             while (!condition())
             {
@@ -113,6 +138,53 @@ namespace galteTo.Tests
             }
 
             return true;
+        }
+
+        /// <summary>
+        /// valberel, a saved configuration with ns=2;i=6010 as DDE3.Value, the main window started with it
+        /// (not shown yet) and a DDE client connected to the window's DDE server.
+        /// </summary>
+        private sealed class Bridge : IDisposable
+        {
+            public Bridge()
+            {
+                Server = new ServerProcess("valberel.exe", 2);
+                Folder = Directory.CreateDirectory(Path.Combine(Path.GetTempPath(), "galteto-" + Guid.NewGuid().ToString("N"))).FullName;
+
+                CClnDdeConfigMgr saved = new CClnDdeConfigMgr();
+                CDdeSetting setting = new CDdeSetting { OpenUri = Server.Url, OpenEndPoints = "valberel [None, None]" };
+                CDdeGroup group = new CDdeGroup { DdeHeader = "DDE3", VarNodeID = "ns=2;i=5001" };
+                group.DdeData.Add(new CDdeData { DdeId = Item, TagNodeID = "ns=2;i=6010" });
+                setting.DdeGroup.Add(group);
+                saved.cClnDdeConfig.DdeSetting.Add(setting);
+                string configPath = Path.Combine(Folder, "ClnDdeConfigInfo.xml");
+                Assert.True(saved.fnWriteXmlSetting(configPath));
+
+                Program.m_options = new Program.mnCommandOptions { stOptDPath = configPath };
+                Form = new MainForm(TestApplication.Started);
+                Client = new DdeClient(mnOPCDDEServer.SERVICE_NAME, mnOPCDDEServer.TOPIC_TAGVALUE);
+                Client.Connect();
+            }
+
+            public ServerProcess Server { get; private set; }
+            public string Folder { get; private set; }
+            public MainForm Form { get; private set; }
+            public DdeClient Client { get; private set; }
+
+            public void Show()
+            {
+                Form.Show();
+            }
+
+            public void Dispose()
+            {
+                Client.Dispose();
+                // closing would ask whether to save (a modal box): the DDE server is withdrawn as closing does.
+                Form.m_DDESvr.Unregister();
+                Form.Dispose();
+                Server.Dispose();
+                Directory.Delete(Folder, true);
+            }
         }
     }
 
