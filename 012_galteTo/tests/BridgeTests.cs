@@ -189,12 +189,14 @@ namespace galteTo.Tests
     }
 
     /// <summary>
-    /// The process's client application, started once as Program.Main starts it (demo mode, certificate created).
+    /// The process's client application, started once as Program.Main starts it (demo mode, certificate created);
+    /// its certificate store lies in a folder of the tests, not in the user's data folder that other test runs share.
     /// </summary>
     static class TestApplication
     {
         private static readonly Lazy<ApplicationInstance> s_started = new Lazy<ApplicationInstance>(() =>
         {
+            Environment.SetEnvironmentVariable("XDG_DATA_HOME", Path.Combine(Path.GetTempPath(), "galteTo.Tests"));
             ApplicationInstance.Default.AutoCreateCertificate = true;
             ApplicationInstance.Default.Start(null, null);
             return ApplicationInstance.Default;
