@@ -44,6 +44,9 @@ namespace NormeTra.UaClient
 
         private static LoopbackMessage Call(string discoveryUrl, LoopbackService service)
         {
+            // a server given as host:port (012's Node field) is reached over opc.tcp.
+            if (discoveryUrl.IndexOf("://", StringComparison.Ordinal) < 0) discoveryUrl = "opc.tcp://" + discoveryUrl;
+
             using (LoopbackConnection connection = LoopbackConnection.Connect(new Uri(discoveryUrl), Timeout))
             {
                 connection.StartReading();
