@@ -43,7 +43,7 @@ namespace galteTo.Tests
                 Assert.True(bridge.Form.SaveDDeSettings(exportPath));
                 CClnDdeConfigMgr exported = new CClnDdeConfigMgr();
                 Assert.True(exported.fnLoadXmlSetting(exportPath));
-                Assert.Equal(bridge.Server.Url, exported.GetUri());
+                Assert.Equal("localhost:" + bridge.Server.Port, exported.GetUri());
                 Assert.StartsWith("valberel [None, None] [", exported.GetEndPoints());
                 CDdeData data = exported.cClnDdeConfig.DdeSetting[0].DdeGroup[0].DdeData[0];
                 Assert.Equal(Item, data.DdeId);
@@ -152,7 +152,8 @@ namespace galteTo.Tests
                 Folder = Directory.CreateDirectory(Path.Combine(Path.GetTempPath(), "galteto-" + Guid.NewGuid().ToString("N"))).FullName;
 
                 CClnDdeConfigMgr saved = new CClnDdeConfigMgr();
-                CDdeSetting setting = new CDdeSetting { OpenUri = Server.Url, OpenEndPoints = "valberel [None, None]" };
+                // the node as typed in the window: host and port.
+                CDdeSetting setting = new CDdeSetting { OpenUri = "localhost:" + Server.Port, OpenEndPoints = "valberel [None, None]" };
                 CDdeGroup group = new CDdeGroup { DdeHeader = "DDE3", VarNodeID = "ns=2;i=5001" };
                 group.DdeData.Add(new CDdeData { DdeId = Item, TagNodeID = "ns=2;i=6010" });
                 setting.DdeGroup.Add(group);
