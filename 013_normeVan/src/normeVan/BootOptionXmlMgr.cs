@@ -4,8 +4,6 @@ using System.Xml;
 using System.Xml.Serialization;
 using System.Collections.ObjectModel;
 using System.ComponentModel;
-using System.Reflection;
-using galteTo.Common;
 
 namespace normeVan
 {
@@ -355,122 +353,6 @@ namespace normeVan
 			{
 				return false;
 			}
-		}
-
-		//---------------------------------------------------------------
-		// 機能名：fnSaveSvrBootCfg
-		//
-		// 機能概要：ファイル設定保存
-		//
-		// 引    数：なし
-		//
-		// 戻 り 値：保存成功:true 保存失敗:false
-		//
-		//---------------------------------------------------------------
-		public Boolean fnSaveSvrBootCfg()
-		{
-			try {
-				//  nullチェック
-				if (m_configuration == null || m_configuration.BootOptions == null)
-				{
-					return false;
-				}
-				if (m_configuration.BootOptions.Count == 0)
-				{
-					return false;
-				}
-				BootOptionConfiguration	bootOption;
-
-				bootOption = m_configuration.BootOptions[0];
-				if (bootOption == null) {
-					return false;
-				}
-
-				Assembly myAssembly = Assembly.GetExecutingAssembly();
-				//設定ファイル名称取得
-				string bootFilePath;
-				// The boot file sits beside this executable, unlike the settings file located in
-				// Window_Loaded.
-				bootFilePath = System.IO.Path.GetDirectoryName(myAssembly.Location) + "\\mnOPCDDEBoot.cfg";
-
-				// 実行ファイル名
-				string cmd;
-				cmd = System.IO.Path.GetDirectoryName(myAssembly.Location) + "\\galteTo.exe";
-
-				StreamWriter aFile1 = new System.IO.StreamWriter(bootFilePath, false);
-				if (aFile1 != null) {
-					int iLogMode;
-					iLogMode    = 0;
-
-					if (bootOption.LOGLV_INF) {
-						// The selected flags are combined by OR. The result is written as "h" plus
-						// two lowercase hex digits, so a combined value of 10 becomes "h0a".
-						iLogMode |= (int)ConstClientLogMode.LOG_MODE_I;
-					}
-
-					if (bootOption.LOGLV_OPE) {
-						iLogMode |= (int)ConstClientLogMode.LOG_MODE_P;
-					}
-
-					if (bootOption.LOGLV_ERR) {
-						iLogMode |= (int)ConstClientLogMode.LOG_MODE_E;
-					}
-
-					if (bootOption.LOGLV_DBG) {
-						iLogMode |= (int)ConstClientLogMode.LOG_MODE_D;
-					}
-
-					string  stLogOutFile;
-					stLogOutFile    = "";
-					if (bootOption.LOGOUTFILE) {
-						// The log level and path are written only when output is on and the
-						// directory is non-empty. Otherwise the level flags have no effect on the
-						// boot file.
-						if (bootOption.LOGOUTDIR.Length > 0) {
-							stLogOutFile    = bootOption.LOGOUTDIR;
-						}
-					}
-
-					////アプリケーションパス等の設定
-					string  stLine;
-					stLine      = "";
-					// Layout: a comment line, one command line, and a blank line.
-					stLine      = "# galteTo.exe Start-Up";
-					aFile1.WriteLine(stLine);
-					stLine      = "\"" + cmd + "\"";
-					if (bootOption.OPT_SLT) {
-						stLine      += " " + MainWindow.SOLNORIA_BOOT_OPTNAME_SILENT;
-					}
-					if (bootOption.LOADDEFFILE) {
-						string  stDataFile;
-						stDataFile  = bootOption.DEFFILEPATH;
-						if (stDataFile.Length > 0) {
-							stLine      = stLine + " " + MainWindow.SOLNORIA_BOOT_OPTNAME_DPATH
-										 + " " + CUtility.AddDQStr(stDataFile);
-						}
-					}
-					if (stLogOutFile.Length > 0) {
-						stLine      = stLine + " " + MainWindow.SOLNORIA_BOOT_OPTNAME_LLEVEL
-									 + " " + "h" + iLogMode.ToString("x2");
-						stLine      = stLine + " " + MainWindow.SOLNORIA_BOOT_OPTNAME_LPATH
-									 + " " + CUtility.AddDQStr(stLogOutFile);
-					}
-					aFile1.WriteLine(stLine);
-
-					aFile1.WriteLine("");
-					aFile1.Close();
-
-					return true;
-				}
-			}
-			catch
-			{
-				// Rethrown errors reach fnSaveSettings, which reports a save failure.
-				throw;
-			}
-
-			return false;
-
 		}
 	}
 
