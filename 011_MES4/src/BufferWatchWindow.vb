@@ -17,7 +17,7 @@ Public Class BufferWatchWindow
         Else
             Me.Text = "ResourceID: " & getRsc & "; BufNo: " & getBufNo
         End If
-        Main.bDBChanges = True
+        bDBChanges = True
     End Sub
 
     Private Sub LoadData()
@@ -189,7 +189,7 @@ Public Class BufferWatchWindow
     Private Sub Timer1_Tick(sender As System.Object, ByVal e As System.EventArgs) Handles Timer1.Tick
         ' With the 250 ms timer this reloads everything four times a second, but only while
         ' bAutoResfreshDetailes is set.
-        If Main.bAutoResfreshDetailes Then
+        If bAutoResfreshDetailes Then
             LoadData()
         End If
     End Sub

@@ -6,7 +6,7 @@ Public Class ConfigUtilities
 
     Private Sub Utilities_Load(sender As Object, e As EventArgs) Handles MyBase.Load
         genTreeview()
-        Select Case Main.ActualUserRights
+        Select Case ActualUserRights
             Case UserRights.Kein_Zugriff, UserRights.Lesen
                 bttEdit.Enabled = False
             Case UserRights.Schreiben, UserRights.Admin
@@ -50,7 +50,7 @@ Public Class ConfigUtilities
         If tvUtilitys.SelectedNode.Parent IsNot Nothing Then
             Me.LoadData(tvUtilitys.SelectedNode.Name, tvUtilitys.SelectedNode.Parent.Name)
             Me.disable()
-            Select Case Main.ActualUserRights
+            Select Case ActualUserRights
                 Case UserRights.Kein_Zugriff, UserRights.Lesen
                     bttEdit.Enabled = False
                 Case UserRights.Schreiben, UserRights.Admin

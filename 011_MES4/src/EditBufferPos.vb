@@ -20,7 +20,7 @@ Public Class EditBufferPos
 
         lMessage.Visible = False
 
-        Dim userRights As Integer = Main.ActualUserRights
+        Dim userRights As Integer = ActualUserRights
         ' Only rights level 3 sees the pallet and box fields; other levels leave them hidden.
         Select Case userRights
             Case 3

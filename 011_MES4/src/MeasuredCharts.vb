@@ -6,7 +6,7 @@ Public Class MeasuredCharts
 
     Private Sub MeasuredCharts_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         ' Restores the size and position stored under this form's Name when it was last closed.
-        Dim rows As DataRow() = Main.dtWindowsPos.Select("Name='" & Name & "'")
+        Dim rows As DataRow() = dtWindowsPos.Select("Name='" & Name & "'")
         If rows.Count > 0 Then
             Height = rows(0)("Height")
             Width = rows(0)("Width")
@@ -433,11 +433,11 @@ Public Class MeasuredCharts
     End Sub
 
     Private Sub MeasuredCharts_FormClosed(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosedEventArgs) Handles Me.FormClosed
-        Dim rows As DataRow() = Main.dtWindowsPos.Select("Name='" & Name & "'")
+        Dim rows As DataRow() = dtWindowsPos.Select("Name='" & Name & "'")
         If rows.Count = 0 Then
             ' The argument order must match the column order of dtWindowsPos: Name, Height, Width,
             ' X, Y.
-            Main.dtWindowsPos.Rows.Add(Name, Me.Size.Height, Me.Size.Width, Me.Location.X, Me.Location.Y)
+            dtWindowsPos.Rows.Add(Name, Me.Size.Height, Me.Size.Width, Me.Location.X, Me.Location.Y)
         Else
             rows(0)("Height") = Me.Size.Height
             rows(0)("Width") = Me.Size.Width

@@ -321,7 +321,7 @@ Public Class OrderManagement
     End Function
 
     Sub WriteOrders(ByVal dsOrder As DataSet, ByVal Enable As Boolean, ByVal ONo As Integer, ByVal dtPlanedStart As DateTime, ByVal dtDelivery As DateTime, Optional ByVal CNo As Integer = 0)
-        Cursor.Current = Cursors.WaitCursor
+        Windows.Forms.Cursor.Current = Cursors.WaitCursor
         ' This waits for Main.bBusyCycle to clear and then holds it for the whole write. It is
         ' cleared at the end even after a failed insert, because the catch only shows the message.
         While Main.bBusyCycle

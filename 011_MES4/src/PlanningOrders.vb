@@ -7,7 +7,7 @@ Public Class PlanningOrders
     Private Sub PlanningOrders_Load(sender As Object, e As System.EventArgs) Handles MyBase.Load
 
         ' Window size and place are stored per form name and restored only if saved before.
-        Dim drSize As DataRow() = Main.dtWindowsPos.Select("Name='" & Me.Name & "'")
+        Dim drSize As DataRow() = dtWindowsPos.Select("Name='" & Me.Name & "'")
 
         If drSize.Count > 0 Then
 
@@ -20,8 +20,8 @@ Public Class PlanningOrders
         dtOrderPos = New DataTable
         bsOrderPos = New BindingSource
 
-        Me.dtPlanedStart.CustomFormat = Main.DateTimeFormat
-        Me.dtPlanedEnd.CustomFormat = Main.DateTimeFormat
+        Me.dtPlanedStart.CustomFormat = DateTimeFormat
+        Me.dtPlanedEnd.CustomFormat = DateTimeFormat
 
 
         LoadData()
@@ -144,7 +144,7 @@ Public Class PlanningOrders
         db.Close()
 
         ' Set even when no row was changed.
-        Main.bDBChanges = True
+        bDBChanges = True
 
         Me.Close()
 
@@ -183,12 +183,12 @@ Public Class PlanningOrders
 
     Private Sub PlanningOrders_FormClosed(sender As Object, e As System.Windows.Forms.FormClosedEventArgs) Handles Me.FormClosed
 
-        Dim drSize As DataRow() = Main.dtWindowsPos.Select("Name='" & Me.Name & "'")
+        Dim drSize As DataRow() = dtWindowsPos.Select("Name='" & Me.Name & "'")
 
         ' On the first close the row is added, and after that it is updated.
         If drSize.Count = 0 Then
 
-            Main.dtWindowsPos.Rows.Add(Me.Name, Me.Size.Height, Me.Size.Width, Me.Location.X, Me.Location.Y)
+            dtWindowsPos.Rows.Add(Me.Name, Me.Size.Height, Me.Size.Width, Me.Location.X, Me.Location.Y)
 
         Else
 

@@ -20,7 +20,7 @@ Public Class SetNewCustomerOrder
         bttCreateOrder.Enabled = False
 
         ' Size and position saved on close are restored here, keyed by form name.
-        Dim dr() As DataRow = Main.dtWindowsPos.Select("Name='" & Me.Name & "'")
+        Dim dr() As DataRow = dtWindowsPos.Select("Name='" & Me.Name & "'")
         If dr.Count > 0 Then
             Me.Height = CInt(dr(0)("Height"))
             Me.Width = CInt(dr(0)("Width"))
@@ -28,12 +28,12 @@ Public Class SetNewCustomerOrder
         End If
 
         ' This replaces the format set in the designer.
-        dtPlanedStart.CustomFormat = Main.DateTimeFormat
+        dtPlanedStart.CustomFormat = DateTimeFormat
 
         'Grunddaten holen
         txtONo.DataBindings.Clear()
         ' The box shows the order number the next save will use.
-        txtONo.DataBindings.Add("Text", Main.bsConfigONo, "NextONo")
+        txtONo.DataBindings.Add("Text", bsConfigONo, "NextONo")
 
 
         Dim myDBComm As New DbCommand
@@ -237,15 +237,15 @@ Public Class SetNewCustomerOrder
 
         ' The order is saved under the number read here, before NextONo is advanced, so the two
         ' may never be swapped.
-        Dim currConfigNo As Integer = CInt(Main.dtConfigONo.Rows(0)("NextONo"))
+        Dim currConfigNo As Integer = CInt(dtConfigONo.Rows(0)("NextONo"))
 
         ' NextONo moves by Step only while the result stays below maxONo and the current value is
         ' at least minONo; otherwise it restarts at minONo. With NextONo 998, Step 1 and maxONo
         ' 999, 999 < 999 fails, so the next number becomes minONo.
-        If Main.dtConfigONo.Rows(0)("NextONo") + Main.dtConfigONo.Rows(0)("Step") < Main.dtConfigONo.Rows(0)("maxONo") And Main.dtConfigONo.Rows(0)("NextONo") >= Main.dtConfigONo.Rows(0)("minONo") Then
-            Main.dtConfigONo.Rows(0)("NextONo") = Main.dtConfigONo.Rows(0)("NextONo") + Main.dtConfigONo.Rows(0)("Step")
+        If dtConfigONo.Rows(0)("NextONo") + dtConfigONo.Rows(0)("Step") < dtConfigONo.Rows(0)("maxONo") And dtConfigONo.Rows(0)("NextONo") >= dtConfigONo.Rows(0)("minONo") Then
+            dtConfigONo.Rows(0)("NextONo") = dtConfigONo.Rows(0)("NextONo") + dtConfigONo.Rows(0)("Step")
         Else
-            Main.dtConfigONo.Rows(0)("NextONo") = Main.dtConfigONo.Rows(0)("minONo")
+            dtConfigONo.Rows(0)("NextONo") = dtConfigONo.Rows(0)("minONo")
         End If
 
         Dim dsConfigONo As New DataSet
@@ -257,20 +257,20 @@ Public Class SetNewCustomerOrder
         ' The True flag is the only difference from the Plan Order path, which passes False.
         myOrderManagement.WriteOrders(dsOrder, True, currConfigNo, CDate(dtPlanedStart.Text), CDate(dtPlanedStart.Text), cbCNo.SelectedValue)
 
-        Main.bDBChanges = True
+        bDBChanges = True
         Call initData()
 
     End Sub
 
     Private Sub bttCreateOrder_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles bttCreateOrder.Click
 
-        Dim currConfigNo As Integer = CInt(Main.dtConfigONo.Rows(0)("NextONo"))
+        Dim currConfigNo As Integer = CInt(dtConfigONo.Rows(0)("NextONo"))
 
         ' Same wrap rule as the Start Order path; both handlers must be changed together.
-        If Main.dtConfigONo.Rows(0)("NextONo") + Main.dtConfigONo.Rows(0)("Step") < Main.dtConfigONo.Rows(0)("maxONo") And Main.dtConfigONo.Rows(0)("NextONo") >= Main.dtConfigONo.Rows(0)("minONo") Then
-            Main.dtConfigONo.Rows(0)("NextONo") = Main.dtConfigONo.Rows(0)("NextONo") + Main.dtConfigONo.Rows(0)("Step")
+        If dtConfigONo.Rows(0)("NextONo") + dtConfigONo.Rows(0)("Step") < dtConfigONo.Rows(0)("maxONo") And dtConfigONo.Rows(0)("NextONo") >= dtConfigONo.Rows(0)("minONo") Then
+            dtConfigONo.Rows(0)("NextONo") = dtConfigONo.Rows(0)("NextONo") + dtConfigONo.Rows(0)("Step")
         Else
-            Main.dtConfigONo.Rows(0)("NextONo") = Main.dtConfigONo.Rows(0)("minONo")
+            dtConfigONo.Rows(0)("NextONo") = dtConfigONo.Rows(0)("minONo")
         End If
 
         Dim dsConfigONo As New DataSet
@@ -281,7 +281,7 @@ Public Class SetNewCustomerOrder
 
         myOrderManagement.WriteOrders(dsOrder, False, currConfigNo, CDate(dtPlanedStart.Text), CDate(dtPlanedStart.Text), cbCNo.SelectedValue)
 
-        Main.bDBChanges = True
+        bDBChanges = True
         Call initData()
 
     End Sub
@@ -382,10 +382,10 @@ Public Class SetNewCustomerOrder
 #Region "Form save Window"
 
     Private Sub SetNewCustomerOrder_FormClosed(ByVal sender As System.Object, ByVal e As System.Windows.Forms.FormClosedEventArgs) Handles MyBase.FormClosed
-        Dim dr() As DataRow = Main.dtWindowsPos.Select("Name='" & Me.Name & "'")
+        Dim dr() As DataRow = dtWindowsPos.Select("Name='" & Me.Name & "'")
         If dr.Count = 0 Then
             'In Tabelle wurde kein Eintrag für das Fenster gefunden
-            Main.dtWindowsPos.Rows.Add(Me.Name, Me.Size.Height, Me.Size.Width, Me.Location.X, Me.Location.Y)
+            dtWindowsPos.Rows.Add(Me.Name, Me.Size.Height, Me.Size.Width, Me.Location.X, Me.Location.Y)
         Else
             dr(0)("Height") = Me.Size.Height
             dr(0)("Width") = Me.Size.Width

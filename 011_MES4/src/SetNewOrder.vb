@@ -1140,24 +1140,24 @@ Public Class SetNewOrder
     ''' the next order.
     ''' </summary>
     Private Sub CreateOrder()
-        ONo = Main.dtConfigONo.Rows(0).Item("NextONo")
+        ONo = dtConfigONo.Rows(0).Item("NextONo")
         ' NextONo advances by Step. It wraps to minONo when the result would reach maxONo or the
         ' current number is below minONo. For example, with min 1000, max 2000, step 1 and next
         ' 1999, order 1999 is saved and next becomes 1000.
-        If Main.dtConfigONo.Rows(0).Item("NextONo") + Main.dtConfigONo.Rows(0).Item("Step") < Main.dtConfigONo.Rows(0).Item("maxONo") And Main.dtConfigONo.Rows(0).Item("NextONo") >= Main.dtConfigONo.Rows(0).Item("minONo") Then
-            Main.dtConfigONo.Rows(0).Item("NextONo") += Main.dtConfigONo.Rows(0).Item("Step")
+        If dtConfigONo.Rows(0).Item("NextONo") + dtConfigONo.Rows(0).Item("Step") < dtConfigONo.Rows(0).Item("maxONo") And dtConfigONo.Rows(0).Item("NextONo") >= dtConfigONo.Rows(0).Item("minONo") Then
+            dtConfigONo.Rows(0).Item("NextONo") += dtConfigONo.Rows(0).Item("Step")
         Else
-            Main.dtConfigONo.Rows(0).Item("NextONo") = Main.dtConfigONo.Rows(0).Item("minONo")
+            dtConfigONo.Rows(0).Item("NextONo") = dtConfigONo.Rows(0).Item("minONo")
         End If
 
         Cursor.Current = Cursors.WaitCursor
 
         ' Waits until bBusyCycle is cleared elsewhere, holds it while writing, and clears it
         ' afterwards, also after an error.
-        While Main.bBusyCycle = True
+        While bBusyCycle = True
             Threading.Thread.Sleep(1)
         End While
-        Main.bBusyCycle = True
+        bBusyCycle = True
 
         Try
             dbNew.Open()
@@ -1204,7 +1204,7 @@ Public Class SetNewOrder
             MsgBox(ex.Message)
         End Try
 
-        Main.bBusyCycle = False
+        bBusyCycle = False
 
     End Sub
 
@@ -1220,7 +1220,7 @@ Public Class SetNewOrder
         db.SqlCommand("UPDATE tblOrder SET Enabled = TRUE WHERE ONo=" & ONo)
         db.Close()
 
-        Main.bDBChanges = True
+        bDBChanges = True
 
 
     End Sub

@@ -16,11 +16,6 @@ Public Class ShowActualOrders
     Dim xOrderSelected As Boolean = False
     Private myOrderManagement As New OrderManagement
 
-    ''' <summary>
-    ''' Stops the tree from redrawing while it is rebuilt. Only one window can be locked at a time,
-    ''' and passing 0 unlocks it.
-    ''' </summary>
-
     Public Sub startLoadData()
         ' The flag is cleared only after a rebuild that did not throw, so a failed rebuild is
         ' tried again on the next call.

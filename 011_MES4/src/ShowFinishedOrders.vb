@@ -5,10 +5,6 @@ Public Class ShowFinishedOrders
     Dim myOrderManagement As New OrderManagement()
 
     ''' <summary>
-    ''' Passing a window handle freezes its redraw; passing 0 releases it.
-    ''' </summary>
-
-    ''' <summary>
     ''' Färbt die Zeilen eines DataGrid entsprechend des ordner/Produktions-Zustands
     ''' </summary>
     ''' <remarks></remarks>

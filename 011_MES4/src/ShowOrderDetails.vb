@@ -20,10 +20,6 @@ Public Class ShowOrderDetails
     Private bsStep As New BindingSource
     Private bsParameter As New BindingSource
 
-    ''' <summary>
-    ''' Blocks redrawing of one window while the tree is rebuilt. Passing 0 lets it draw again.
-    ''' </summary>
-
     Sub New(ByVal ONo As Integer, ByVal OPos As Integer)
 
         ' Dieser Aufruf ist für den designer erforderlich.

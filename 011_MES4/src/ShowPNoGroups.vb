@@ -8,7 +8,7 @@ Public Class ShowPNoGroups
         Call loadData()
 
         ' Rights 2 and 3 may change groups; 0 and 1 are read-only.
-        Select Case Main.ActualUserRights
+        Select Case ActualUserRights
             Case 2, 3
                 bttAddPart.Enabled = True
             Case 1, 0
@@ -43,7 +43,7 @@ Public Class ShowPNoGroups
     End Sub
     Private Sub lvGroups_SelectedIndexChanged(sender As Object, e As EventArgs) Handles lvGroups.SelectedIndexChanged
         Try
-            Select Case Main.ActualUserRights
+            Select Case ActualUserRights
                 Case 2, 3
                     bttEdit.Enabled = True
                     bttDelPart.Enabled = True

@@ -17,11 +17,6 @@ Public Class ShowPlanedOrders
     Dim dtImageList As DataTable
     Dim myOrderManagement As New OrderManagement
 
-    ''' <summary>
-    ''' Passing a window handle stops that window from redrawing; passing 0 lets it redraw again.
-    ''' Windows allows only one locked window at a time.
-    ''' </summary>
-
 
     ''' <summary>
     ''' Rebuilds the tree only when Main.bDbChangePlanedOrder is set, then clears the flag so later

@@ -34,7 +34,7 @@ Public Class ShowWorkplans
         LoadLvWorkplans()
         DbCmd.Close()
 
-        Select Case Main.ActualUserRights
+        Select Case ActualUserRights
             Case 0, 1
                 bttAddWorkplan.Enabled = False
                 bttDelWorkplan.Enabled = False
@@ -271,7 +271,7 @@ Public Class ShowWorkplans
             'daten im Workplan-Bereich anzeigen
             loadWorkplanData(lvWorkplan.SelectedItems(0).Text)
 
-            Select Case Main.ActualUserRights
+            Select Case ActualUserRights
                 Case 0, 1
                     bttAddWorkplan.Enabled = False
                     bttDelWorkplan.Enabled = False

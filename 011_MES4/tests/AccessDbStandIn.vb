@@ -1,7 +1,3 @@
-Imports System.Diagnostics
-Imports System.IO
-Imports Xunit
-
 ''' <summary>
 ''' Starts the database stand-in (stubs/AccessDb/start.sh) once per test run, if it is not running yet, and
 ''' points unixODBC at its DSN ZalleviaMES (ODBCINI, ODBCSYSINI) before the first connection.

@@ -1,7 +1,3 @@
-Imports System.Data
-Imports System.Linq
-Imports Xunit
-
 ''' <summary>
 ''' DbCommand on the database stand-in: the program's SQL dialect through SqlCommand, the table editor's
 ''' WriteChanges and getTables. Orders 9001.. belong to these tests; seeded rows are restored.

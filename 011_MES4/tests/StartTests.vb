@@ -1,5 +1,3 @@
-Imports System.Threading.Tasks
-
 ' The licence file data.bin and the configuration are read relative to the current directory, so
 ' the tests of this assembly run one after another.
 <Assembly: CollectionBehavior(DisableTestParallelization:=True)>

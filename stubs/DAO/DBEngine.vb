@@ -2,8 +2,6 @@
 ' which does not exist here. MES4's CompactAndEncrypt finds it with CreateObject through its
 ' ProgId. CompactDatabase writes the source database file to the new destination; the engine's
 ' own compaction of its file format is not rebuilt.
-Imports System.IO
-Imports System.Runtime.InteropServices
 
 Namespace DAO
 
