@@ -1,11 +1,10 @@
 using System;
 using System.IO;
 using System.Text.RegularExpressions;
-using OpcUaSimApi.Adapter;
 using OpcUaSimApi.Base;
 using Xunit;
 
-namespace OpcUaSimApi.AdapterIntegrationTest
+namespace OpcUaSimApi.Adapter.Tests
 {
     /// <summary>
     /// The settings file OpcUaSimApi{Name}.xml.
@@ -15,7 +14,7 @@ namespace OpcUaSimApi.AdapterIntegrationTest
         [Fact]
         public void SaveAndLoadRoundTrip()
         {
-            const string name = "AdapterIntegrationTestRoundTrip";
+            const string name = "AdapterTestsRoundTrip";
             var saved = new Configuration(name)
             {
                 ServerAddress = "plant-server",
@@ -48,7 +47,7 @@ namespace OpcUaSimApi.AdapterIntegrationTest
         [Fact]
         public void SaveRefusesInvalidSettings()
         {
-            const string name = "AdapterIntegrationTestInvalid";
+            const string name = "AdapterTestsInvalid";
             var configuration = new Configuration(name) { Password = "secret" };
             configuration.TopLevelNodeIds.Add("ns=x;i=1");
 

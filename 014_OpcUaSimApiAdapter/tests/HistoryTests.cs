@@ -3,17 +3,16 @@ using System.Collections.Generic;
 using System.Linq;
 using NormeTra.UaBase;
 using NormeTra.UaClient;
-using OpcUaSimApi.Adapter;
 using OpcUaSimApi.Base;
 using OpcUaSimApi.OpcUa;
 using OpcUaSimApi.OpcUaContract;
 using Xunit;
 
-namespace OpcUaSimApi.AdapterIntegrationTest
+namespace OpcUaSimApi.Adapter.Tests
 {
     /// <summary>
-    /// History on the host's time grid. The server stand-in keeps no history, so the connection given to
-    /// Connection answers history reads from a recorded series (in pages of NumValuesPerNode values) and
+    /// History on the host's time grid. The server stand-in keeps no history, so the connection given to the
+    /// adapter answers history reads from a recorded series (in pages of NumValuesPerNode values) and
     /// passes everything else to the real OpcUaConnection.
     /// </summary>
     public class HistoryTests : IClassFixture<TestServer>
@@ -26,7 +25,7 @@ namespace OpcUaSimApi.AdapterIntegrationTest
             this.server = server;
         }
 
-        private sealed class RecordedHistory : Adapter.IOpcUaConnectionFactory, IOpcUaConnection
+        private sealed class RecordedHistory : IOpcUaConnection
         {
             private readonly OpcUaConnection connection = new OpcUaConnection();
             public int Reads;
@@ -49,8 +48,6 @@ namespace OpcUaSimApi.AdapterIntegrationTest
                 }).ToList();
             }
 
-            public IOpcUaConnection CreateOpcUaConnection() => this;
-            public IOpcUaConnection GetOpcUaConnection() => this;
             public OpenConnectionResult Open(ConnectionSettings connectionSettings, ISimpleLogger logger) => connection.Open(connectionSettings, logger);
             public void Close() => connection.Close();
             public bool MFCSServerWithHistoryAndBatchName => connection.MFCSServerWithHistoryAndBatchName;
@@ -65,26 +62,26 @@ namespace OpcUaSimApi.AdapterIntegrationTest
             public void Dispose() => connection.Dispose();
         }
 
-        private Connection Open(RecordedHistory history, Configuration configuration)
+        private WiredAdapter Open(RecordedHistory history, Configuration configuration)
         {
             configuration.ServerAddress = server.Url;
             configuration.TopLevelNodeIds.Add("ns=2;s=Reactor");
-            return new Connection(history, configuration);
+            return new WiredAdapter(history, configuration);
         }
 
         [Fact]
         public void ReadHistoricalDataPlacesValuesOnGrid()
         {
             var history = new RecordedHistory();
-            var configuration = new Configuration("AdapterIntegrationTestHistory") { NumValuesPerRead = 2 };
+            var configuration = new Configuration("AdapterTestsHistory") { NumValuesPerRead = 2 };
 
-            using (var connection = Open(history, configuration))
+            using (var adapter = Open(history, configuration))
             {
-                var tags = new[] { connection.Nodes[0].Tags[0] };
+                var tags = WiredAdapter.Columns(new[] { adapter.Nodes[0].Tags[0] });
                 var data = Enumerable.Range(0, 4).Select(row => new object[1]).ToArray();
 
                 // rows at 0, 10, 20 and 30 s take the last value at or before their time.
-                connection.ReadHistoricalData(tags, data, Begin, TimeSpan.FromSeconds(10));
+                adapter.TagIO.ReadHistoricalData(tags, data, Begin, TimeSpan.FromSeconds(10));
 
                 Assert.Equal(new object[] { 1f, 2f, 2f, 3f }, data.Select(row => row[0]));
                 Assert.Equal(2, history.Reads);
@@ -92,7 +89,7 @@ namespace OpcUaSimApi.AdapterIntegrationTest
                 // current values from history: the last value before now.
                 configuration.UseHistoryReadForCurrent = true;
                 var current = new object[1];
-                connection.ReadCurrentData(tags, current);
+                adapter.TagIO.ReadCurrentData(tags, current);
                 Assert.Equal(3f, current[0]);
             }
         }
@@ -100,9 +97,9 @@ namespace OpcUaSimApi.AdapterIntegrationTest
         [Fact]
         public void ActiveBatchesFollowTheNameTag()
         {
-            using (var connection = Open(new RecordedHistory(), new Configuration("AdapterIntegrationTestHistory")))
+            using (var adapter = Open(new RecordedHistory(), new Configuration("AdapterTestsHistory")))
             {
-                var batches = connection.Nodes[0].GetActiveBatches(Begin, Begin.AddMinutes(1));
+                var batches = adapter.Nodes[0].GetActiveBatches(Begin, Begin.AddMinutes(1));
 
                 Assert.Equal(new[] { "1", "2", "3" }, batches.Select(batch => batch.BatchId));
                 Assert.Equal(new[] { Begin.AddSeconds(-5), Begin.AddSeconds(10), Begin.AddSeconds(25) }, batches.Select(batch => batch.StartTime));

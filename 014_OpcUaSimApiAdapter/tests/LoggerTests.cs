@@ -1,16 +1,15 @@
 using System.IO;
-using OpcUaSimApi.Adapter;
 using OpcUaSimApi.Base;
 using Xunit;
 
-namespace OpcUaSimApi.AdapterIntegrationTest
+namespace OpcUaSimApi.Adapter.Tests
 {
     public class LoggerTests
     {
         [Fact]
         public void FileLoggerFiltersByLevelAndKeepsOneBackup()
         {
-            var configuration = new Configuration("AdapterIntegrationTestLog") { LogLevel = LogLevel.Warning, LogMaxSize = 1 };
+            var configuration = new Configuration("AdapterTestsLog") { LogLevel = LogLevel.Warning, LogMaxSize = 1 };
             var path = Misc.GetLogFilePath(configuration.Name);
             File.WriteAllText(path, new string('x', 1024 * 1024 + 1));
             var logger = new FileLogger(configuration);

@@ -6,7 +6,7 @@ using NormeTra.UaBase;
 using NormeTra.UaSchema;
 using NormeTra.UaServer;
 
-namespace OpcUaSimApi.AdapterIntegrationTest
+namespace OpcUaSimApi.Adapter.Tests
 {
     /// <summary>
     /// A UA server of the NormeTra server framework in this process, on a free loopback port, serving
@@ -39,7 +39,7 @@ namespace OpcUaSimApi.AdapterIntegrationTest
                 ApplicationName = "ReactorServer",
                 ApplicationUri = "urn:localhost:OpcUaSimApi:ReactorServer",
                 ApplicationType = ApplicationType.Server,
-                ProductName = "OpcUaSimApi.AdapterIntegrationTest",
+                ProductName = "OpcUaSimApi.Adapter.Tests",
                 BaseAddresses = new ListOfBaseAddresses { Url },
                 SecurityProfiles = new ListOfSecurityProfiles { new SecurityProfile { ProfileUri = "http://opcfoundation.org/UA/SecurityPolicy#None", Enabled = true } }
             };
