@@ -4,6 +4,7 @@ using System.Net;
 using System.Net.Sockets;
 using NormeTra.UaBase;
 using NormeTra.UaSchema;
+using ApplicationType = NormeTra.UaSchema.ApplicationType;
 using NormeTra.UaServer;
 
 namespace OpcUaSimApi.Adapter.Tests

@@ -4,6 +4,7 @@ using System.IO;
 using System.Reflection;
 using NormeTra.UaBase;
 using NormeTra.UaSchema;
+using ApplicationType = NormeTra.UaSchema.ApplicationType;
 
 namespace OpcUaSimApi.OpcUa
 {

@@ -9,6 +9,7 @@ using System.Threading;
 using System.Xml;
 using NormeTra.UaBase;
 using NormeTra.UaSchema;
+using ApplicationType = NormeTra.UaSchema.ApplicationType;
 
 namespace YourCompany.Tests
 {

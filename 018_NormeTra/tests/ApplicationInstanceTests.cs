@@ -4,6 +4,7 @@ using System.Linq;
 using System.Net;
 using NormeTra.UaBase;
 using NormeTra.UaSchema;
+using ApplicationType = NormeTra.UaSchema.ApplicationType;
 using Xunit;
 
 namespace NormeTra.Tests
@@ -109,7 +110,7 @@ namespace NormeTra.Tests
             Assert.Equal(("opc.tcp://" + Dns.GetHostName() + ":4840/").ToLowerInvariant(), endpoint.EndpointUrl.ToLowerInvariant());
             Assert.Equal(DefaultProtocolFactory.UaTcpTransport, endpoint.TransportProfileUri);
             Assert.Equal("Anonymous - None - None", Assert.Single(endpoint.UserIdentityTokens).PolicyId);
-            Assert.Equal(ApplicationType.Server, endpoint.Server.ApplicationType);
+            Assert.Equal(NormeTra.UaBase.ApplicationType.Server, endpoint.Server.ApplicationType);
             Assert.Null(application.ApplicationCertificate);
             Assert.True(Directory.Exists(Path.Combine(m_folder, "pki", "trusted", "certs")));
         }

@@ -4,6 +4,7 @@ using System;
 using System.IO;
 using NormeTra.UaBase;
 using NormeTra.UaSchema;
+using ApplicationType = NormeTra.UaSchema.ApplicationType;
 
 namespace AutoIdReader
 {

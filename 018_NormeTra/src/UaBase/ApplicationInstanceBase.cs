@@ -2942,7 +2942,7 @@ namespace NormeTra.UaBase
                     configurationInMemory.ApplicationName);
             }
 
-            configurationInMemory.ApplicationType = (ApplicationType)(isServer ? ApplicationType.Server : ApplicationType.Client);
+            configurationInMemory.ApplicationType = (NormeTra.UaSchema.ApplicationType)(isServer ? ApplicationType.Server : ApplicationType.Client);
 
             configurationInMemory.SetSecurity(PlatformUtils.CombinePath(new[]
                 {
