@@ -15,18 +15,8 @@ CREATE TABLE `tblOrder` (
   PRIMARY KEY (`ONo`)
 );
 
-CREATE TABLE `tblFinOrder` (
-  `ONo` INT NOT NULL,
-  `PlanedStart` DATETIME,
-  `PlanedEnd` DATETIME,
-  `Start` DATETIME,
-  `End` DATETIME,
-  `CNo` INT,
-  `State` SMALLINT,
-  `Enabled` BIT(1) NOT NULL DEFAULT b'0',
-  `Release` DATETIME,
-  PRIMARY KEY (`ONo`)
-);
+-- The finished-order tables have the columns of their active tables: rows move over by INSERT ... SELECT *.
+CREATE TABLE `tblFinOrder` LIKE `tblOrder`;
 
 CREATE TABLE `tblOrderPos` (
   `ONo` INT NOT NULL,
@@ -48,25 +38,7 @@ CREATE TABLE `tblOrderPos` (
   PRIMARY KEY (`ONo`, `OPos`)
 );
 
-CREATE TABLE `tblFinOrderPos` (
-  `ONo` INT NOT NULL,
-  `OPos` INT NOT NULL,
-  `PlanedStart` DATETIME,
-  `PlanedEnd` DATETIME,
-  `Start` DATETIME,
-  `End` DATETIME,
-  `WPNo` INT,
-  `StepNo` SMALLINT,
-  `MainOPos` INT,
-  `State` SMALLINT,
-  `ResourceID` SMALLINT,
-  `OpNo` SMALLINT,
-  `WONo` INT,
-  `PNo` INT,
-  `Error` BIT(1) NOT NULL DEFAULT b'0',
-  `subOrderBlocked` BIT(1) NOT NULL DEFAULT b'0',
-  PRIMARY KEY (`ONo`, `OPos`)
-);
+CREATE TABLE `tblFinOrderPos` LIKE `tblOrderPos`;
 
 CREATE TABLE `tblStep` (
   `WPNo` INT,
@@ -92,32 +64,8 @@ CREATE TABLE `tblStep` (
   PRIMARY KEY (`ONo`, `OPos`, `StepNo`)
 );
 
-CREATE TABLE `tblFinStep` (
-  `WPNo` INT,
-  `StepNo` SMALLINT NOT NULL,
-  `ONo` INT NOT NULL,
-  `OPos` INT NOT NULL,
-  `Description` VARCHAR(255),
-  `OpNo` SMALLINT,
-  `NextStepNo` SMALLINT,
-  `FirstStep` BIT(1) NOT NULL DEFAULT b'0',
-  `ErrorStepNo` SMALLINT,
-  `NewPNo` INT,
-  `PlanedStart` DATETIME,
-  `PlanedEnd` DATETIME,
-  `Start` DATETIME,
-  `End` DATETIME,
-  `OpNoType` SMALLINT,
-  `ResourceID` SMALLINT,
-  `TransportTime` INT,
-  `ErrorStep` BIT(1) NOT NULL DEFAULT b'0',
-  `ElectricEnergyCalc` DOUBLE,
-  `CompressedAirCalc` DOUBLE,
-  `ElectricEnergyReal` DOUBLE,
-  `CompressedAirReal` DOUBLE,
-  `FID` INT,
-  PRIMARY KEY (`ONo`, `OPos`, `StepNo`)
-);
+CREATE TABLE `tblFinStep` LIKE `tblStep`;
+ALTER TABLE `tblFinStep` ADD `ElectricEnergyReal` DOUBLE, ADD `CompressedAirReal` DOUBLE, ADD `FID` INT;
 
 CREATE TABLE `tblStepParameter` (
   `WPNo` INT,
@@ -129,15 +77,7 @@ CREATE TABLE `tblStepParameter` (
   PRIMARY KEY (`ONo`, `OPos`, `StepNo`, `ParameterNo`)
 );
 
-CREATE TABLE `tblFinStepParameter` (
-  `WPNo` INT,
-  `StepNo` SMALLINT NOT NULL,
-  `ONo` INT NOT NULL,
-  `OPos` INT NOT NULL,
-  `ParameterNo` SMALLINT NOT NULL,
-  `Parameter` INT,
-  PRIMARY KEY (`ONo`, `OPos`, `StepNo`, `ParameterNo`)
-);
+CREATE TABLE `tblFinStepParameter` LIKE `tblStepParameter`;
 
 CREATE TABLE `tblStepDef` (
   `WPNo` INT NOT NULL,
