@@ -305,7 +305,7 @@ namespace OpcUaSimApi.Adapter
 			return new FileLogger(configuration);
 		}
 
-		private static ConnectionSettings GetConnectionSettings(Configuration configuration)
+		internal static ConnectionSettings GetConnectionSettings(Configuration configuration)
 		{
 			return new ConnectionSettings
 			{

@@ -1,7 +1,6 @@
 using System;
 using System.Collections.Generic;
 using System.Linq;
-using NormeTra.UaBase;
 using OpcUaSimApi.Base;
 using OpcUaSimApi.OpcUaContract;
 
@@ -19,15 +18,7 @@ namespace OpcUaSimApi.Adapter.Tests
         {
             this.connection = connection;
             var logger = new FileLogger(configuration);
-            OpenResult = connection.Open(new ConnectionSettings
-            {
-                Username = configuration.UserName ?? "",
-                Password = configuration.Password ?? "",
-                Timeout = (int)configuration.ConnectionTimeOut,
-                EndpointUrl = configuration.ServerUri,
-                BrowseReferences = configuration.BrowseReferenceType == ReferenceType.Organizes
-                    ? ReferenceTypeIds.Organizes : ReferenceTypeIds.HierarchicalReferences
-            }, logger);
+            OpenResult = connection.Open(Connection.GetConnectionSettings(configuration), logger);
             var nodeIO = new NodeIO(connection, logger, configuration);
             TagIO = new TagIO(connection, logger, configuration);
             Nodes = new NodeBuilder(connection, logger, configuration, nodeIO, TagIO).CollectNodes();
