@@ -252,15 +252,7 @@ namespace NormeTra.UaBase
         /// </summary>
         public override string ToString()
         {
-            string policy = SecurityPolicyUri ?? String.Empty;
-            int index = policy.LastIndexOf('#');
-
-            if (index >= 0)
-            {
-                policy = policy.Substring(index + 1);
-            }
-
-            return EndpointUrl + " [" + policy + ", " + SecurityMode + "]";
+            return EndpointUrl + " [" + SecurityProfiles.GetDisplayName(SecurityPolicyUri) + ", " + SecurityMode + "]";
         }
     }
 
