@@ -186,29 +186,21 @@ namespace NormeTra.UaBase
             return value;
         }
 
-        private static readonly Type[] s_types =
-        {
-            null, typeof(bool), typeof(sbyte), typeof(byte), typeof(short), typeof(ushort), typeof(int), typeof(uint),
-            typeof(long), typeof(ulong), typeof(float), typeof(double), typeof(string), typeof(DateTime), typeof(Guid),
-            typeof(byte[]), null, typeof(NodeId), null, typeof(StatusCode), typeof(QualifiedName), typeof(LocalizedText)
-        };
-
         private static BuiltInType GetBuiltInType(Type type)
         {
-            int index = Array.IndexOf(s_types, type);
+            BuiltInType builtInType = TypeUtils.GetBuiltInType(type);
 
-            if (index <= 0)
+            if (TypeUtils.GetSystemType(builtInType) != type)
             {
                 throw new StatusException(StatusCodes.BadEncodingError, "The loopback transport cannot encode values of type " + type + ".");
             }
 
-            return (BuiltInType)index;
+            return builtInType;
         }
 
         private static Type GetSystemType(BuiltInType type)
         {
-            int index = (int)type;
-            return index > 0 && index < s_types.Length && s_types[index] != null ? s_types[index] : typeof(object);
+            return TypeUtils.GetSystemType(type) ?? typeof(object);
         }
 
         private void WriteScalar(BuiltInType type, object value)
