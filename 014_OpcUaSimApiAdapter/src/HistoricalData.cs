@@ -31,8 +31,8 @@ namespace OpcUaSimApi.Adapter
                 return;
             }
 
-            var tagsByNodeId = tagsAndColumns.Where(t => t.tag.GetNodeId() != null).GroupBy(t => t.tag.GetNodeId()).ToList();
-            var values = ReadRaw(tagsByNodeId.Select(g => g.Key), begin, begin + TimeSpan.FromTicks(interval.Ticks * data.Length));
+            var tagsByNodeId = TagIO.CreateNodeIdToTagsDictionary(tagsAndColumns);
+            var values = ReadRaw(tagsByNodeId.Keys, begin, begin + TimeSpan.FromTicks(interval.Ticks * data.Length));
 
             foreach (var group in tagsByNodeId)
             {
@@ -48,9 +48,9 @@ namespace OpcUaSimApi.Adapter
                     }
 
                     var value = TypeConverter.CheckStatusAndConvertToExpectedType(current, group.Key, logger);
-                    foreach (var (tag, column) in group)
+                    foreach (var (tag, column) in group.Value)
                     {
-                        data[row][column] = ((Tag)tag).GetValue(value);
+                        data[row][column] = tag.GetValue(value);
                     }
                 }
             }

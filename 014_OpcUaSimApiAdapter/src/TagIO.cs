@@ -182,7 +182,7 @@ namespace OpcUaSimApi.Adapter
         /// Note: in above assuming NodeIdOfTagA and NodeIdOfTagD are the same.
         /// </summary>
         /// <param name="tagsAndColumns"> A list containing all tags and their target columns. </param>
-        static IDictionary<NodeId, IList<(Tag tag, int col)>> CreateNodeIdToTagsDictionary(IList<(ITag tag, int targetColumn)> tagsAndColumns)
+        internal static IDictionary<NodeId, IList<(Tag tag, int col)>> CreateNodeIdToTagsDictionary(IList<(ITag tag, int targetColumn)> tagsAndColumns)
         {
             var uniqueTags = new Dictionary<NodeId, IList<(Tag tag, int col)>>();
             // A null list gives an empty dictionary, because the null-conditional Count makes the
