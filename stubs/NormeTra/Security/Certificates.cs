@@ -314,19 +314,7 @@ namespace NormeTra.UaBase
 
         public ICertificate Find(string subjectName, string thumbprint, bool needPrivateKey)
         {
-            foreach (ICertificate certificate in this)
-            {
-                bool match = !String.IsNullOrEmpty(thumbprint)
-                    ? String.Equals(certificate.Thumbprint, thumbprint, StringComparison.OrdinalIgnoreCase)
-                    : SecurityUtils.CompareDistinguishedName(certificate.SubjectName, subjectName);
-
-                if (match && (!needPrivateKey || certificate.HasPrivateKey))
-                {
-                    return certificate;
-                }
-            }
-
-            return null;
+            return SecurityUtils.FindCertificate(this, subjectName, thumbprint, needPrivateKey);
         }
 
         public void Add(ICertificate certificate, bool replaceExisting, bool includePrivateKey, string password)

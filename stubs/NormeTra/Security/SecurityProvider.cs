@@ -328,6 +328,17 @@ namespace NormeTra.UaBase
         }
 
         /// <summary>
+        /// The first certificate with the thumbprint (without one, with the subject name) that has a private key if
+        /// one is needed; null if none.
+        /// </summary>
+        internal static ICertificate FindCertificate(IEnumerable<ICertificate> certificates, string subjectName, string thumbprint, bool needPrivateKey)
+        {
+            return certificates.FirstOrDefault(certificate =>
+                (!String.IsNullOrEmpty(thumbprint) ? String.Equals(certificate.Thumbprint, thumbprint, StringComparison.OrdinalIgnoreCase) : CompareDistinguishedName(certificate.SubjectName, subjectName))
+                && (!needPrivateKey || certificate.HasPrivateKey));
+        }
+
+        /// <summary>
         /// True if the two distinguished names hold the same fields, whatever their order and separator ("," or "/").
         /// </summary>
         public static bool CompareDistinguishedName(string name1, string name2)

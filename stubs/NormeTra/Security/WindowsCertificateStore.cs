@@ -76,9 +76,7 @@ namespace NormeTra.UaBase
 
         public ICertificate Find(string subjectName, string thumbprint, bool needPrivateKey)
         {
-            return this.FirstOrDefault(certificate =>
-                (!String.IsNullOrEmpty(thumbprint) ? String.Equals(certificate.Thumbprint, thumbprint, StringComparison.OrdinalIgnoreCase) : SecurityUtils.CompareDistinguishedName(certificate.SubjectName, subjectName))
-                && (!needPrivateKey || certificate.HasPrivateKey));
+            return SecurityUtils.FindCertificate(this, subjectName, thumbprint, needPrivateKey);
         }
 
         public void Add(ICertificate certificate, bool replaceExisting, bool includePrivateKey, string password)
