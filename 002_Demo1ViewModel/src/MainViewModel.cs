@@ -565,8 +565,13 @@ namespace Demo1.ViewModel
         public RelayCommand RefreshReaderListCommand { get; private set; }
         private void RefreshReaderListCommandExecute()
         {
-            // Setting SelectedReader to null leaves the DeviceStatus monitoring of the old reader
-            // in place, because the setter removes it only when a new non-null reader is selected.
+            // The setter removes the old reader's DeviceStatus monitoring only when a new non-null
+            // reader is selected, so the refresh removes it before clearing the selection.
+            if (this.SelectedReader != null)
+            {
+                OpcUaService.Instance.RemoveMonitoredItem(this.SelectedReader, "DeviceStatus");
+            }
+
             this.SelectedReader = null;
             this.ReaderStatus = "";
             this.ReaderList.Clear();

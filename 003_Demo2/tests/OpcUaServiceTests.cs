@@ -138,6 +138,8 @@ namespace DemoLib.Tests
                 Assert.False(m_service.HasMonitoredAutoIdScanEvent(reader));
                 m_service.AddMonitoredAutoIdScanEvent(reader);
                 Assert.True(m_service.HasMonitoredAutoIdScanEvent(reader));
+                // no reader selected (Demo1 after a refresh) is refused like other bad input.
+                Assert.Throws<OpcUaServiceException>(() => m_service.HasMonitoredAutoIdScanEvent(null));
                 WaitForStatus(DeviceStatus.Scanning);
 
                 // a second start while scanning is refused by the reader, and so is a single scan.
@@ -189,7 +191,9 @@ namespace DemoLib.Tests
 
             await m_service.WriteTagAsync(reader, tag, 8, data);
 
-            Assert.Equal(data, (await m_service.ReadTagAsync(reader, tag, 8, 4)).Item1);
+            var read = await m_service.ReadTagAsync(reader, tag, 8, 4);
+            Assert.Equal(data, read.Item1);
+            Assert.Equal("SUCCESS", read.Item2.Name);
             Assert.Equal(6, (await m_service.ReadTagAsync(reader, null, 6, 6)).Item1.Length);
 
             // as Demo1 does: the failure comes as OpcUaServiceException from the awaited task.

@@ -377,6 +377,11 @@ namespace DemoLib.Service
 
         private static string ScanEventKey(Reader reader)
         {
+            if (reader == null)
+            {
+                throw new OpcUaServiceException("No reader given.");
+            }
+
             return reader.NodeId + "#ScanEvent";
         }
 
@@ -556,7 +561,7 @@ namespace DemoLib.Service
             return Task.Run(() =>
             {
                 List<Variant> outputs = TagOperation(reader, "ReadTag", Identifier(tag), offset, length);
-                return Tuple.Create((byte[])outputs[0].Value, new OpcUaStatusCode(AutoIdOperationStatusEnumeration.SUCCESS));
+                return Tuple.Create((byte[])outputs[0].Value, new OpcUaStatusCode((AutoIdOperationStatusEnumeration)(int)outputs.Last().Value));
             });
         }
 
