@@ -69,11 +69,11 @@ namespace NormeTra.UaBase
         }
 
         /// <summary>
-        /// The message that goes with the code (null if none was given).
+        /// The message that goes with the code; the code's symbolic name if none was given.
         /// </summary>
         public string Message
         {
-            get { return m_message; }
+            get { return m_message ?? ToString(false); }
         }
 
         /// <summary>
@@ -314,7 +314,7 @@ namespace NormeTra.UaBase
         /// <summary>
         /// Initializes the exception with a status code (its message becomes the exception message).
         /// </summary>
-        public StatusException(StatusCode statusCode) : base(statusCode.Message ?? statusCode.ToString())
+        public StatusException(StatusCode statusCode) : base(statusCode.Message)
         {
             m_statusCode = statusCode;
         }
