@@ -11,9 +11,9 @@ using Xunit;
 namespace OpcUaSimApi.Adapter.Tests
 {
     /// <summary>
-    /// History on the host's time grid. The server stand-in keeps no history, so the connection given to the
-    /// adapter answers history reads from a recorded series (in pages of NumValuesPerNode values) and
-    /// passes everything else to the real OpcUaConnection.
+    /// History on the host's time grid, at chosen times (the server stand-in stamps the history it keeps with the
+    /// time of sampling or writing): the connection given to the adapter answers history reads from a recorded
+    /// series (in pages of NumValuesPerNode values) and passes everything else to the real OpcUaConnection.
     /// </summary>
     public class HistoryTests : IClassFixture<TestServer>
     {

@@ -35,6 +35,14 @@ namespace NormeTra.UaServer
         public BaseNodeManager NodeManager;
         public readonly List<UaReference> References = new List<UaReference>();
 
+        /// <summary>
+        /// A variable whose AccessLevel lets its history be read keeps history (ServerHistory).
+        /// </summary>
+        public bool Historizing
+        {
+            get { return NodeClass == NodeClass.Variable && (AccessLevel & AccessLevels.HistoryRead) != 0; }
+        }
+
         public NodeId TypeDefinition
         {
             get
@@ -87,6 +95,14 @@ namespace NormeTra.UaServer
             {
                 UaNode node;
                 return nodeId != null && m_nodes.TryGetValue(nodeId, out node) ? node : null;
+            }
+        }
+
+        public List<UaNode> FindAll(Predicate<UaNode> match)
+        {
+            lock (m_nodes)
+            {
+                return new List<UaNode>(m_nodes.Values).FindAll(match);
             }
         }
 
@@ -219,7 +235,7 @@ namespace NormeTra.UaServer
                 case Attributes.AccessLevel:
                 case Attributes.UserAccessLevel: if (node.NodeClass != NodeClass.Variable) goto default; value = node.AccessLevel; break;
                 case Attributes.MinimumSamplingInterval: if (node.NodeClass != NodeClass.Variable) goto default; value = 0.0; break;
-                case Attributes.Historizing: if (node.NodeClass != NodeClass.Variable) goto default; value = false; break;
+                case Attributes.Historizing: if (node.NodeClass != NodeClass.Variable) goto default; value = node.Historizing; break;
                 case Attributes.Executable:
                 case Attributes.UserExecutable: if (node.NodeClass != NodeClass.Method) goto default; value = true; break;
                 default: return new DataValue(StatusCodes.BadAttributeIdInvalid);

@@ -1,7 +1,7 @@
 // Stand-in for the UA SDK's server manager (the SDK is not available): builds the address space
 // with the root node manager, lets the application add its node managers, and serves the loopback
-// transport's services (endpoints, session, browse, read, write, subscriptions), routing values of
-// configured variables to the node managers' Read and Write overrides.
+// transport's services (endpoints, session, browse, read, write, subscriptions, history), routing values
+// of configured variables to the node managers' Read and Write overrides.
 using System;
 using System.Collections.Generic;
 using System.Linq;
@@ -23,6 +23,8 @@ namespace NormeTra.UaServer
 
         internal AddressSpace AddressSpace { get; private set; }
 
+        internal ServerHistory History { get; private set; }
+
         /// <summary>
         /// Builds the address space, starts the root node manager and then opens the listeners.
         /// </summary>
@@ -35,6 +37,7 @@ namespace NormeTra.UaServer
             RootNodeManager root = new RootNodeManager(this);
             root.Startup();
             OnRootNodeManagerStarted(root);
+            History = new ServerHistory(this);
             base.Start(application);
         }
 
@@ -51,6 +54,7 @@ namespace NormeTra.UaServer
         public void Stop()
         {
             Dispose(true);
+            if (History != null) History.Dispose();
 
             lock (m_sessions)
             {
@@ -157,7 +161,14 @@ namespace NormeTra.UaServer
             WriteCompleteEventHandler callback = (handle, data, status, doNotBlock) => Complete(data, handle, status);
             Dispatch(external, results, callback, (nm, transaction, handles, settings) => nm.CallWrite(context, transaction, handles, settings));
 
-            return results.Select(r => r == null ? (StatusCode)StatusCodes.BadTimeout : (StatusCode)r).ToArray();
+            StatusCode[] statuses = results.Select(r => r == null ? (StatusCode)StatusCodes.BadTimeout : (StatusCode)r).ToArray();
+
+            for (int ii = 0; ii < statuses.Length; ii++)
+            {
+                if (statuses[ii].IsGood()) History.Record(AddressSpace.Find(nodesToWrite[ii].NodeId), nodesToWrite[ii].Value);
+            }
+
+            return statuses;
         }
 
         private static bool IsExternal(UaNode node, uint attributeId)
@@ -278,20 +289,7 @@ namespace NormeTra.UaServer
                     return;
 
                 case LoopbackService.HistoryReadRaw:
-                    // time range, values per node, bounds, timestamps: the address space keeps no history.
-                    request.Reader.ReadBytes(8 + 8 + 4 + 1 + 4);
-                    int count = request.Reader.ReadInt32();
-                    response.Writer.Write(count);
-
-                    for (int ii = 0; ii < count; ii++)
-                    {
-                        UaNode node = AddressSpace.Find(request.ReadNodeId());
-                        request.ReadValue();
-                        // no variable is Historizing (see AddressSpace.ReadAttribute).
-                        response.Writer.Write(node == null ? StatusCodes.BadNodeIdUnknown : StatusCodes.BadHistoryOperationUnsupported);
-                        response.WriteValue(null);
-                        response.Writer.Write(0);
-                    }
+                    History.ReadRaw(request, response);
                     return;
 
                 case LoopbackService.CreateSubscription:
@@ -334,7 +332,7 @@ namespace NormeTra.UaServer
             return outputArguments;
         }
 
-        private static DataValue ApplyTimestamps(DataValue value, TimestampsToReturn timestamps)
+        internal static DataValue ApplyTimestamps(DataValue value, TimestampsToReturn timestamps)
         {
             if (timestamps == TimestampsToReturn.Server || timestamps == TimestampsToReturn.Neither) value.SourceTimestamp = DateTime.MinValue;
             if (timestamps == TimestampsToReturn.Source || timestamps == TimestampsToReturn.Neither) value.ServerTimestamp = DateTime.MinValue;

@@ -3,7 +3,6 @@
 // overrides are polled), queues changed values and sends them as notifications on the loopback
 // connection at each publishing interval.
 using System;
-using System.Collections;
 using System.Collections.Generic;
 using System.Linq;
 using System.Threading;
@@ -216,8 +215,7 @@ namespace NormeTra.UaServer
 
         private static void Enqueue(Item item, DataValue value)
         {
-            if (item.LastValue != null && item.LastValue.StatusCode.Code == value.StatusCode.Code &&
-                StructuralComparisons.StructuralEqualityComparer.Equals(item.LastValue.Value, value.Value))
+            if (item.LastValue != null && ServerHistory.IsSameValue(item.LastValue, value))
             {
                 return;
             }
