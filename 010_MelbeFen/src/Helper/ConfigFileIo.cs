@@ -33,7 +33,7 @@ namespace MelbeFen.Helper
         public static void InstallDefaultSettingsFiles()
         {
             string folder = CommonUtilityData.ProgramDataPath + CommonUtilityData.UserSettingFolderPath;
-            foreach (string name in new[] { CommonUtilityData.UserManagementFile, CommonUtilityData.UserDataFile, CommonUtilityData.AutoModeSettingFile })
+            foreach (string name in new[] { CommonUtilityData.UserManagementFile, CommonUtilityData.UserDataFile, CommonUtilityData.AutoModeSettingFile, CommonUtilityData.CommunicateWithGOTFile })
             {
                 string source = Path.Combine(DefaultSettingsFolder, name);
                 try

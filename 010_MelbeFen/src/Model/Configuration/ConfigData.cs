@@ -134,7 +134,7 @@ namespace Model.Configuration
         public string GOTIPAddress { get; set; } = "192.168.3.18";
         public int PeripheralSWCommunicationPortNo { get; set; } = 5015;
         public int Timeout { get; set; } = 30;
-        public int RetryTimes { get; set; }
+        public int RetryTimes { get; set; } = 1;
         public int SourceDriveIndex { get; set; }
     }
 
