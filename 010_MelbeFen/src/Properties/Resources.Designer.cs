@@ -62,9 +62,15 @@ namespace MelbeFen.Properties
 
         internal static string CWGDataTransferToolAbsenceErrMsg => ResourceManager.GetString("CWGDataTransferToolAbsenceErrMsg", Culture);
 
+        internal static string CWGDuplicateResourceFileErrMsg => ResourceManager.GetString("CWGDuplicateResourceFileErrMsg", Culture);
+
         internal static string CWGIPAddressErrMsg => ResourceManager.GetString("CWGIPAddressErrMsg", Culture);
 
+        internal static string CWGNoResourceFileSelectedErrMsg => ResourceManager.GetString("CWGNoResourceFileSelectedErrMsg", Culture);
+
         internal static string CWGOperationNotSuccessfulErrMsg => ResourceManager.GetString("CWGOperationNotSuccessfulErrMsg", Culture);
+
+        internal static string CWGReadSuccessMsg => ResourceManager.GetString("CWGReadSuccessMsg", Culture);
 
         internal static string CWGTreeViewItemsDiscardWarMsg => ResourceManager.GetString("CWGTreeViewItemsDiscardWarMsg", Culture);
 

@@ -32,7 +32,10 @@ namespace C1.WPF
     /// <summary>Numeric text box with a range and a ValueChanged event.</summary>
     public class C1NumericBox : TextBox
     {
-        private double value;
+        /// <summary>Value is a dependency property, so views can bind it (two-way by default).</summary>
+        public static readonly DependencyProperty ValueProperty = DependencyProperty.Register(
+            nameof(Value), typeof(double), typeof(C1NumericBox),
+            new FrameworkPropertyMetadata(0d, FrameworkPropertyMetadataOptions.BindsTwoWayByDefault, OnValueChanged));
 
         public double Minimum { get; set; } = double.MinValue;
         public double Maximum { get; set; } = double.MaxValue;
@@ -41,15 +44,15 @@ namespace C1.WPF
 
         public double Value
         {
-            get { return value; }
-            set
-            {
-                if (value == this.value) return;
-                double old = this.value;
-                this.value = value;
-                Text = value.ToString(CultureInfo.CurrentCulture);
-                ValueChanged?.Invoke(this, new PropertyChangedEventArgs<double>(old, value));
-            }
+            get { return (double)GetValue(ValueProperty); }
+            set { SetValue(ValueProperty, value); }
+        }
+
+        private static void OnValueChanged(DependencyObject d, DependencyPropertyChangedEventArgs e)
+        {
+            var box = (C1NumericBox)d;
+            box.Text = ((double)e.NewValue).ToString(CultureInfo.CurrentCulture);
+            box.ValueChanged?.Invoke(box, new PropertyChangedEventArgs<double>((double)e.OldValue, (double)e.NewValue));
         }
 
         protected override void OnLostFocus(RoutedEventArgs e)
@@ -61,7 +64,7 @@ namespace C1.WPF
             }
             else
             {
-                Text = value.ToString(CultureInfo.CurrentCulture);
+                Text = Value.ToString(CultureInfo.CurrentCulture);
             }
         }
     }
