@@ -354,6 +354,8 @@ namespace MelbeFen.Properties
 
         internal static string ReportFormattingSelected => ResourceManager.GetString("ReportFormattingSelected", Culture);
 
+        internal static string ReportUserName => ResourceManager.GetString("ReportUserName", Culture);
+
         internal static string RightFooterM => ResourceManager.GetString("RightFooterM", Culture);
 
         internal static string RightHeaderM => ResourceManager.GetString("RightHeaderM", Culture);

@@ -19,15 +19,4 @@ namespace MelbeFen.ToolbarView.View
             Content = panel;
         }
     }
-
-    /// <summary>
-    /// Modal viewer of a preview PDF. Compile shell: the viewer comes with the views.
-    /// </summary>
-    public class PDFPreviewView : System.Windows.Window
-    {
-        public PDFPreviewView(ViewModel.PDFPreviewViewModel viewModel)
-        {
-            DataContext = viewModel;
-        }
-    }
 }

@@ -1,0 +1,281 @@
+using System;
+using System.Collections.Generic;
+using System.IO;
+using System.Linq;
+using System.Text;
+using GalaSoft.MvvmLight.Messaging;
+using GTReportConverter;
+using MelbeFen.Helper;
+using Model;
+using Model.Configuration;
+using PdfSharp.Fonts;
+using PdfSharp.Pdf.IO;
+using PdfSharp.Snippets.Font;
+using UglyToad.PdfPig;
+using Utiities;
+using Utilities;
+using Xunit;
+
+// The tool's settings and messenger are static: test classes that set them must not run at once.
+[assembly: CollectionBehavior(DisableTestParallelization = true)]
+
+namespace MelbeFen.Tests
+{
+    /// <summary>
+    /// Files, settings and messages of a report run, in a folder of their own.
+    /// </summary>
+    public abstract class ReportRunFixture : IDisposable
+    {
+        protected readonly string folder = Path.Combine(Path.GetTempPath(), "MelbeFenReports_" + Guid.NewGuid().ToString("N"));
+        protected readonly AppSettings settings = new AppSettings();
+        protected readonly List<string> pdfMessages = new List<string>();
+        protected readonly List<string> errorMessages = new List<string>();
+
+        protected ReportRunFixture()
+        {
+            Directory.CreateDirectory(this.folder);
+            ToolSettingsData.Instance.ConfigData = new ConfigData { AppSettings = this.settings };
+
+            // PDFsharp finds no fonts here by itself; the tool asks for MS Gothic as on Windows.
+            if (GlobalFontSettings.FallbackFontResolver == null)
+            {
+                GlobalFontSettings.FallbackFontResolver = new FailsafeFontResolver();
+            }
+
+            Messenger.Default.Register<NotificationMessage<string>>(this, CommonUtilityData.TokenUpdatePDFStatus, m => this.pdfMessages.Add(m.Content));
+            Messenger.Default.Register<NotificationMessage<string>>(this, CommonUtilityData.TokenUpdateErrorStatus, m => this.errorMessages.Add(m.Content));
+        }
+
+        protected string Output => Path.Combine(this.folder, "out");
+
+        public virtual void Dispose()
+        {
+            Messenger.Default.Unregister(this);
+            Directory.Delete(this.folder, true);
+        }
+
+        protected string Write(string name, string text)
+        {
+            string path = Path.Combine(this.folder, name);
+            File.WriteAllText(path, text.Replace("|", "\t"));
+            return path;
+        }
+
+        protected static ExplorerModel Select(string file)
+        {
+            var model = new ExplorerModel();
+            model.FilterSelectedFiles(file, model.getOutputDataList(), Path.GetDirectoryName(file));
+            return model;
+        }
+
+        /// <summary>
+        /// The words of all pages of the PDF.
+        /// </summary>
+        protected static string Text(string pdf, string password)
+        {
+            using (var document = UglyToad.PdfPig.PdfDocument.Open(pdf, new ParsingOptions { Password = password }))
+            {
+                return string.Join(" ", document.GetPages().SelectMany(page => page.GetWords()).Select(word => word.Text));
+            }
+        }
+    }
+
+    public class ReportEngineTests : ReportRunFixture
+    {
+        private const string Alarms = "GT-DATA G2A SystemAlarm\nERROR_NO|COMMENT|STATUS|OCCURRED\n101|#3|StatusHidden|2024-01-05 10:00:00\n";
+
+        [Fact]
+        public void ConvertWritesEachFileAsAPasswordProtectedReportOfTheChosenColumns()
+        {
+            this.settings.ProjectSetting.ProjectFilePath = this.Write("plant.gtxs", "GTXS\nUSER|admin\nPASSWORD|pw\"1\nCOMMENT|3|P-OVL|Pump overload\n");
+            this.settings.ProjectSetting.ProjectFileUserName = "admin";
+            this.settings.ProjectSetting.ProjectFilePassword = CommonUtilityFunctions.GetEncryptedPassword("pw\"1");
+            this.settings.ProjectSetting.CommentColumnNumber = 2;
+            this.settings.ReportFormatting.ColumnDataList.Add(new ColumnData { FileType = "G2ASystemAlarm", ColumnList = { new Column("STATUS", false), new Column("COMMENT", true) } });
+            this.settings.ReportFormatting.ColumnDataList.Add(new ColumnData { FileType = "G2O", ColumnList = { new Column("OPERATOR", false) } });
+            this.settings.HeaderData = new HeaderData { InsertHeader = true, LeftHeader = true, LeftHeaderData = "Plant A\r\nLine 2" };
+            this.settings.FooterData = new FooterData { InsertFooter = true, RightFooter = true, RightFooterData = "Confidential" };
+            this.settings.PDFSecurity.SetSecurityPassword = true;
+            this.settings.PDFSecurity.SecurityPassword = CommonUtilityFunctions.GetEncryptedPassword("report-pw");
+            string alarms = this.Write("run1.G2A", Alarms);
+            string operations = this.Write("ops.G2O", "GT-DATA G2O\nNO|ACTION|OPERATOR\n1|StartPump|OperatorHidden\n");
+
+            var generator = new GTReportGenerator();
+            foreach (string file in new[] { alarms, operations })
+            {
+                Assert.True(generator.ConvertToPDF(new GTOutputData { FileName = file, FileContents = File.ReadAllText(file) }, this.Output, out string status), status);
+            }
+
+            string alarmReport = Path.Combine(this.Output, "G2A", "run1.pdf");
+            string operationReport = Path.Combine(this.Output, "G2O", "ops.pdf");
+            Assert.Equal(new[] { alarmReport, operationReport }, this.pdfMessages);
+            Assert.Throws<PdfReaderException>(() => PdfReader.Open(alarmReport, PdfDocumentOpenMode.Import));
+            Assert.Equal(1, PdfReader.Open(alarmReport, "report-pw", PdfDocumentOpenMode.Import).PageCount);
+
+            string alarmText = Text(alarmReport, "report-pw");
+            foreach (string expected in new[] { "Plant A", "Line 2", "Confidential", "run1.G2A", "ERROR_NO", "101", "Pump overload", "01/05/2024 10:00:00" })
+            {
+                Assert.Contains(expected, alarmText);
+            }
+
+            Assert.DoesNotContain("StatusHidden", alarmText);
+            string operationText = Text(operationReport, "report-pw");
+            Assert.Contains("StartPump", operationText);
+            Assert.DoesNotContain("OperatorHidden", operationText);
+        }
+
+        [Fact]
+        public void PreviewOfAFileIsATemporaryPdf()
+        {
+            string pdf = new GTReportGenerator().GetReport(Select(this.Write("daily.G2R", "G2R\nNO|VALUE\n1|PreviewRow\n")), out string status);
+            try
+            {
+                Assert.Equal(CommonUtilityData.TempReportsFolderPath + "daily.pdf", pdf);
+                Assert.Contains("PreviewRow", Text(pdf, null));
+                Assert.DoesNotContain(CommonUtilityData.PDFPreviewMaxPagesExceeded, status);
+            }
+            finally
+            {
+                File.Delete(pdf);
+            }
+        }
+
+        [Fact]
+        public void PreviewPastThePageLimitKeepsTheFirstPagesAndSaysSo()
+        {
+            var rows = new StringBuilder("G2R\nNO|VALUE\n");
+            for (int i = 0; i < 3000; i++)
+            {
+                rows.Append(i).Append("|row ").Append(i).Append('\n');
+            }
+
+            string pdf = new GTReportGenerator().GetReport(Select(this.Write("long.G2R", rows.ToString())), out string status);
+            try
+            {
+                Assert.Contains(CommonUtilityData.PDFPreviewMaxPagesExceeded, status);
+                Assert.Equal(GTReportGenerator.PreviewMaxPages, PdfReader.Open(pdf, PdfDocumentOpenMode.Import).PageCount);
+            }
+            finally
+            {
+                File.Delete(pdf);
+            }
+        }
+
+        [Fact]
+        public void ProjectAndConverterRefusalsGiveTheTextsTheCallersTest()
+        {
+            string alarms = this.Write("run2.G2A", Alarms);
+            var generator = new GTReportGenerator();
+
+            this.settings.ProjectSetting.ProjectFilePath = Path.Combine(this.folder, "missing.gtxs");
+            Assert.Equal(string.Empty, generator.GetReport(Select(alarms), out string status));
+            Assert.Contains(CommonUtilityData.GTXSFileIsInvalid, status);
+
+            this.settings.ProjectSetting.ProjectFilePath = this.Write("locked.gtxs", "GTXS\nUSER|admin\nPASSWORD|right\n");
+            this.settings.ProjectSetting.ProjectFileUserName = "admin";
+            this.settings.ProjectSetting.ProjectFilePassword = CommonUtilityFunctions.GetEncryptedPassword("wrong");
+            Assert.False(generator.ConvertToPDF(new GTOutputData { FileName = alarms, FileContents = Alarms }, this.Output, out status));
+            Assert.Contains(CommonUtilityData.ProjectCredentailsIncorrect_EN, status);
+            Assert.StartsWith("run2.G2A : " + CommonUtilityData.ProjectCredentailsIncorrect_EN, Assert.Single(this.errorMessages));
+            Assert.False(File.Exists(Path.Combine(this.Output, "G2A", "run2.pdf")));
+
+            this.settings.ProjectSetting.G2ASelectedLanguage = CommonUtilityData.ProjectSettingJapaneseLanguage_en;
+            Assert.Equal(string.Empty, generator.GetReport(Select(alarms), out status));
+            Assert.Contains(CommonUtilityData.ProjectCredentailsIncorrect_JP, status);
+        }
+    }
+
+    public class AutoModeTimerTests : ReportRunFixture
+    {
+        private readonly string originalProgramDataPath = CommonUtilityData.ProgramDataPath;
+
+        public override void Dispose()
+        {
+            CommonUtilityData.ProgramDataPath = this.originalProgramDataPath;
+            ToolAutoModeSettingData.Instance.AutoModeConfigData = null;
+            base.Dispose();
+        }
+
+        private static AutoModeConfig Schedule(IntervalMode mode, DateTime next)
+        {
+            var config = new AutoModeConfig { NextExecutionTime = next };
+            config.AutoModeSettings.SelectedIntervalMode = mode;
+            return config;
+        }
+
+        [Fact]
+        public void DailyAndMonthlySchedulesAreNextDueAfterTheirInterval()
+        {
+            AutoModeConfig everyTwoDays = Schedule(IntervalMode.Daily, new DateTime(2024, 1, 1, 9, 0, 0));
+            everyTwoDays.AutoModeSettings.RecurNoOfDays = 2;
+            AutoModeTimer.AdvanceSchedule(everyTwoDays, new DateTime(2024, 1, 1, 9, 0, 30));
+            Assert.Equal(new DateTime(2024, 1, 3, 9, 0, 0), AutoModeTimer.GetDueTime(everyTwoDays));
+
+            AutoModeConfig everyFiveAndAHalfHours = Schedule(IntervalMode.Daily, new DateTime(2024, 1, 1, 20, 0, 0));
+            everyFiveAndAHalfHours.AutoModeSettings.DailyIntervalMode = DailyIntervalMode.EveryXHours;
+            everyFiveAndAHalfHours.AutoModeSettings.EveryXHours = 5;
+            everyFiveAndAHalfHours.AutoModeSettings.EveryXMinutes = 30;
+            everyFiveAndAHalfHours.AutoModeSettings.RecurNoOfDays = 2;
+            AutoModeTimer.AdvanceSchedule(everyFiveAndAHalfHours, new DateTime(2024, 1, 1, 20, 0, 5));
+            Assert.Equal(new DateTime(2024, 1, 3, 1, 30, 0), AutoModeTimer.GetDueTime(everyFiveAndAHalfHours));
+
+            AutoModeConfig monthlyOn31st = Schedule(IntervalMode.Monthly, new DateTime(2024, 1, 31, 9, 0, 0));
+            monthlyOn31st.AutoModeSettings.DayOfMonth = 31;
+            monthlyOn31st.AutoModeSettings.RunAtTime = new TimeSpan(9, 0, 0);
+            AutoModeTimer.AdvanceSchedule(monthlyOn31st, new DateTime(2024, 1, 31, 9, 1, 0));
+            Assert.Equal(new DateTime(2024, 2, 29, 9, 0, 0), AutoModeTimer.GetDueTime(monthlyOn31st));
+            AutoModeTimer.AdvanceSchedule(monthlyOn31st, new DateTime(2024, 2, 29, 9, 1, 0));
+            Assert.Equal(new DateTime(2024, 3, 31, 9, 0, 0), AutoModeTimer.GetDueTime(monthlyOn31st));
+        }
+
+        [Fact]
+        public void AWeeklyScheduleIsNextDueOnTheEarliestOfItsDays()
+        {
+            AutoModeConfig config = Schedule(IntervalMode.Weekly, DateTime.MinValue);
+            config.AutoModeSettings.RecurNoOfWeek = 2;
+            config.AutoModeSettings.Weeks.Monday = true;
+            config.AutoModeSettings.Weeks.Thursday = true;
+            config.NextExecutionTimeMonday = new DateTime(2024, 1, 1, 9, 0, 0);
+            config.NextExecutionTimeThursday = new DateTime(2024, 1, 4, 9, 0, 0);
+            config.NextExecutionTimeFriday = new DateTime(2024, 1, 2, 9, 0, 0);
+            Assert.Equal(new DateTime(2024, 1, 1, 9, 0, 0), AutoModeTimer.GetDueTime(config));
+
+            AutoModeTimer.AdvanceSchedule(config, new DateTime(2024, 1, 1, 9, 0, 10));
+            Assert.Equal(new DateTime(2024, 1, 4, 9, 0, 0), AutoModeTimer.GetDueTime(config));
+            AutoModeTimer.AdvanceSchedule(config, new DateTime(2024, 1, 4, 9, 0, 10));
+            Assert.Equal(new DateTime(2024, 1, 15, 9, 0, 0), AutoModeTimer.GetDueTime(config));
+            Assert.Equal(new DateTime(2024, 1, 18, 9, 0, 0), config.NextExecutionTimeThursday);
+        }
+
+        [Fact]
+        public void ADueScheduleConvertsTheInputFolderAndMarksTheRunInTheAutoModeFile()
+        {
+            CommonUtilityData.ProgramDataPath = this.folder + Path.DirectorySeparatorChar;
+            ConfigFileIo.InstallDefaultSettingsFiles();
+            DateTime now = new DateTime(2024, 6, 3, 9, 0, 20);
+            AutoModeConfig config = AutoModeSettingFileIO.ReadUserFile();
+            config.AutoModeSettings.AutoModeEnable = true;
+            config.AutoModeSettings.EndDateTime = now.AddDays(1);
+            config.NextExecutionTime = new DateTime(2024, 6, 3, 9, 0, 0);
+            ToolAutoModeSettingData.Instance.AutoModeConfigData = config;
+            this.settings.FolderDialogData.InputFolderPath = this.folder;
+            this.settings.FolderDialogData.OutputFolderPath = new OutputFolderPath { Path = this.Output, PathType = OutputPathType.Custom };
+            this.Write("shift.G2R", "G2R\nNO|VALUE\n1|AutoRow\n");
+            bool markedWhileConverting = false;
+            bool statusLogAsked = false;
+            Messenger.Default.Register<NotificationMessage<string>>(this, CommonUtilityData.TokenUpdatePDFStatus, m => markedWhileConverting = AutoModeSettingFileIO.ReadUserFile().IsConversionRunninginAutoMode);
+            Messenger.Default.Register<NotificationMessage<string>>(this, "Token_SaveStatusLoogInAutoMode", m => statusLogAsked = true);
+
+            Assert.True(AutoModeTimer.RunIfDue(now));
+
+            Assert.Contains("AutoRow", Text(Path.Combine(this.Output, "G2R", "shift.pdf"), null));
+            Assert.True(markedWhileConverting);
+            Assert.True(statusLogAsked);
+            AutoModeConfig saved = AutoModeSettingFileIO.ReadUserFile();
+            Assert.False(saved.IsConversionRunninginAutoMode);
+            Assert.Equal(now, saved.LastExecutionStartedOn);
+            Assert.Equal(new DateTime(2024, 6, 4, 9, 0, 0), saved.NextExecutionTime);
+            Assert.False(AutoModeTimer.RunIfDue(now.AddHours(1)));
+        }
+    }
+}
