@@ -11,10 +11,6 @@ using Utiities;
 using Utilities;
 using Xunit;
 
-// The tests of this assembly share CommonUtilityData.ProgramDataPath and the tool's environment:
-// one at a time.
-[assembly: CollectionBehavior(DisableTestParallelization = true)]
-
 namespace MelbeFen.Tests
 {
     /// <summary>
