@@ -17,5 +17,11 @@ namespace GTReportConverter
         {
             throw new NotSupportedException();
         }
+
+        // issue 15 writes the engine
+        public bool ConvertToPDF(GTOutputData outputData, string destinationPath, out string status)
+        {
+            throw new NotSupportedException();
+        }
     }
 }

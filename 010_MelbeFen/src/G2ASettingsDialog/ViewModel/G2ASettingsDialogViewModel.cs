@@ -836,7 +836,7 @@ namespace MelbeFen.G2ASettingsDialog.ViewModel
             // cursor is put back just before returning.
             System.Windows.Forms.Cursor currentCursor = System.Windows.Forms.Cursor.Current;
             System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.WaitCursor;
-            CLIHelper cliHelper = new CLIHelper(CommonUtilityData.DataTransferToolPath);
+            CLIHelper cliHelper = new CLIHelper(CommonUtilityData.RcConverterToolPath);
             bool comtainsError = false;
             // A placeholder input file for the converter is created in the temporary reports
             // folder, so the trial conversion has something to process. Any failure to create it
