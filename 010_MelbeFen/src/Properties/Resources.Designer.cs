@@ -226,6 +226,8 @@ namespace MelbeFen.Properties
 
         internal static string LogProfileUser => ResourceManager.GetString("LogProfileUser", Culture);
 
+        internal static string LoginFailed_ErrMsg => ResourceManager.GetString("LoginFailed_ErrMsg", Culture);
+
         internal static string LogoFileNotPresentError1 => ResourceManager.GetString("LogoFileNotPresentError1", Culture);
 
         internal static string LogoFileNotPresentError2 => ResourceManager.GetString("LogoFileNotPresentError2", Culture);
@@ -288,6 +290,8 @@ namespace MelbeFen.Properties
 
         internal static string NoSignatureFile_ErrMsg => ResourceManager.GetString("NoSignatureFile_ErrMsg", Culture);
 
+        internal static string OldPasswordWrong_ErrMsg => ResourceManager.GetString("OldPasswordWrong_ErrMsg", Culture);
+
         internal static string OnePageTooltip => ResourceManager.GetString("OnePageTooltip", Culture);
 
         internal static string OpenContextMenuString => ResourceManager.GetString("OpenContextMenuString", Culture);
@@ -295,6 +299,8 @@ namespace MelbeFen.Properties
         internal static string OpenFileDialogTitle => ResourceManager.GetString("OpenFileDialogTitle", Culture);
 
         internal static string OutPutPathLong_ErrMsg => ResourceManager.GetString("OutPutPathLong_ErrMsg", Culture);
+
+        internal static string PDFOverwrite_InfoMsg => ResourceManager.GetString("PDFOverwrite_InfoMsg", Culture);
 
         internal static string PDFPassword_ErrMsg => ResourceManager.GetString("PDFPassword_ErrMsg", Culture);
 
@@ -327,6 +333,8 @@ namespace MelbeFen.Properties
         internal static string PasswordIV => ResourceManager.GetString("PasswordIV", Culture);
 
         internal static string PasswordKEY => ResourceManager.GetString("PasswordKEY", Culture);
+
+        internal static string PasswordMismatch_ErrMsg => ResourceManager.GetString("PasswordMismatch_ErrMsg", Culture);
 
         internal static string PasswordValidation_ErrMsg => ResourceManager.GetString("PasswordValidation_ErrMsg", Culture);
 

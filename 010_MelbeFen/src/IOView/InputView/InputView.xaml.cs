@@ -1,11 +1,18 @@
+using GalaSoft.MvvmLight.Messaging;
 using System.Windows.Controls;
 
 namespace MelbeFen.IOView.InputView
 {
     /// <summary>
-    /// Input folder row of the main window. Compile shell: the view comes with the views.
+    /// Interaction logic for InputView.xaml: the input folder row of the main window.
     /// </summary>
-    public class InputView : UserControl
+    public partial class InputView : UserControl
     {
+        public InputView()
+        {
+            InitializeComponent();
+            // The input folder checks send "DoFocus" after an error, so the path can be corrected.
+            Messenger.Default.Register<string>(this, "DoFocus", message => txtInputFolder.Focus());
+        }
     }
 }

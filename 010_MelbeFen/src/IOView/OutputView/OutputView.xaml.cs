@@ -3,9 +3,14 @@ using System.Windows.Controls;
 namespace MelbeFen.IOView.OutputView
 {
     /// <summary>
-    /// Output folder row of the main window. Compile shell: the view comes with the views.
+    /// Interaction logic for OutputView.xaml: the output folder row and the Convert button of the
+    /// main window.
     /// </summary>
-    public class OutputView : UserControl
+    public partial class OutputView : UserControl
     {
+        public OutputView()
+        {
+            InitializeComponent();
+        }
     }
 }

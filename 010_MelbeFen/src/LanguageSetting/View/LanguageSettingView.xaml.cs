@@ -4,12 +4,13 @@ using MelbeFen.LanguageSetting.ViewModel;
 namespace MelbeFen.LanguageSetting.View
 {
     /// <summary>
-    /// Language dialog. Compile shell: the view comes with the views.
+    /// Interaction logic for LanguageSettingView.xaml
     /// </summary>
-    public class LanguageSettingView : Window
+    public partial class LanguageSettingView : Window
     {
         public LanguageSettingView(LanguageSettingViewModel viewModel)
         {
+            InitializeComponent();
             DataContext = viewModel;
         }
     }

@@ -227,7 +227,7 @@ namespace MelbeFen.MainWindow.ViewModel
         /// Save config file when tool is closed.
         /// </summary>
 
-        private static void SaveConfigFile()
+        internal static void SaveConfigFile()
         {
             // Only UnauthorizedAccessException is caught here. Other IO errors reach the caller,
             // and OnClosing logs them.

@@ -3,16 +3,13 @@ using System.Windows;
 namespace MelbeFen.ProgressBar.View
 {
     /// <summary>
-    /// Progress window of a conversion. Compile shell: the view comes with the views.
+    /// Interaction logic for ProgressBarView.xaml: the progress window of a conversion.
     /// </summary>
-    public class ProgressBarView : Window
+    public partial class ProgressBarView : Window
     {
-    }
-
-    /// <summary>
-    /// Wait window. Compile shell: the view comes with the views.
-    /// </summary>
-    public class ProgressIndicator : Window
-    {
+        public ProgressBarView()
+        {
+            InitializeComponent();
+        }
     }
 }

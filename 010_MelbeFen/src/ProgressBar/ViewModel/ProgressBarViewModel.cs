@@ -5,8 +5,8 @@ using Model.Progress;
 namespace MelbeFen.ProgressBar.ViewModel
 {
     /// <summary>
-    /// Progress window of a conversion. Compile shell: the constructor the main window calls;
-    /// the rest comes with the conversion.
+    /// Progress window of a conversion. The main window opens and closes it (through
+    /// CustomService) when this view model raises its progress events.
     /// </summary>
     public class ProgressBarViewModel : ViewModelBase
     {
@@ -19,10 +19,20 @@ namespace MelbeFen.ProgressBar.ViewModel
         }
 
         public ProgressBarModel ProgressBarModel { get; }
+
+        internal void ShowProgress()
+        {
+            mainWindowViewModel.RaiseProgressStartEvent();
+        }
+
+        internal void CloseProgress()
+        {
+            mainWindowViewModel.RaiseProgressEndEvent();
+        }
     }
 
     /// <summary>
-    /// Wait window of the main window. Compile shell: the constructor the main window calls.
+    /// Wait window of the main window (CustomService.ShowWaitCursor); it shows no data of its own.
     /// </summary>
     public class ProgressIndicatorViewModel : ViewModelBase
     {

@@ -571,6 +571,9 @@ namespace MelbeFen.ToolbarView.ViewModel
 			{
 				SetPermissionForAdmin();
 			}
+			// The commands are built anew on each read: the bound buttons read them again, so
+			// their can-execute follows the new role.
+			RaisePropertyChanged(string.Empty);
 		}
 
 		/// <summary>
