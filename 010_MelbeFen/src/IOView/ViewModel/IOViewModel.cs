@@ -233,6 +233,9 @@ namespace MelbeFen.IOView.ViewModel
                 return;
             }
 
+            // The explorer joins folder and file names as text and as full paths; both match once
+            // the folder is a full path.
+            path = Path.GetFullPath(path);
             inputFolderPath = path;
             EnterKeyPressed = true;
             RaisePropertyChanged(nameof(InputFolderPath));
