@@ -211,7 +211,9 @@ namespace NormeTra.UaServer
                     if (!variable) goto default;
                     lock (m_nodes)
                     {
-                        return new DataValue(new Variant(node.ValueSource != null ? node.ValueSource() : node.Value), node.Timestamp) { ServerTimestamp = DateTime.UtcNow };
+                        // a computed value is as of this read.
+                        DateTime now = DateTime.UtcNow;
+                        return new DataValue(new Variant(node.ValueSource != null ? node.ValueSource() : node.Value), node.ValueSource != null ? now : node.Timestamp) { ServerTimestamp = now };
                     }
                 case Attributes.DataType: if (!variable) goto default; value = node.DataType ?? new NodeId(24); break;
                 case Attributes.ValueRank: if (!variable) goto default; value = node.ValueRank; break;
