@@ -315,6 +315,13 @@ namespace galteTo
 
             SetDropDown();
 
+            // Mono raises DropDown without opening a list that was empty: open it once the endpoints are in
+            // (where the list is already open, as on Windows, nothing happens).
+            BeginInvoke((MethodInvoker)delegate
+            {
+                if (!UrlCB.DroppedDown && UrlCB.Items.Count > 0) UrlCB.DroppedDown = true;
+            });
+
             this.Cursor = Cursors.Default;
         }
 
