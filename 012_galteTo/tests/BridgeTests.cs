@@ -1,4 +1,6 @@
 using System;
+using System.Collections.Generic;
+using System.Diagnostics;
 using System.IO;
 using System.Reflection;
 using System.Text;
@@ -15,28 +17,36 @@ namespace galteTo.Tests
 {
     /// <summary>
     /// The main window against 017's valberel server (a Mono process on a free loopback port): a saved DDE configuration
-    /// is loaded at start (-dpath), connects and subscribes its item; a DDE client in the test talks to the window's
-    /// DDE server.
+    /// is loaded at start (-dpath), connects and subscribes its item; DDE clients talk to the window's DDE server, from
+    /// another process (the DDE client program) and from the test.
     /// </summary>
     public class BridgeTests
     {
         private const string Item = "DDE3.Value";
 
         [Fact]
-        public void SavedConfigurationConnectsAndServesTheValueToDdeClients()
+        public void SavedConfigurationConnectsAndServesTheValueToDdeClientsOfOtherProcesses()
         {
             using (Bridge bridge = new Bridge())
+            using (ClientProcess client = new ClientProcess())
             {
-                string advised = null;
-                bridge.Client.Advise += (sender, e) => advised = Encoding.ASCII.GetString(e.Data);
-                bridge.Client.StartAdvise(Item, 1);
+                client.Send("connect galteTo TagValue");
+                Assert.True(PumpUntil(() => client.HasLine("connected to galteTo|TagValue")), client.Output);
+                client.Send("advise " + Item);
+                Assert.True(PumpUntil(() => client.HasLine("advising " + Item + " (Enter stops)")), client.Output);
 
+                // the value comes from the server once connected, and the advise loop delivers it.
                 bridge.Show();
-                Assert.True(PumpUntil(() => advised != null), "no advise:\n" + bridge.Server.Output);
-
-                Assert.Equal("1234.56", advised);
-                Assert.Equal("1234.56", Encoding.ASCII.GetString(bridge.Client.Request(Item, 1)));
+                Assert.True(PumpUntil(() => client.HasLine(Item + ": 1234.56")), "no advise:\n" + client.Output + "\n" + bridge.Server.Output);
+                client.Send("");
+                Assert.True(PumpUntil(() => client.HasLine("stopped")), client.Output);
+                client.Send("request " + Item);
+                Assert.True(PumpUntil(() => client.HasLine("1234.56")), client.Output);
                 Assert.Equal("", Encoding.ASCII.GetString(bridge.Client.Request("DDE3.Unknown", 1)));
+
+                // a poked number is written to the server.
+                client.Send("pokeblock " + Item + " 7.25");
+                Assert.True(bridge.Server.WaitForOutput("Write Value: 7.25, NodeId: ns=2;i=6010", 10000), client.Output + "\n" + bridge.Server.Output);
 
                 // the export writes what is connected and served now; the saved DDE id stays.
                 string exportPath = Path.Combine(bridge.Folder, "export.xml");
@@ -48,6 +58,24 @@ namespace galteTo.Tests
                 CDdeData data = exported.cClnDdeConfig.DdeSetting[0].DdeGroup[0].DdeData[0];
                 Assert.Equal(Item, data.DdeId);
                 Assert.Equal("ns=2;i=6010", data.TagNodeID);
+            }
+        }
+
+        [Fact]
+        public void FirstDropDownListsTheEndpoints()
+        {
+            using (Bridge bridge = new Bridge(false))
+            {
+                bridge.Show();
+                ((TextBox)bridge.Form.Controls.Find("NodeTB", true)[0]).Text = "localhost:" + bridge.Server.Port;
+                ComboBox endpoints = (ComboBox)bridge.Form.Controls.Find("UrlCB", true)[0];
+
+                // a click on the empty list.
+                typeof(Control).GetMethod("OnMouseDown", BindingFlags.Instance | BindingFlags.NonPublic)
+                    .Invoke(endpoints, new object[] { new MouseEventArgs(MouseButtons.Left, 1, 5, 5, 0) });
+
+                Assert.True(PumpUntil(() => endpoints.DroppedDown), "not dropped down");
+                Assert.StartsWith("valberel [None, None] [", endpoints.Items[0].ToString());
             }
         }
 
@@ -141,15 +169,17 @@ namespace galteTo.Tests
         }
 
         /// <summary>
-        /// valberel, a saved configuration with ns=2;i=6010 as DDE3.Value, the main window started with it
-        /// (not shown yet) and a DDE client connected to the window's DDE server.
+        /// valberel, a saved configuration with ns=2;i=6010 as DDE3.Value, the main window started with it (without it
+        /// when loadSaved is false; not shown yet) and a DDE client of the test connected to the window's DDE server.
         /// </summary>
         private sealed class Bridge : IDisposable
         {
-            public Bridge()
+            public Bridge(bool loadSaved = true)
             {
                 Server = new ServerProcess("valberel.exe", 2);
                 Folder = Directory.CreateDirectory(Path.Combine(Path.GetTempPath(), "galteto-" + Guid.NewGuid().ToString("N"))).FullName;
+                // the DDE service is registered in the test's own folder, which the client program inherits.
+                Environment.SetEnvironmentVariable("NDDE_SERVICES", Folder);
 
                 CClnDdeConfigMgr saved = new CClnDdeConfigMgr();
                 // the node as typed in the window: host and port.
@@ -161,7 +191,7 @@ namespace galteTo.Tests
                 string configPath = Path.Combine(Folder, "ClnDdeConfigInfo.xml");
                 Assert.True(saved.fnWriteXmlSetting(configPath));
 
-                Program.m_options = new Program.mnCommandOptions { stOptDPath = configPath };
+                Program.m_options = new Program.mnCommandOptions { stOptDPath = loadSaved ? configPath : "" };
                 Form = new MainForm(TestApplication.Started);
                 Client = new DdeClient(mnOPCDDEServer.SERVICE_NAME, mnOPCDDEServer.TOPIC_TAGVALUE);
                 Client.Connect();
@@ -186,6 +216,53 @@ namespace galteTo.Tests
                 Server.Dispose();
                 Directory.Delete(Folder, true);
             }
+        }
+    }
+
+    /// <summary>
+    /// The DDE client program (stubs/NDde/DdeConsole) as another process: command lines in, lines out.
+    /// </summary>
+    sealed class ClientProcess : IDisposable
+    {
+        private readonly Process m_process;
+        private readonly List<string> m_lines = new List<string>();
+
+        public ClientProcess()
+        {
+            string exe = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "DdeConsole.exe");
+            m_process = Process.Start(new ProcessStartInfo("mono", "\"" + exe + "\"")
+            {
+                UseShellExecute = false,
+                RedirectStandardInput = true,
+                RedirectStandardOutput = true
+            });
+            m_process.OutputDataReceived += (sender, e) =>
+            {
+                if (e.Data != null) lock (m_lines) m_lines.Add(e.Data);
+            };
+            m_process.BeginOutputReadLine();
+        }
+
+        public string Output
+        {
+            get { lock (m_lines) return String.Join("\n", m_lines); }
+        }
+
+        public bool HasLine(string line)
+        {
+            lock (m_lines) return m_lines.Contains(line);
+        }
+
+        public void Send(string line)
+        {
+            m_process.StandardInput.WriteLine(line);
+        }
+
+        public void Dispose()
+        {
+            Send("quit");
+            if (!m_process.WaitForExit(10000)) m_process.Kill();
+            m_process.Dispose();
         }
     }
 

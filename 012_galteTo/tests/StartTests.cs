@@ -53,6 +53,8 @@ namespace galteTo.Tests
             // the client certificate store lies under the user's data folder.
             info.EnvironmentVariables["HOME"] = folder;
             info.EnvironmentVariables["XDG_DATA_HOME"] = Path.Combine(folder, "data");
+            // its DDE service is registered in the test's folder.
+            info.EnvironmentVariables["NDDE_SERVICES"] = folder;
             return Process.Start(info);
         }
     }

@@ -1,13 +1,15 @@
 // Stand-in for the NDde library's DDE server (NDde.Server.DdeServer over the Windows DDEML). There is no DDEML here:
-// a server registers its service name in a table of this process, and DdeClient (NDde.Client) finds it there and
-// opens conversations, requests, pokes, executes and advise loops on it by direct calls. No window messages, no
-// clipboard formats beyond the number the caller passes.
+// Register listens on a loopback port and publishes it under the service name (DdeChannel.cs), where a DdeClient
+// (NDde.Client) of any process on this machine finds it. Each client connection is one conversation: connect with
+// service and topic, requests, pokes, executes and advise loops reach the overrides, and Advise pushes the data of
+// OnAdvise to the clients that advise the item. The overrides run one at a time, as on DDEML's one thread. No window
+// messages, no clipboard formats beyond the number the caller passes.
 using System;
 using System.Collections.Generic;
-
-namespace NDde
-{
-}
+using System.IO;
+using System.Net;
+using System.Net.Sockets;
+using System.Threading;
 
 namespace NDde.Server
 {
@@ -16,28 +18,30 @@ namespace NDde.Server
     {
         private static long s_lastHandle;
 
-        internal DdeConversation(string service, string topic)
+        internal DdeConversation(string service, string topic, DdeChannel channel)
         {
             Service = service;
             Topic = topic;
-            Handle = new IntPtr(System.Threading.Interlocked.Increment(ref s_lastHandle));
+            Channel = channel;
+            Handle = new IntPtr(Interlocked.Increment(ref s_lastHandle));
         }
 
         public IntPtr Handle { get; private set; }
         public string Service { get; private set; }
         public string Topic { get; private set; }
 
-        /// <summary>Advise loops of this conversation: item name to clipboard format and client callback.</summary>
-        internal readonly Dictionary<string, KeyValuePair<int, Action<string, byte[]>>> AdviseLoops =
-            new Dictionary<string, KeyValuePair<int, Action<string, byte[]>>>();
+        internal DdeChannel Channel { get; private set; }
+
+        /// <summary>Advise loops of this conversation: item name to clipboard format.</summary>
+        internal readonly Dictionary<string, int> AdviseLoops = new Dictionary<string, int>();
     }
 
     public abstract class DdeServer : IDisposable
     {
-        private static readonly Dictionary<string, DdeServer> s_registered =
-            new Dictionary<string, DdeServer>(StringComparer.OrdinalIgnoreCase);
-
         private readonly List<DdeConversation> m_conversations = new List<DdeConversation>();
+        /// <summary>Held while an override runs.</summary>
+        private readonly object m_sync = new object();
+        private TcpListener m_listener;
 
         protected DdeServer(string service)
         {
@@ -48,18 +52,26 @@ namespace NDde.Server
 
         public bool IsRegistered { get; private set; }
 
-        /// <summary>Makes the service name known to clients; a name held by another server is refused.</summary>
+        /// <summary>
+        /// Makes the service name known to clients; a name that a running server holds is refused. A name left behind
+        /// by a server whose process ended is taken over.
+        /// </summary>
         public virtual void Register()
         {
-            lock (s_registered)
+            lock (m_sync)
             {
-                DdeServer current;
-                if (s_registered.TryGetValue(Service, out current) && current != this)
+                if (IsRegistered) return;
+                if (IsServed(Service))
                 {
                     throw new InvalidOperationException("The service " + Service + " is already registered.");
                 }
-                s_registered[Service] = this;
+
+                TcpListener listener = new TcpListener(IPAddress.Loopback, 0);
+                listener.Start();
+                File.WriteAllText(DdeChannel.ServicePath(Service), ((IPEndPoint)listener.LocalEndpoint).Port.ToString());
+                m_listener = listener;
                 IsRegistered = true;
+                new Thread(() => Accept(listener)) { IsBackground = true, Name = "DDE server " + Service }.Start();
             }
         }
 
@@ -67,38 +79,48 @@ namespace NDde.Server
         public virtual void Unregister()
         {
             DdeConversation[] open;
-            lock (s_registered)
+            lock (m_sync)
             {
-                DdeServer current;
-                if (s_registered.TryGetValue(Service, out current) && current == this)
+                if (m_listener != null)
                 {
-                    s_registered.Remove(Service);
+                    m_listener.Stop();
+                    m_listener = null;
+                    File.Delete(DdeChannel.ServicePath(Service));
                 }
                 IsRegistered = false;
                 open = m_conversations.ToArray();
                 m_conversations.Clear();
+                foreach (DdeConversation conversation in open)
+                {
+                    OnDisconnect(conversation);
+                }
             }
             foreach (DdeConversation conversation in open)
             {
-                OnDisconnect(conversation);
+                conversation.Channel.Dispose();
             }
         }
 
         /// <summary>Tells every advise loop on topic/item that the item changed: OnAdvise gives the data that each client receives.</summary>
         public void Advise(string topic, string item)
         {
-            foreach (DdeConversation conversation in Conversations())
+            lock (m_sync)
             {
-                KeyValuePair<int, Action<string, byte[]>> loop;
-                if (!string.Equals(conversation.Topic, topic, StringComparison.OrdinalIgnoreCase)) continue;
-                lock (conversation.AdviseLoops)
+                foreach (DdeConversation conversation in m_conversations)
                 {
-                    if (!conversation.AdviseLoops.TryGetValue(item, out loop)) continue;
-                }
-                byte[] data = OnAdvise(topic, item, loop.Key);
-                if (data != null)
-                {
-                    loop.Value(item, data);
+                    int format;
+                    if (!string.Equals(conversation.Topic, topic, StringComparison.OrdinalIgnoreCase)) continue;
+                    if (!conversation.AdviseLoops.TryGetValue(item, out format)) continue;
+                    byte[] data = OnAdvise(topic, item, format);
+                    if (data == null) continue;
+                    try
+                    {
+                        conversation.Channel.Send(new DdeMessage { Operation = DdeOperation.Advise, Name = item, Format = format, Data = data });
+                    }
+                    catch (IOException)
+                    {
+                        // the client is gone: its connection ends the conversation.
+                    }
                 }
             }
         }
@@ -126,90 +148,148 @@ namespace NDde.Server
         protected virtual RequestResult OnRequest(DdeConversation conversation, string item, int format) { return RequestResult.NotProcessed; }
         protected virtual byte[] OnAdvise(string topic, string item, int format) { return null; }
 
-        private DdeConversation[] Conversations()
+        /// <summary>
+        /// Whether a running server answers for the service at the port registered for it.
+        /// </summary>
+        private static bool IsServed(string service)
         {
-            lock (s_registered)
+            using (DdeChannel channel = DdeChannel.Open(service))
             {
-                return m_conversations.ToArray();
+                if (channel == null) return false;
+                try
+                {
+                    channel.Send(new DdeMessage { Operation = DdeOperation.Hello, Name = service });
+                    return channel.Receive().Format == 1;
+                }
+                catch (IOException)
+                {
+                    return false;
+                }
             }
         }
 
-        // Entry points of the client side (NDde.Client.DdeClient).
-
-        internal static DdeConversation Connect(string service, string topic, out DdeServer server)
+        private void Accept(TcpListener listener)
         {
-            lock (s_registered)
+            try
             {
-                if (!s_registered.TryGetValue(service, out server))
+                while (true)
                 {
-                    throw new InvalidOperationException("No DDE server registers the service " + service + ".");
+                    DdeChannel channel = new DdeChannel(listener.AcceptTcpClient());
+                    new Thread(() => Serve(channel)) { IsBackground = true, Name = "DDE conversation " + Service }.Start();
                 }
             }
-            if (!server.OnBeforeConnect(topic))
+            catch (Exception exception) when (exception is SocketException || exception is ObjectDisposedException || exception is InvalidOperationException)
             {
-                throw new InvalidOperationException("The server refused the topic " + topic + ".");
+                // Unregister stopped the listener.
             }
-            DdeConversation conversation = new DdeConversation(service, topic);
-            lock (s_registered)
+        }
+
+        /// <summary>
+        /// Answers the messages of one client connection until it closes; its conversation then ends.
+        /// </summary>
+        private void Serve(DdeChannel channel)
+        {
+            DdeConversation conversation = null;
+            try
             {
-                server.m_conversations.Add(conversation);
+                while (true)
+                {
+                    DdeMessage message = channel.Receive();
+                    DdeMessage reply = new DdeMessage { Operation = DdeOperation.Reply };
+                    lock (m_sync)
+                    {
+                        if (message.Operation == DdeOperation.Hello)
+                        {
+                            reply.Format = string.Equals(message.Name, Service, StringComparison.OrdinalIgnoreCase) ? 1 : 0;
+                        }
+                        else if (message.Operation == DdeOperation.Connect)
+                        {
+                            conversation = Connect(channel, message.Name, message.Value, reply);
+                        }
+                        else if (conversation == null)
+                        {
+                            reply.Name = "The client is not connected.";
+                        }
+                        else
+                        {
+                            Answer(conversation, message, reply);
+                        }
+                    }
+                    channel.Send(reply);
+                }
             }
-            server.OnAfterConnect(conversation);
+            catch (IOException)
+            {
+            }
+            catch (ObjectDisposedException)
+            {
+            }
+            finally
+            {
+                if (conversation != null) Disconnect(conversation);
+                channel.Dispose();
+            }
+        }
+
+        private DdeConversation Connect(DdeChannel channel, string service, string topic, DdeMessage reply)
+        {
+            if (!IsRegistered || !string.Equals(service, Service, StringComparison.OrdinalIgnoreCase))
+            {
+                reply.Name = "No DDE server registers the service " + service + ".";
+                return null;
+            }
+            if (!OnBeforeConnect(topic))
+            {
+                reply.Name = "The server refused the topic " + topic + ".";
+                return null;
+            }
+            DdeConversation conversation = new DdeConversation(Service, topic, channel);
+            m_conversations.Add(conversation);
+            OnAfterConnect(conversation);
+            reply.Format = 1;
             return conversation;
         }
 
-        internal void Disconnect(DdeConversation conversation)
+        private void Disconnect(DdeConversation conversation)
         {
-            bool removed;
-            lock (s_registered)
+            lock (m_sync)
             {
-                removed = m_conversations.Remove(conversation);
-            }
-            if (removed)
-            {
-                OnDisconnect(conversation);
+                if (m_conversations.Remove(conversation))
+                {
+                    OnDisconnect(conversation);
+                }
             }
         }
 
-        internal RequestResult Request(DdeConversation conversation, string item, int format)
+        /// <summary>
+        /// Hands a request, poke, execute or advise start/stop to its override; reply.Format 1 when processed.
+        /// </summary>
+        private void Answer(DdeConversation conversation, DdeMessage message, DdeMessage reply)
         {
-            return OnRequest(conversation, item, format);
-        }
-
-        internal PokeResult Poke(DdeConversation conversation, string item, byte[] data, int format)
-        {
-            return OnPoke(conversation, item, data, format);
-        }
-
-        internal ExecuteResult Execute(DdeConversation conversation, string command)
-        {
-            return OnExecute(conversation, command);
-        }
-
-        internal bool StartAdvise(DdeConversation conversation, string item, int format, Action<string, byte[]> callback)
-        {
-            if (!OnStartAdvise(conversation, item, format))
+            bool processed = false;
+            switch (message.Operation)
             {
-                return false;
+                case DdeOperation.Request:
+                    RequestResult result = OnRequest(conversation, message.Name, message.Format);
+                    processed = result.Processed;
+                    reply.Data = result.Data;
+                    break;
+                case DdeOperation.Poke:
+                    processed = OnPoke(conversation, message.Name, message.Data, message.Format).IsProcessed;
+                    break;
+                case DdeOperation.Execute:
+                    processed = OnExecute(conversation, message.Name).IsProcessed;
+                    break;
+                case DdeOperation.StartAdvise:
+                    processed = OnStartAdvise(conversation, message.Name, message.Format);
+                    if (processed) conversation.AdviseLoops[message.Name] = message.Format;
+                    break;
+                case DdeOperation.StopAdvise:
+                    if (conversation.AdviseLoops.Remove(message.Name)) OnStopAdvise(conversation, message.Name);
+                    processed = true;
+                    break;
             }
-            lock (conversation.AdviseLoops)
-            {
-                conversation.AdviseLoops[item] = new KeyValuePair<int, Action<string, byte[]>>(format, callback);
-            }
-            return true;
-        }
-
-        internal void StopAdvise(DdeConversation conversation, string item)
-        {
-            bool removed;
-            lock (conversation.AdviseLoops)
-            {
-                removed = conversation.AdviseLoops.Remove(item);
-            }
-            if (removed)
-            {
-                OnStopAdvise(conversation, item);
-            }
+            reply.Format = processed ? 1 : 0;
         }
 
         /// <summary>Answer to a request: the data, or NotProcessed.</summary>
