@@ -40,8 +40,8 @@ INSERT INTO tblCustomer (CNo, FirstName, LastName, Address, Phone, `E-Mail`, Com
 
 -- Resources with their operations, buffers and buffer positions; topology.
 INSERT INTO tblResource (ResourceID, ResourceName, Description, PlcType, IP, Picture, ParallelProcessing, WebPage, DefaultBrowser, TopologyType) VALUES
-  (1, 'Store', 'High-bay store', 1, '127.0.0.1', '', 0, '', 0, 1),
-  (2, 'Drilling', 'Drilling station', 1, '127.0.0.1', '', 0, '', 0, 1);
+  (1, 'Store', 'High-bay store', 1, '127.0.0.1', 'Pictures/Default/Empty.png', 0, '', 0, 1),
+  (2, 'Drilling', 'Drilling station', 1, '127.0.0.1', 'Pictures/Default/Empty.png', 0, '', 0, 1);
 INSERT INTO tblOperation (OpNo, Description, Type, Short) VALUES
   (210, 'Release part from store', 1, 'Release'), (211, 'Store part', 1, 'Store'), (510, 'Drill', 1, 'Drill'), (1010, 'Injection', 5, 'Inject');
 INSERT INTO tblOperationParameter (OpNo, ParameterNo, Description, DataType, LowLimit, HighLimit, ParameterType, Parameter, QuerryChooseParameter, ValueType, StringLength) VALUES
@@ -106,3 +106,46 @@ INSERT INTO tblSqlQuery (MClass, MNo, Short, Description, SqlString, AnswerParam
   (101, 2, 'StepStart', 'Start of a step', '', 1, 0, 0),
   (101, 3, 'StepEnd', 'End of a step', '', 1, 0, 0),
   (110, 1, 'PartDone', 'Part finished', '', 0, 0, 0);
+
+-- Chart forms (EfficiencyReport, OEE_Report, MeasuredCharts, ShowFinishedOrders): one hour of the drilling station,
+-- 2024-03-04 10:00 to 11:00. Its states (automatic 10:00, busy 10:10, error level 1 10:40, manual and reset 10:50),
+-- its part reports (4 good, 1 scrap), finished orders 1301-1304 whose drilling steps end in that hour with the depth
+-- measured against the limits of chart 2, and order 1305, whose drilling step was planned in that hour and ended later.
+INSERT INTO tblMachineReport (ResourceID, `TimeStamp`, AutomaticMode, ManualMode, Busy, `Reset`, ErrorL0, ErrorL1, ErrorL2) VALUES
+  (2, '2024-03-04 10:00:00', 1, 0, 0, 0, 0, 0, 0),
+  (2, '2024-03-04 10:10:00', 1, 0, 1, 0, 0, 0, 0),
+  (2, '2024-03-04 10:40:00', 1, 0, 0, 0, 0, 1, 0),
+  (2, '2024-03-04 10:50:00', 0, 1, 0, 1, 0, 0, 0);
+INSERT INTO tblPartsReport (ResourceID, `TimeStamp`, PNo, ErrorID) VALUES
+  (2, '2024-03-04 10:06:00', 10, 0), (2, '2024-03-04 10:16:00', 10, 0), (2, '2024-03-04 10:26:00', 10, 2),
+  (2, '2024-03-04 10:36:00', 10, 0), (2, '2024-03-04 10:46:00', 10, 0);
+INSERT INTO tblOperationParameter (OpNo, ParameterNo, Description, DataType, LowLimit, HighLimit, ParameterType, Parameter, QuerryChooseParameter, ValueType, StringLength) VALUES
+  (510, 11, 'Depth upper limit', 2, 1, 50, 1, 13, NULL, 1, 0),
+  (510, 12, 'Depth lower limit', 2, 1, 50, 1, 8, NULL, 1, 0),
+  (510, 13, 'Depth default', 2, 1, 50, 1, 10, NULL, 1, 0);
+INSERT INTO tblChartDef (ChartNo, Description, OpNo, Parameter, UpperLimit, LowerLimit, `Default`) VALUES (2, 'Drilling depth with limits', 510, 1, 11, 12, 13);
+INSERT INTO tblFinOrder (ONo, PlanedStart, PlanedEnd, `Start`, `End`, CNo, State, Enabled, `Release`) VALUES
+  (1301, '2024-03-04 10:00:00', '2024-03-04 10:05:00', '2024-03-04 10:00:00', '2024-03-04 10:06:00', 1, 100, 1, '2024-03-04 09:55:00'),
+  (1302, '2024-03-04 10:10:00', '2024-03-04 10:15:00', '2024-03-04 10:10:00', '2024-03-04 10:16:00', 2, 100, 1, '2024-03-04 09:55:00'),
+  (1303, '2024-03-04 10:20:00', '2024-03-04 10:25:00', '2024-03-04 10:20:00', '2024-03-04 10:26:00', 1, 100, 1, '2024-03-04 09:55:00'),
+  (1304, '2024-03-04 10:30:00', '2024-03-04 10:35:00', '2024-03-04 10:30:00', '2024-03-04 10:36:00', 2, 100, 1, '2024-03-04 09:55:00'),
+  (1305, '2024-03-04 10:50:00', '2024-03-04 10:56:00', '2024-03-04 10:50:00', '2024-03-04 11:05:00', 1, 100, 1, '2024-03-04 09:55:00');
+INSERT INTO tblFinOrderPos (ONo, OPos, PlanedStart, PlanedEnd, `Start`, `End`, WPNo, StepNo, MainOPos, State, ResourceID, OpNo, WONo, PNo, `Error`, subOrderBlocked) VALUES
+  (1301, 1, '2024-03-04 10:00:00', '2024-03-04 10:05:00', '2024-03-04 10:00:00', '2024-03-04 10:06:00', 1, 20, 0, 100, 2, 510, 0, 10, 0, 0),
+  (1301, 2, '2024-03-04 10:01:00', '2024-03-04 10:05:00', '2024-03-04 10:01:00', '2024-03-04 10:05:30', 1, 20, 0, 100, 2, 510, 0, 10, 0, 0),
+  (1302, 1, '2024-03-04 10:10:00', '2024-03-04 10:15:00', '2024-03-04 10:10:00', '2024-03-04 10:16:00', 1, 20, 0, 100, 2, 510, 0, 10, 0, 0),
+  (1303, 1, '2024-03-04 10:20:00', '2024-03-04 10:25:00', '2024-03-04 10:20:00', '2024-03-04 10:26:00', 1, 20, 0, 100, 2, 510, 0, 10, 0, 0),
+  (1304, 1, '2024-03-04 10:30:00', '2024-03-04 10:35:00', '2024-03-04 10:30:00', '2024-03-04 10:36:00', 1, 20, 0, 100, 2, 510, 0, 10, 0, 0),
+  (1305, 1, '2024-03-04 10:50:00', '2024-03-04 10:56:00', '2024-03-04 10:50:00', '2024-03-04 11:05:00', 1, 20, 0, 100, 2, 510, 0, 10, 0, 0);
+INSERT INTO tblFinStep (WPNo, StepNo, ONo, OPos, Description, OpNo, NextStepNo, FirstStep, ErrorStepNo, NewPNo, PlanedStart, PlanedEnd, `Start`, `End`, OpNoType, ResourceID, TransportTime, ErrorStep) VALUES
+  (1, 20, 1301, 1, 'Drill', 510, 30, 0, 0, 0, '2024-03-04 10:01:00', '2024-03-04 10:04:00', '2024-03-04 10:01:00', '2024-03-04 10:05:00', 1, 2, NULL, 0),
+  (1, 20, 1302, 1, 'Drill', 510, 30, 0, 0, 0, '2024-03-04 10:11:00', '2024-03-04 10:14:00', '2024-03-04 10:11:00', '2024-03-04 10:15:00', 1, 2, NULL, 0),
+  (1, 20, 1303, 1, 'Drill', 510, 30, 0, 0, 0, '2024-03-04 10:21:00', '2024-03-04 10:24:00', '2024-03-04 10:21:00', '2024-03-04 10:25:00', 1, 2, NULL, 0),
+  (1, 20, 1304, 1, 'Drill', 510, 30, 0, 0, 0, '2024-03-04 10:31:00', '2024-03-04 10:34:00', '2024-03-04 10:31:00', '2024-03-04 10:35:00', 1, 2, NULL, 0),
+  (1, 20, 1305, 1, 'Drill', 510, 30, 0, 0, 0, '2024-03-04 10:51:00', '2024-03-04 10:54:00', '2024-03-04 10:51:00', '2024-03-04 11:02:00', 1, 2, NULL, 0);
+INSERT INTO tblFinStepParameter (WPNo, StepNo, ONo, OPos, ParameterNo, Parameter) VALUES
+  (1, 20, 1301, 1, 1, 9), (1, 20, 1301, 1, 11, 13), (1, 20, 1301, 1, 12, 8), (1, 20, 1301, 1, 13, 10),
+  (1, 20, 1302, 1, 1, 10), (1, 20, 1302, 1, 11, 13), (1, 20, 1302, 1, 12, 8), (1, 20, 1302, 1, 13, 10),
+  (1, 20, 1303, 1, 1, 10), (1, 20, 1303, 1, 11, 13), (1, 20, 1303, 1, 12, 8), (1, 20, 1303, 1, 13, 10),
+  (1, 20, 1304, 1, 1, 12), (1, 20, 1304, 1, 11, 13), (1, 20, 1304, 1, 12, 8), (1, 20, 1304, 1, 13, 10),
+  (1, 20, 1305, 1, 1, 11), (1, 20, 1305, 1, 11, 13), (1, 20, 1305, 1, 12, 8), (1, 20, 1305, 1, 13, 10);
