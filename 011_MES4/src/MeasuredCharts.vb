@@ -47,9 +47,11 @@ Public Class MeasuredCharts
                 images.Images.Add(PNo, imgListImage)
             Next
             newilmagelist = images
-            cbPart.DataSource = dtPNoSPC
+            ' The members come before the data source: the selection change that binding raises then already
+            ' has the part number as SelectedValue (Mono raises no second change when the members are set).
             cbPart.ValueMember = "PNo"
             cbPart.DisplayMember = "DisplayMember"
+            cbPart.DataSource = dtPNoSPC
             ' With no parts this throws, and the catch skips the date defaults below.
             cbPart.SelectedIndex = 0
             ' Defaults the window to the last two hours.
