@@ -14,15 +14,7 @@ Public Class MainLoadTests
         AccessDbStandIn.EnsureStarted()
         ' Main reads Configuration\ and Pictures\ relative to the current directory, and writes
         ' Config.xml back when it closes.
-        Dim OutputDirectory As String = AppContext.BaseDirectory.TrimEnd(Path.DirectorySeparatorChar)
-        For Each DataFile As String In Directory.GetFiles(OutputDirectory, "*", SearchOption.AllDirectories)
-            Dim Relative As String = DataFile.Substring(OutputDirectory.Length + 1)
-            If Relative.StartsWith("Configuration") OrElse Relative.StartsWith("Pictures") Then
-                Directory.CreateDirectory(Path.GetDirectoryName(Path.Combine(WorkDirectory, Relative)))
-                File.Copy(DataFile, Path.Combine(WorkDirectory, Relative))
-            End If
-        Next
-        Directory.CreateDirectory(WorkDirectory)
+        ProgramData.CopyTo(WorkDirectory)
         Environment.CurrentDirectory = WorkDirectory
         Directory.CreateDirectory(Path.GetDirectoryName(ViewFile))
         File.WriteAllText(ViewFile, "<NewDataSet />")

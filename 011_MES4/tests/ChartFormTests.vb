@@ -1,0 +1,192 @@
+Imports System.Drawing
+Imports System.Reflection
+Imports System.Windows.Forms
+Imports System.Windows.Forms.DataVisualization.Charting
+
+''' <summary>
+''' The chart forms, opened from Main's tree (as a click on the node opens them) on the database stand-in behind the
+''' licence check, on the seeded hour of the drilling station (resource 2, 2024-03-04 10:00 to 11:00; seed.sql):
+''' states automatic from 10:00, busy 10:10, error level 1 10:40, manual and reset 10:50; 4 good parts and 1 scrap;
+''' finished orders 1301-1304 with the measured depths 9, 10, 10, 12 (limits 8 and 13, default 10); order 1305's
+''' drilling step planned in the hour and ended after it.
+''' </summary>
+Public Class ChartFormTests
+    Implements IDisposable
+
+    Private Shared ReadOnly HourStart As New Date(2024, 3, 4, 10, 0, 0)
+    Private ReadOnly OldDirectory As String = Environment.CurrentDirectory
+    Private ReadOnly WorkDirectory As String = Path.Combine(Path.GetTempPath(), "mes4charts-" & Guid.NewGuid().ToString("N"))
+
+    Public Sub New()
+        AccessDbStandIn.EnsureStarted()
+        ProgramData.CopyTo(WorkDirectory)
+        Environment.CurrentDirectory = WorkDirectory
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        Environment.CurrentDirectory = OldDirectory
+        Directory.Delete(WorkDirectory, True)
+    End Sub
+
+    ''' <summary>Starts Main, clicks the tree node NodeName, checks the form it opens and stops Main's servers.</summary>
+    Private Shared Sub WithForm(Of T As Form)(ByVal NodeName As String, ByVal Check As Action(Of T))
+        Dim Run As Task = Task.Run(
+            Sub()
+                Using MainForm As New MES4.Main
+                    MainForm.Show()
+                    ' The reports' default range runs from Main's start (in whole seconds) to now: a user opens
+                    ' them in a later second (OEE_Report divides by that range).
+                    Threading.Thread.Sleep(1000)
+                    Try
+                        Dim Node As TreeNode = MainForm.tvMainMenu.Nodes.Find(NodeName, True)(0)
+                        Node.Parent.Expand()
+                        Dim Click As New TreeNodeMouseClickEventArgs(Node, MouseButtons.Left, 1, Node.Bounds.X + 2, Node.Bounds.Y + 2)
+                        GetType(TreeView).GetMethod("OnNodeMouseClick", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(MainForm.tvMainMenu, {Click})
+                        Check(MainForm.MdiChildren.OfType(Of T)().Single())
+                    Finally
+                        MainForm.TcpMessageHandling.endFiFo()
+                        MainForm.EventServer.CloseTcpServer()
+                        MainForm.CyclicServer.CloseTcpServer()
+                    End Try
+                End Using
+            End Sub)
+        Assert.True(Run.Wait(TimeSpan.FromSeconds(60)), "a message box is waiting")
+    End Sub
+
+    ''' <summary>Draws the chart (which binds its data source) and returns the points of a series.</summary>
+    Private Shared Function Points(ByVal Chart As Chart, ByVal SeriesName As String) As DataPoint()
+        Using Picture As New Bitmap(Chart.Width, Chart.Height)
+            Chart.DrawToBitmap(Picture, New Rectangle(0, 0, Chart.Width, Chart.Height))
+        End Using
+        Return Chart.Series(SeriesName).Points.ToArray()
+    End Function
+
+    Private Shared Function YValues(ByVal Chart As Chart, ByVal SeriesName As String) As Double()
+        Return Points(Chart, SeriesName).Select(Function(p) p.YValues(0)).ToArray()
+    End Function
+
+    ''' <summary>Clicks Button and answers the save dialog it opens as a user does: types FileName and saves.</summary>
+    Private Shared Sub SaveAs(ByVal Button As Button, ByVal Dialog As SaveFileDialog, ByVal FileName As String)
+        Dim Answer As New Timer With {.Interval = 100}
+        AddHandler Answer.Tick,
+            Sub()
+                For Each Open As Form In Application.OpenForms
+                    Dim Controls As Control() = Descendants(Open).ToArray()
+                    Dim Save As Button = Controls.OfType(Of Button)().FirstOrDefault(Function(b) b.Text.Replace("&", "") = "Save")
+                    If Save IsNot Nothing Then
+                        Answer.Stop()
+                        Controls.OfType(Of ComboBox)().First(Function(c) c.Text = Dialog.FileName).Text = FileName
+                        Save.PerformClick()
+                        Return
+                    End If
+                Next
+            End Sub
+        Answer.Start()
+        Button.PerformClick()
+        Answer.Dispose()
+    End Sub
+
+    Private Shared Function Descendants(ByVal Parent As Control) As IEnumerable(Of Control)
+        Return Parent.Controls.Cast(Of Control)().SelectMany(Function(c) {c}.Concat(Descendants(c)))
+    End Function
+
+    ''' <summary>Sets the form's range to the seeded hour and applies it.</summary>
+    Private Shared Sub ApplyHour(ByVal StartPicker As DateTimePicker, ByVal EndPicker As DateTimePicker, ByVal Apply As Button)
+        StartPicker.Value = HourStart
+        EndPicker.Value = HourStart.AddHours(1)
+        Apply.PerformClick()
+    End Sub
+
+    Private Shared Sub SelectResource(ByVal Grid As DataGridView, ByVal ResourceID As Integer)
+        For Each Row As DataGridViewRow In Grid.Rows
+            Row.Selected = CInt(Row.Cells("ID").Value) = ResourceID
+        Next
+    End Sub
+
+    <Fact>
+    Public Sub EfficiencyReportChartsDurationsAndQuantities()
+        WithForm(Of MES4.EfficiencyReport)("Efficiency",
+            Sub(Form)
+                ApplyHour(Form.dtStart, Form.dtEnd, Form.bttLoad)
+                SelectResource(Form.dgvMachineReport, 2)
+                ' Work: busy 10:10-10:40; idle: the rest of the hour; error: level 1 10:40-10:50; startup: manual
+                ' and reset 10:50-11:00, each counted.
+                Assert.Equal(New Double() {1800, 1800, 600, 1200}, YValues(Form.chEfficiency, "Serie1"))
+                Assert.Equal({"Work", "Idle", "Error", "Startup"}, Form.chEfficiency.Series("Serie1").Points.Select(Function(p) p.AxisLabel))
+                Assert.Equal(New Double() {4}, YValues(Form.chQunatity, "Yield"))
+                Assert.Equal(New Double() {1}, YValues(Form.chQunatity, "Scrap"))
+            End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub EfficiencyReportExportsTheMachineReportsOfTheRange()
+        Dim FileName As String = Path.Combine(WorkDirectory, "hour.csv")
+        WithForm(Of MES4.EfficiencyReport)("Efficiency",
+            Sub(Form)
+                ApplyHour(Form.dtStart, Form.dtEnd, Form.bttLoad)
+                SaveAs(Form.bttExport, Form.sfdExport, FileName)
+            End Sub)
+        ' ID is the resource's (as in the report's grid); the states as 0 and 1; lines end with CR.
+        Dim Lines As String() = File.ReadAllText(FileName).Split({ControlChars.Cr}, StringSplitOptions.RemoveEmptyEntries)
+        Assert.Equal("ID;TimeStamp;AutomaicMode;ManualMode;Busy;Reset;ErrorL0;ErrorL1;ErrorL2", Lines(0))
+        Assert.Equal({"2;" & HourStart.ToString() & ";1;0;0;0;0;0;0",
+                      "2;" & HourStart.AddMinutes(10).ToString() & ";1;0;1;0;0;0;0",
+                      "2;" & HourStart.AddMinutes(40).ToString() & ";1;0;0;0;0;1;0",
+                      "2;" & HourStart.AddMinutes(50).ToString() & ";0;1;0;1;0;0;0"}, Lines.Skip(1).OrderBy(Function(l) CDate(l.Split(";"c)(1))))
+    End Sub
+
+    <Fact>
+    Public Sub OeeReportChartsTheFactorsOfTheResource()
+        WithForm(Of MES4.OEE_Report)("OEE",
+            Sub(Form)
+                ApplyHour(Form.dtStart, Form.dtEnd, Form.bttLoad)
+                SelectResource(Form.dgvOeeReport, 2)
+                ' Availability: automatic 3000 of 3600 s; efficiency: 4 of the 5 steps planned to end in the hour
+                ' ended in it; quality: (4 good - 1 scrap) / 4 good.
+                Dim Availability As Double = 3000 / 3600, Efficiency As Double = 4 / 5, Quality As Double = 3 / 4
+                Assert.Equal(Availability, YValues(Form.chOEE, "Availability").Single(), 12)
+                Assert.Equal(Efficiency, YValues(Form.chOEE, "Efficiency").Single(), 12)
+                Assert.Equal(Quality, YValues(Form.chOEE, "Quality").Single(), 12)
+                Assert.Equal(Availability * Efficiency * Quality, YValues(Form.chOEE, "OEE").Single(), 12)
+                Assert.Equal("2 | Drilling", Form.chOEE.Series("OEE").Points(0).AxisLabel)
+            End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub SpcChartsTheMeasuredDepthsAgainstTheLimitsOfTheChartDefinition()
+        WithForm(Of MES4.MeasuredCharts)("SPC",
+            Sub(Form)
+                Form.cbPart.SelectedValue = 10
+                Form.cbChart.SelectedValue = 2
+                ApplyHour(Form.dtStart, Form.dtEnd, Form.bttLoad)
+                Assert.Equal(New Double() {9, 10, 10, 12}, Points(Form.chTime, "Values").OrderBy(Function(p) p.XValue).Select(Function(p) p.YValues(0)))
+                Assert.Equal(New Double() {13, 13, 13, 13}, YValues(Form.chTime, "Upper Limit"))
+                Assert.Equal(New Double() {8, 8, 8, 8}, YValues(Form.chTime, "Lower Limit"))
+                Assert.Equal(New Double() {10, 10, 10, 10}, YValues(Form.chTime, "Default Value"))
+                Assert.Equal(HourStart.AddMinutes(5).ToOADate(), Form.chTime.Series("Values").Points.Min(Function(p) p.XValue), 9)
+                ' Bins 3 wide at 4, 7 and 10 (default 10): 9 counts at 7, 10, 10 and 12 at 10; each bin is drawn
+                ' from its left to its right edge. Limits and default stand 10 % above the highest bin.
+                Assert.Equal(New Double() {0, 0, 1, 1, 3, 3}, YValues(Form.chGauss, "Parts"))
+                Assert.Equal(New Double() {2, 6, 5, 9, 8, 12}, Form.chGauss.Series("Parts").Points.Select(Function(p) p.XValue))
+                For Each Marker As String() In {New String() {"Default", "10"}, New String() {"Low Limit", "8"}, New String() {"Upper Limit", "13"}}
+                    Assert.Equal(New Double() {3.3}, YValues(Form.chGauss, Marker(0)))
+                    Assert.Equal(CDbl(Marker(1)), Form.chGauss.Series(Marker(0)).Points(0).XValue)
+                Next
+            End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub FinishedOrdersChartTheLeadTimesOfTheSelectedOrder()
+        WithForm(Of MES4.ShowFinishedOrders)("FinishedOrders",
+            Sub(Form)
+                ApplyHour(Form.dtStart, Form.dtEnd, Form.bttLoad)
+                ' Newest end first; 1305 ended after the hour.
+                Assert.Equal({"1304", "1303", "1302", "1301"}, Form.tvOrder.Nodes.Cast(Of TreeNode)().Select(Function(n) n.Name).Where(Function(n) n.StartsWith("130")))
+                Form.tvOrder.SelectedNode = Form.tvOrder.Nodes("1301")
+                ' Position 1: 10:00:00-10:06:00, planned to 10:05:00; position 2: 10:01:00-10:05:30, planned to 10:05:00.
+                Assert.Equal(New Double() {360, 270}, YValues(Form.chOrderTime, "Time [s]"))
+                Assert.Equal(New Double() {300, 240}, YValues(Form.chOrderTime, "Calculated Time [s]"))
+                Assert.Equal({"ONo: 1301 [1]", "ONo: 1301 [2]"}, Form.chOrderTime.Series("Time [s]").Points.Select(Function(p) p.AxisLabel))
+            End Sub)
+    End Sub
+End Class
