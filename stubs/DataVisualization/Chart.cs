@@ -1,7 +1,8 @@
 // Stand-in for the WinForms chart control of System.Windows.Forms.DataVisualization.Charting (Mono's assembly of that
 // name is an empty shell): the members that 011_MES4's chart forms call. ZedGraph's control draws the series of the
 // first chart area (bars, columns, lines, splines, areas, points, pie slices, candlestick high-low lines), the legend,
-// the cursors and the tool tips; a drag zooms where the cursor's selection is enabled.
+// the cursors and the tool tips. The cursors' selection and its zoom are drawn here: ZedGraph's own zoom frame needs
+// gdi32, which Mono lacks.
 using System.Collections;
 using System.Collections.ObjectModel;
 using System.ComponentModel;
@@ -23,6 +24,12 @@ namespace System.Windows.Forms.DataVisualization.Charting
         object dataSource;
         bool bound = true;
         bool initializing;
+        // The cursors and axes of the first area drawn across and upright (a bar chart lies on its side).
+        Cursor acrossCursor = new Cursor(), uprightCursor = new Cursor();
+        Axis acrossAxis = new Axis(), uprightAxis = new Axis();
+        // The pixels a selection with the mouse runs between; null: none.
+        Point? selectionStart;
+        Point selectionEnd;
 
         public Chart()
         {
@@ -31,8 +38,9 @@ namespace System.Windows.Forms.DataVisualization.Charting
             Series = new SeriesCollection(this);
             BackColor = Color.White;
             IsShowPointValues = true;
-            IsEnableWheelZoom = false;
+            IsEnableHZoom = IsEnableVZoom = IsEnableWheelZoom = IsEnableHPan = IsEnableVPan = false;
             PointValueEvent += PointToolTip;
+            ContextMenuBuilder += KeepZoomItems;
         }
 
         public ChartNamedElementCollection<ChartArea> ChartAreas { get; }
@@ -195,11 +203,14 @@ namespace System.Windows.Forms.DataVisualization.Charting
             ApplyAxis(categoryAxis, area.AxisX, zoomed);
             ApplyAxis(valueAxis, area.AxisY, zoomed);
 
-            Cursor horizontal = sideways ? area.CursorY : area.CursorX, upright = sideways ? area.CursorX : area.CursorY;
-            IsEnableHZoom = IsEnableHPan = horizontal.IsUserSelectionEnabled && (sideways ? area.AxisY : area.AxisX).ScaleView.Zoomable;
-            IsEnableVZoom = IsEnableVPan = upright.IsUserSelectionEnabled && (sideways ? area.AxisX : area.AxisY).ScaleView.Zoomable;
+            acrossCursor = sideways ? area.CursorY : area.CursorX;
+            uprightCursor = sideways ? area.CursorX : area.CursorY;
+            acrossAxis = sideways ? area.AxisY : area.AxisX;
+            uprightAxis = sideways ? area.AxisX : area.AxisY;
             // ZedGraph's menu holds the way back out of a zoom.
-            IsShowContextMenu = IsEnableHZoom || IsEnableVZoom;
+            IsShowContextMenu = zoomed;
+            if (selectionStart != null)
+                pane.GraphObjList.Add(SelectionBand(pane.Chart.Rect, selectionStart.Value, selectionEnd));
             if (area.CursorX.IsUserEnabled && !double.IsNaN(area.CursorX.Position))
                 pane.GraphObjList.Add(new LineObj(Color.Red, area.CursorX.Position, 0, area.CursorX.Position, 1)
                     { Location = { CoordinateFrame = CoordType.XScaleYChartFraction } });
@@ -230,6 +241,77 @@ namespace System.Windows.Forms.DataVisualization.Charting
             axis.Scale.MajorStepAuto = settings.Interval == 0;
             if (!axis.Scale.MajorStepAuto)
                 axis.Scale.MajorStep = settings.Interval;
+        }
+
+        /// <summary>The selected range of the cursors with selection (the whole plot across a cursor without).</summary>
+        BoxObj SelectionBand(RectangleF plot, Point start, Point end)
+        {
+            float left = acrossCursor.IsUserSelectionEnabled ? Math.Min(start.X, end.X) : plot.Left;
+            float right = acrossCursor.IsUserSelectionEnabled ? Math.Max(start.X, end.X) : plot.Right;
+            float top = uprightCursor.IsUserSelectionEnabled ? Math.Min(start.Y, end.Y) : plot.Top;
+            float bottom = uprightCursor.IsUserSelectionEnabled ? Math.Max(start.Y, end.Y) : plot.Bottom;
+            var band = new BoxObj((left - plot.Left) / plot.Width, (top - plot.Top) / plot.Height,
+                (right - left) / plot.Width, (bottom - top) / plot.Height, Color.Empty, Color.FromArgb(80, Color.Gray));
+            band.Location.CoordinateFrame = CoordType.ChartFraction;
+            band.Border.IsVisible = false;
+            band.ZOrder = ZOrder.E_BehindCurves;
+            return band;
+        }
+
+        protected override void OnMouseDown(MouseEventArgs e)
+        {
+            base.OnMouseDown(e);
+            if (e.Button == MouseButtons.Left && (acrossCursor.IsUserSelectionEnabled || uprightCursor.IsUserSelectionEnabled)
+                && GraphPane.Chart.Rect.Contains(e.Location))
+                selectionStart = selectionEnd = e.Location;
+        }
+
+        protected override void OnMouseMove(MouseEventArgs e)
+        {
+            base.OnMouseMove(e);
+            if (selectionStart == null)
+                return;
+            selectionEnd = e.Location;
+            Invalidate();
+        }
+
+        /// <summary>The end of a selection: the axes whose view is zoomable show the selected range.</summary>
+        protected override void OnMouseUp(MouseEventArgs e)
+        {
+            base.OnMouseUp(e);
+            if (selectionStart == null)
+                return;
+            Point start = selectionStart.Value;
+            selectionStart = null;
+            bool across = acrossCursor.IsUserSelectionEnabled && acrossAxis.ScaleView.Zoomable && start.X != e.X;
+            bool upright = uprightCursor.IsUserSelectionEnabled && uprightAxis.ScaleView.Zoomable && start.Y != e.Y;
+            if (across || upright)
+            {
+                GraphPane pane = GraphPane;
+                pane.ZoomStack.Push(pane, ZoomState.StateType.Zoom);
+                IsShowContextMenu = true;
+                pane.ReverseTransform(start, out double x1, out double y1);
+                pane.ReverseTransform(e.Location, out double x2, out double y2);
+                if (across)
+                {
+                    pane.XAxis.Scale.Min = Math.Min(x1, x2);
+                    pane.XAxis.Scale.Max = Math.Max(x1, x2);
+                }
+                if (upright)
+                {
+                    pane.YAxis.Scale.Min = Math.Min(y1, y2);
+                    pane.YAxis.Scale.Max = Math.Max(y1, y2);
+                }
+            }
+            Invalidate();
+        }
+
+        /// <summary>Of ZedGraph's menu only the way back out of a zoom (its copy, save and print are no part of a chart).</summary>
+        static void KeepZoomItems(ZedGraphControl sender, ContextMenuStrip menu, Point point, ZedGraphControl.ContextMenuObjectState state)
+        {
+            foreach (ToolStripItem item in menu.Items.Cast<ToolStripItem>().ToArray())
+                if (item.Name != "unzoom" && item.Name != "undo_all")
+                    menu.Items.Remove(item);
         }
 
         /// <summary>A click places the cursors of the first area on the clicked values (snapped to their unit).</summary>
