@@ -7,8 +7,8 @@ Imports System.Windows.Forms.DataVisualization.Charting
 ''' The chart forms, opened from Main's tree (as a click on the node opens them) on the database stand-in behind the
 ''' licence check, on the seeded hour of the drilling station (resource 2, 2024-03-04 10:00 to 11:00; seed.sql):
 ''' states automatic from 10:00, busy 10:10, error level 1 10:40, manual and reset 10:50; 4 good parts and 1 scrap;
-''' finished orders 1301-1304 with the measured depths 9, 10, 10, 12 (limits 8 and 13, default 10); order 1305's
-''' drilling step planned in the hour and ended after it.
+''' finished orders 1301-1304 of part 13 with the measured depths 9, 10, 10, 12 (limits 8 and 13, default 10);
+''' order 1305's drilling step planned in the hour and ended after it.
 ''' </summary>
 Public Class ChartFormTests
     Implements IDisposable
@@ -156,7 +156,7 @@ Public Class ChartFormTests
     Public Sub SpcChartsTheMeasuredDepthsAgainstTheLimitsOfTheChartDefinition()
         WithForm(Of MES4.MeasuredCharts)("SPC",
             Sub(Form)
-                Form.cbPart.SelectedValue = 10
+                Form.cbPart.SelectedValue = 13
                 Form.cbChart.SelectedValue = 2
                 ApplyHour(Form.dtStart, Form.dtEnd, Form.bttLoad)
                 Assert.Equal(New Double() {9, 10, 10, 12}, Points(Form.chTime, "Values").OrderBy(Function(p) p.XValue).Select(Function(p) p.YValues(0)))
