@@ -17,35 +17,31 @@ namespace MelbeFen.Tests
     /// Reading resource files from the GOT through the data transfer tool's stand-in (beside the
     /// test assembly, as beside MelbeFen.exe), which serves the GOT from a folder.
     /// </summary>
-    public class CommunicateWithGOTTests : IDisposable
+    public class CommunicateWithGOTTests : SettingsFolderFixture
     {
-        private readonly string originalProgramDataPath = CommonUtilityData.ProgramDataPath;
-        private readonly string root = Path.Combine(Path.GetTempPath(), "MelbeFenCWG_" + Guid.NewGuid().ToString("N"));
         private readonly string destination;
 
         public CommunicateWithGOTTests()
         {
             // The GOT on the serial/USB interface: drive A with two folders, a project file that
             // is no resource data, and a data password.
-            string drive = Path.Combine(root, "GOT", "USB", "A");
+            string drive = Path.Combine(Root, "GOT", "USB", "A");
             Directory.CreateDirectory(Path.Combine(drive, "ALARM"));
             Directory.CreateDirectory(Path.Combine(drive, "OPELOG"));
             File.WriteAllText(Path.Combine(drive, "ALARM", "SYSALM.G2A"), "alarm log");
             File.WriteAllText(Path.Combine(drive, "OPELOG", "OPE0001.G2O"), "operation log");
             File.WriteAllText(Path.Combine(drive, "OPELOG", "SYSALM.G2A"), "second alarm log");
             File.WriteAllText(Path.Combine(drive, "PROJECT.GTX"), "project");
-            File.WriteAllText(Path.Combine(root, "GOT", "USB", "DataPassword.txt"), "pass1234");
-            destination = Directory.CreateDirectory(Path.Combine(root, "PC")).FullName;
-            Environment.SetEnvironmentVariable("GTDATATRANSFER_ROOT", Path.Combine(root, "GOT"));
-            CommonUtilityData.ProgramDataPath = root + Path.DirectorySeparatorChar;
+            File.WriteAllText(Path.Combine(Root, "GOT", "USB", "DataPassword.txt"), "pass1234");
+            destination = Directory.CreateDirectory(Path.Combine(Root, "PC")).FullName;
+            Environment.SetEnvironmentVariable("GTDATATRANSFER_ROOT", Path.Combine(Root, "GOT"));
             ToolSettingsData.Instance.CommunicateWithGOT = new Model.Configuration.CommunicateWithGOT();
         }
 
-        public void Dispose()
+        public override void Dispose()
         {
             Environment.SetEnvironmentVariable("GTDATATRANSFER_ROOT", null);
-            CommonUtilityData.ProgramDataPath = originalProgramDataPath;
-            Directory.Delete(root, true);
+            base.Dispose();
         }
 
         private static string Text(string key)
@@ -139,7 +135,7 @@ namespace MelbeFen.Tests
             Select(selection, tree, @"A:\ALARM\SYSALM.G2A", @"A:\OPELOG\SYSALM.G2A");
             Assert.Equal(string.Format(Text("CWGDuplicateResourceFileErrMsg"), "SYSALM.G2A"), (await cwg.ReadResourceData()).Item1);
 
-            cwg.DestinationFolderPath = Path.Combine(root, "missing");
+            cwg.DestinationFolderPath = Path.Combine(Root, "missing");
             Assert.Equal(Text("CannotFindPath"), (await cwg.ReadResourceData()).Item1);
             Assert.Empty(Directory.GetFiles(destination));
         }

@@ -8,9 +8,7 @@ using GTReportConverter;
 using MelbeFen.Helper;
 using Model;
 using Model.Configuration;
-using PdfSharp.Fonts;
 using PdfSharp.Pdf.IO;
-using PdfSharp.Snippets.Font;
 using UglyToad.PdfPig;
 using Utiities;
 using Utilities;
@@ -25,39 +23,31 @@ namespace MelbeFen.Tests
     /// <summary>
     /// Files, settings and messages of a report run, in a folder of their own.
     /// </summary>
-    public abstract class ReportRunFixture : IDisposable
+    public abstract class ReportRunFixture : SettingsFolderFixture
     {
-        protected readonly string folder = Path.Combine(Path.GetTempPath(), "MelbeFenReports_" + Guid.NewGuid().ToString("N"));
         protected readonly AppSettings settings = new AppSettings();
         protected readonly List<string> pdfMessages = new List<string>();
         protected readonly List<string> errorMessages = new List<string>();
 
         protected ReportRunFixture()
         {
-            Directory.CreateDirectory(this.folder);
+            Directory.CreateDirectory(this.Root);
             ToolSettingsData.Instance.ConfigData = new ConfigData { AppSettings = this.settings };
-
-            // PDFsharp finds no fonts here by itself; the tool asks for MS Gothic as on Windows.
-            if (GlobalFontSettings.FallbackFontResolver == null)
-            {
-                GlobalFontSettings.FallbackFontResolver = new FailsafeFontResolver();
-            }
-
             Messenger.Default.Register<NotificationMessage<string>>(this, CommonUtilityData.TokenUpdatePDFStatus, m => this.pdfMessages.Add(m.Content));
             Messenger.Default.Register<NotificationMessage<string>>(this, CommonUtilityData.TokenUpdateErrorStatus, m => this.errorMessages.Add(m.Content));
         }
 
-        protected string Output => Path.Combine(this.folder, "out");
+        protected string Output => Path.Combine(this.Root, "out");
 
-        public virtual void Dispose()
+        public override void Dispose()
         {
             Messenger.Default.Unregister(this);
-            Directory.Delete(this.folder, true);
+            base.Dispose();
         }
 
         protected string Write(string name, string text)
         {
-            string path = Path.Combine(this.folder, name);
+            string path = Path.Combine(this.Root, name);
             File.WriteAllText(path, text.Replace("|", "\t"));
             return path;
         }
@@ -168,7 +158,7 @@ namespace MelbeFen.Tests
             string alarms = this.Write("run2.G2A", Alarms);
             var generator = new GTReportGenerator();
 
-            this.settings.ProjectSetting.ProjectFilePath = Path.Combine(this.folder, "missing.gtxs");
+            this.settings.ProjectSetting.ProjectFilePath = Path.Combine(this.Root, "missing.gtxs");
             Assert.Equal(string.Empty, generator.GetReport(Select(alarms), out string status));
             Assert.Contains(CommonUtilityData.GTXSFileIsInvalid, status);
 
@@ -188,11 +178,8 @@ namespace MelbeFen.Tests
 
     public class AutoModeTimerTests : ReportRunFixture
     {
-        private readonly string originalProgramDataPath = CommonUtilityData.ProgramDataPath;
-
         public override void Dispose()
         {
-            CommonUtilityData.ProgramDataPath = this.originalProgramDataPath;
             ToolAutoModeSettingData.Instance.AutoModeConfigData = null;
             base.Dispose();
         }
@@ -251,7 +238,6 @@ namespace MelbeFen.Tests
         [Fact]
         public void ADueScheduleConvertsTheInputFolderAndMarksTheRunInTheAutoModeFile()
         {
-            CommonUtilityData.ProgramDataPath = this.folder + Path.DirectorySeparatorChar;
             ConfigFileIo.InstallDefaultSettingsFiles();
             DateTime now = new DateTime(2024, 6, 3, 9, 0, 20);
             AutoModeConfig config = AutoModeSettingFileIO.ReadUserFile();
@@ -259,7 +245,7 @@ namespace MelbeFen.Tests
             config.AutoModeSettings.EndDateTime = now.AddDays(1);
             config.NextExecutionTime = new DateTime(2024, 6, 3, 9, 0, 0);
             ToolAutoModeSettingData.Instance.AutoModeConfigData = config;
-            this.settings.FolderDialogData.InputFolderPath = this.folder;
+            this.settings.FolderDialogData.InputFolderPath = this.Root;
             this.settings.FolderDialogData.OutputFolderPath = new OutputFolderPath { Path = this.Output, PathType = OutputPathType.Custom };
             this.Write("shift.G2R", "G2R\nNO|VALUE\n1|AutoRow\n");
             bool markedWhileConverting = false;

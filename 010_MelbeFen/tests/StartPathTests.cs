@@ -5,6 +5,8 @@ using System.IO;
 using System.Runtime.Serialization;
 using MelbeFen.Helper;
 using Model.Configuration;
+using PdfSharp.Fonts;
+using PdfSharp.Snippets.Font;
 using Utiities;
 using Utilities;
 using Xunit;
@@ -12,28 +14,40 @@ using Xunit;
 namespace MelbeFen.Tests
 {
     /// <summary>
-    /// The settings files App.OnStartup requires: put in place at first start, loaded and saved.
+    /// A folder of the test's own as the tool's settings folder (CommonUtilityData.ProgramDataPath),
+    /// put back and deleted afterwards; PDFsharp finds no fonts here by itself, and the tool asks
+    /// for MS Gothic as on Windows.
     /// </summary>
-    public class SettingsFileTests : IDisposable
+    public abstract class SettingsFolderFixture : IDisposable
     {
         private readonly string originalProgramDataPath = CommonUtilityData.ProgramDataPath;
-        private readonly string root = Path.Combine(Path.GetTempPath(), "MelbeFenTests_" + Guid.NewGuid().ToString("N"));
+        protected readonly string Root = Path.Combine(Path.GetTempPath(), "MelbeFenTests_" + Guid.NewGuid().ToString("N"));
 
-        public SettingsFileTests()
+        protected SettingsFolderFixture()
         {
-            CommonUtilityData.ProgramDataPath = root + Path.DirectorySeparatorChar;
-        }
-
-        private string SettingsFile(string name) => CommonUtilityData.ProgramDataPath + CommonUtilityData.UserSettingFolderPath + name;
-
-        public void Dispose()
-        {
-            CommonUtilityData.ProgramDataPath = originalProgramDataPath;
-            if (Directory.Exists(root))
+            CommonUtilityData.ProgramDataPath = Root + Path.DirectorySeparatorChar;
+            if (GlobalFontSettings.FallbackFontResolver == null)
             {
-                Directory.Delete(root, true);
+                GlobalFontSettings.FallbackFontResolver = new FailsafeFontResolver();
             }
         }
+
+        public virtual void Dispose()
+        {
+            CommonUtilityData.ProgramDataPath = originalProgramDataPath;
+            if (Directory.Exists(Root))
+            {
+                Directory.Delete(Root, true);
+            }
+        }
+    }
+
+    /// <summary>
+    /// The settings files App.OnStartup requires: put in place at first start, loaded and saved.
+    /// </summary>
+    public class SettingsFileTests : SettingsFolderFixture
+    {
+        private string SettingsFile(string name) => CommonUtilityData.ProgramDataPath + CommonUtilityData.UserSettingFolderPath + name;
 
         [Fact]
         public void FirstStartInstallsTheThreeFilesWhichLoadAndSaveBackUnchanged()

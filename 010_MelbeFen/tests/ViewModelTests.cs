@@ -5,6 +5,8 @@ using System.Drawing;
 using System.Drawing.Imaging;
 using System.Globalization;
 using System.IO;
+using System.Linq;
+using System.Runtime.Serialization;
 using System.Threading;
 using System.Threading.Tasks;
 using System.Windows;
@@ -12,7 +14,9 @@ using GalaSoft.MvvmLight.Messaging;
 using MelbeFen.Helper;
 using MelbeFen.IOView.ViewModel;
 using MelbeFen.LanguageSetting.ViewModel;
+using MelbeFen.MainWindow.ViewModel;
 using MelbeFen.ProgressBar.ViewModel;
+using MelbeFen.StatusView.ViewModel;
 using MelbeFen.ToolbarView.ViewModel;
 using MelbeFen.UserManagement.ViewModel;
 using Model;
@@ -58,16 +62,13 @@ namespace MelbeFen.Tests
     /// <summary>
     /// The shipped settings files installed in a folder of their own and loaded as at start.
     /// </summary>
-    public abstract class ViewModelTestBase : IDisposable
+    public abstract class ViewModelTestBase : SettingsFolderFixture
     {
-        private readonly string originalProgramDataPath = CommonUtilityData.ProgramDataPath;
         private readonly CultureInfo originalUICulture = Thread.CurrentThread.CurrentUICulture;
-        protected readonly string Root = Path.Combine(Path.GetTempPath(), "MelbeFenVM_" + Guid.NewGuid().ToString("N"));
         internal readonly FakeDialogService Dialog = new FakeDialogService();
 
         protected ViewModelTestBase()
         {
-            CommonUtilityData.ProgramDataPath = Root + Path.DirectorySeparatorChar;
             ConfigFileIo.InstallDefaultSettingsFiles();
             ToolSettingsData.Instance.ConfigData = ConfigFileIo.ReadUserFile();
             ToolUserSettingData.UserMgt = new UserMgt();
@@ -75,13 +76,12 @@ namespace MelbeFen.Tests
             ToolUserSettingData.LoggedInUsername = string.Empty;
         }
 
-        public void Dispose()
+        public override void Dispose()
         {
             Messenger.Reset();
             Properties.Resources.Culture = null;
             Thread.CurrentThread.CurrentUICulture = originalUICulture;
-            CommonUtilityData.ProgramDataPath = originalProgramDataPath;
-            Directory.Delete(Root, true);
+            base.Dispose();
         }
 
         protected string Folder(string name)
@@ -257,6 +257,39 @@ namespace MelbeFen.Tests
             Messenger.Default.Send(new PropertyChangedMessage<string>("false", "false", "DisableConvert"));
             Messenger.Default.Send(new PropertyChangedMessage<string>("false", "false", CommonUtilityData.TokenUpdateConfigureButtonEnabledStatus));
             Assert.False(io.IsConvertEnabled || io.IsConfigureEnabled);
+        }
+    }
+
+    public class ConvertJobTests : ViewModelTestBase
+    {
+        [Fact]
+        public void ConvertWritesTheSelectedFilesAsPdfsThatThePdfReportListShows()
+        {
+            string folder = Folder("input");
+            File.WriteAllText(Path.Combine(folder, "daily.G2R"), "G2R\nNO\tVALUE\n1\tDailyRow\n");
+            File.WriteAllText(Path.Combine(folder, "ops.G2O"), "GT-DATA G2O\nNO\tACTION\n1\tStartPump\n");
+            // The main window's view model without its children: the explorer's icons need WPF.
+            var main = (MainWindowViewModel)FormatterServices.GetUninitializedObject(typeof(MainWindowViewModel));
+            var explorer = new ExplorerModel();
+            var progress = new ProgressBarModel();
+            var status = new StatusViewModel();
+            var io = new IOViewModel(explorer, progress, new ProgressBarViewModel(progress, main), null, Dialog);
+            Messenger.Default.Send(new PropertyChangedMessage<string>("", folder, "FolderPath1"));
+            foreach (string name in new[] { "daily.G2R", "ops.G2O" })
+            {
+                explorer.FilterSelectedFiles(Path.Combine(folder, name), explorer.getOutputDataList(), folder);
+            }
+
+            io.ConvertCommand.Execute(null);
+
+            Assert.True(SpinWait.SpinUntil(() => io.IsConvertEnabled, TimeSpan.FromMinutes(1)));
+            string[] reports = { Path.Combine(folder, "G2R", "daily.pdf"), Path.Combine(folder, "G2O", "ops.pdf") };
+            Assert.All(reports, report => Assert.True(File.Exists(report)));
+            // Newest first.
+            Assert.Equal(new[] { reports[1], reports[0] }, status.PDFReportList.Select(line => line.StatusText));
+            Assert.Empty(status.ErrorList);
+            Assert.Empty(Dialog.Messages);
+            Assert.Equal(2, progress.Value);
         }
     }
 
