@@ -209,10 +209,9 @@ namespace MelbeFen.Helper
 
             string destination = folders.OutputFolderPath.PathType == OutputPathType.Custom ? folders.OutputFolderPath.Path : folders.InputFolderPath;
             var generator = new GTReportGenerator();
-            foreach (string file in new[] { CommonUtilityData.AllG2RFiles, CommonUtilityData.AllG2LFiles, CommonUtilityData.AllG2AFiles, CommonUtilityData.AllG2OFiles }
-                .SelectMany(pattern => Directory.GetFiles(folders.InputFolderPath, pattern)))
+            foreach (FileInfo file in Utiities.CommonUtilityFunctions.GetReportInputFiles(folders.InputFolderPath))
             {
-                generator.ConvertToPDF(new GTOutputData { FileName = file, FileContents = string.Empty }, destination, out string status);
+                generator.ConvertToPDF(new GTOutputData { FileName = file.FullName, FileContents = string.Empty }, destination, out string status);
             }
         }
 

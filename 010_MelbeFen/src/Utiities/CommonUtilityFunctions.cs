@@ -307,5 +307,15 @@ namespace Utiities
         {
             return Path.Combine(destinationPath, Path.GetExtension(fileName).TrimStart('.').ToUpperInvariant());
         }
+
+        /// <summary>
+        /// The files of a folder that are converted into reports: its G2R, G2L, G2A and G2O files.
+        /// </summary>
+        public static FileInfo[] GetReportInputFiles(string folderPath)
+        {
+            var folder = new DirectoryInfo(folderPath);
+            return new[] { CommonUtilityData.AllG2RFiles, CommonUtilityData.AllG2LFiles, CommonUtilityData.AllG2AFiles, CommonUtilityData.AllG2OFiles }
+                .SelectMany(pattern => folder.GetFiles(pattern)).ToArray();
+        }
     }
 }

@@ -245,11 +245,7 @@ namespace MelbeFen.IOView.ViewModel
             List<GTOutputData> files = explorerModel.getOutputDataList();
             files.Clear();
             explorerModel.ClearSelectedList();
-            DirectoryInfo folder = new DirectoryInfo(path);
-            foreach (FileInfo file in folder.GetFiles(CommonUtilityData.AllG2RFiles)
-                                            .Union(folder.GetFiles(CommonUtilityData.AllG2LFiles))
-                                            .Union(folder.GetFiles(CommonUtilityData.AllG2AFiles))
-                                            .Union(folder.GetFiles(CommonUtilityData.AllG2OFiles)))
+            foreach (FileInfo file in CommonUtilityFunctions.GetReportInputFiles(path))
             {
                 bool isG2R = file.Extension.Equals(CommonUtilityData.G2RExtension, StringComparison.OrdinalIgnoreCase);
                 files.Add(new GTOutputData
