@@ -59,6 +59,9 @@ namespace Utilities
         public const uint ColumnNumberMax = 99;
         public const int ZeroConstant = 0;
 
+        // A user's password: a letter, a digit and one of @$!%*#+=, at least 8 of these characters.
+        public const string PasswordPattern = @"^(?=.*[A-Za-z])(?=.*\d)(?=.*[@$!%*#+=])[A-Za-z\d@$!%*#+=]{8,}$";
+
         // Status log file types.
         public const string StatusLogFiletypeText = "TXT";
         public const string StatusLogFiletypePDF = "PDF";

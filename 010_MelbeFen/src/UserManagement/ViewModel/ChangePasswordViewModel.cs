@@ -19,11 +19,6 @@ namespace MelbeFen.UserManagement.ViewModel
     {
         private readonly ICustomDialogService dialogService;
 
-        /// <summary>
-        /// The password rule of the user management dialog.
-        /// </summary>
-        private readonly Regex regex = new Regex(@"^(?=.*[A-Za-z])(?=.*\d)(?=.*[@$!%*#+=])[A-Za-z\d@$!%*#+=]{8,}$");
-
         public ChangePasswordViewModel(ICustomDialogService dialogService, ObservableCollection<Users> users)
         {
             this.dialogService = dialogService;
@@ -72,7 +67,7 @@ namespace MelbeFen.UserManagement.ViewModel
                     dialogService.ShowMessageBox(Properties.Resources.PasswordEmptyMessage, MessageTypes.Information);
                     return;
                 }
-                if (NewPassword.Length < 8 || NewPassword.Length > 16 || !regex.IsMatch(NewPassword))
+                if (NewPassword.Length < 8 || NewPassword.Length > 16 || !Regex.IsMatch(NewPassword, CommonUtilityData.PasswordPattern))
                 {
                     dialogService.ShowMessageBox(Properties.Resources.PasswordValidation_ErrMsg, MessageTypes.Information);
                     return;

@@ -298,7 +298,7 @@ namespace MelbeFen.UserManagement.ViewModel
 
         #endregion
 
-        Regex regex = new Regex(@"^(?=.*[A-Za-z])(?=.*\d)(?=.*[@$!%*#+=])[A-Za-z\d@$!%*#+=]{8,}$");
+        Regex regex = new Regex(CommonUtilityData.PasswordPattern);
 
         #region Commands methods
         private void RaisePreviewKeyDown(KeyEventArgs obj)
