@@ -378,7 +378,11 @@ Public Class Main
         DbEditor.Focus()
     End Sub
 
+    Private bClosing As Boolean = False
     Private Sub Main_FormClosing(sender As Object, e As FormClosingEventArgs) Handles Me.FormClosing
+        ' Mono's Application.Exit below raises FormClosing again: the program closes once.
+        If bClosing Then Return
+        bClosing = True
         Cursor.Current = Cursors.WaitCursor
         Try
             ' The FIFO and both servers are stopped before the config is saved, so no further
@@ -398,6 +402,8 @@ Public Class Main
         Catch ex As Exception
             MsgBox(ex.Message)
         End Try
+        ' Mono's Application.Exit disposes Main before the windows inside it: they close first.
+        closeMdiForms()
         Application.Exit()
         Cursor.Current = Cursors.Default
     End Sub

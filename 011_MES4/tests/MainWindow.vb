@@ -1,0 +1,134 @@
+Imports System.Net
+Imports System.Net.Sockets
+Imports System.Threading
+
+''' <summary>
+''' The program's main window behind the licence check: the default instance Main, shown on a UI
+''' thread of its own as StartScreen shows it, with its message loop running. It reads and writes
+''' Configuration\ and Pictures\ in a work directory (the current directory), its two servers on
+''' free ports. Message boxes are answered with OK and their texts kept in Boxes, so no test waits
+''' on one; Run fails when an action does not come back in time.
+''' </summary>
+Public NotInheritable Class MainWindow
+    Implements IDisposable
+
+    Public ReadOnly WorkDirectory As String = Path.Combine(Path.GetTempPath(), "mes4main-" & Guid.NewGuid().ToString("N"))
+    Public ReadOnly Port1 As Integer = FreePort()
+    Public ReadOnly Port2 As Integer = FreePort()
+    Public ReadOnly Boxes As New List(Of String)
+    ''' <summary>Exceptions that reached the UI thread's message loop (Mono would end the program on them).</summary>
+    Public ReadOnly Errors As New List(Of Exception)
+    Public Form As MES4.Main
+    Private ReadOnly OldDirectory As String = Environment.CurrentDirectory
+    Private ReadOnly UiThread As Thread
+    Private ReadOnly Shown As New ManualResetEventSlim
+
+    Public Sub New(Optional ByVal User As Integer = 2)
+        AccessDbStandIn.EnsureStarted()
+        Dim OutputDirectory As String = AppContext.BaseDirectory.TrimEnd(Path.DirectorySeparatorChar)
+        For Each DataFile As String In Directory.GetFiles(OutputDirectory, "*", SearchOption.AllDirectories)
+            Dim Relative As String = DataFile.Substring(OutputDirectory.Length + 1)
+            If Relative.StartsWith("Configuration") OrElse Relative.StartsWith("Pictures") Then
+                Directory.CreateDirectory(Path.GetDirectoryName(Path.Combine(WorkDirectory, Relative)))
+                File.Copy(DataFile, Path.Combine(WorkDirectory, Relative))
+            End If
+        Next
+        Environment.CurrentDirectory = WorkDirectory
+        Dim Configuration As New MES4.dsConfig
+        Configuration.ReadXml("Configuration/Config.xml")
+        Configuration.Tables("Config").Rows(0)("Port1") = Port1
+        Configuration.Tables("Config").Rows(0)("Port2") = Port2
+        Configuration.Tables("Config").Rows(0)("User") = User
+        ' Orders of earlier runs and other tests keep their numbers: this one numbers on from them.
+        Dim Db As New MES4.DbCommand
+        Db.Open()
+        Dim LastONo As Object = Db.SqlCommand("SELECT Max(ONo) AS LastONo FROM (SELECT ONo FROM tblOrder UNION SELECT ONo FROM tblFinOrder) AS Orders").Rows(0)("LastONo")
+        Db.Close()
+        Configuration.Tables("ConfigONo").Rows(0)("nextONo") = Math.Max(CInt(Configuration.Tables("ConfigONo").Rows(0)("minONo")), If(IsDBNull(LastONo), 0, CInt(LastONo)) + 1)
+        Configuration.WriteXml("Configuration/Config.xml")
+
+        AddHandler Application.ThreadException, AddressOf Failed
+        UiThread = New Thread(
+            Sub()
+                Dim BoxTimer As New Windows.Forms.Timer With {.Interval = 100, .Enabled = True}
+                AddHandler BoxTimer.Tick, AddressOf AnswerBoxes
+                Form = MES4.My.MyProject.Forms.Main
+                AddHandler Form.Load, Sub() Shown.Set()
+                Application.Run(Form)
+                BoxTimer.Dispose()
+            End Sub)
+        UiThread.SetApartmentState(ApartmentState.STA)
+        UiThread.Start()
+        Assert.True(Shown.Wait(TimeSpan.FromSeconds(60)), "Main does not show")
+    End Sub
+
+    Private Sub Failed(sender As Object, e As ThreadExceptionEventArgs)
+        Errors.Add(e.Exception)
+    End Sub
+
+    Private Shared Function FreePort() As Integer
+        Dim Listener As New TcpListener(IPAddress.Loopback, 0)
+        Listener.Start()
+        FreePort = CType(Listener.LocalEndpoint, IPEndPoint).Port
+        Listener.Stop()
+    End Function
+
+    ''' <summary>Answers the dialogs a test drives (Dialog), and each message box as its OK button would.</summary>
+    Public Dialog As Action(Of Form)
+
+    Private Sub AnswerBoxes(sender As Object, e As EventArgs)
+        For Each Box As Form In Application.OpenForms.Cast(Of Form).ToArray()
+            If Box.Modal AndAlso Dialog IsNot Nothing AndAlso Box.GetType().Name <> "MessageBoxForm" Then
+                Dialog(Box)
+            ElseIf Box.GetType().Name = "MessageBoxForm" Then
+                SyncLock Boxes
+                    Boxes.Add(CStr(Box.GetType().GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(Box)))
+                End SyncLock
+                Box.DialogResult = DialogResult.OK
+            End If
+        Next
+    End Sub
+
+    ''' <summary>Clicks the node of Main's tree with this name, as the user does.</summary>
+    Public Sub OpenNode(ByVal Name As String)
+        Run(Sub()
+                Dim Node As TreeNode = Form.tvMainMenu.Nodes.Find(Name, True)(0)
+                Node.Parent.Expand()
+                Dim Click As New TreeNodeMouseClickEventArgs(Node, MouseButtons.Left, 1, Node.Bounds.X + 2, Node.Bounds.Y + 2)
+                GetType(TreeView).GetMethod("OnNodeMouseClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(Form.tvMainMenu, {Click})
+            End Sub)
+    End Sub
+
+    ''' <summary>Runs an action on the UI thread and returns its result.</summary>
+    Public Function Run(Of T)(ByVal Action As Func(Of T), Optional ByVal Seconds As Integer = 60) As T
+        Dim Result As IAsyncResult = Form.BeginInvoke(Action)
+        Assert.True(Result.AsyncWaitHandle.WaitOne(TimeSpan.FromSeconds(Seconds)), "the UI thread does not come back")
+        Return CType(Form.EndInvoke(Result), T)
+    End Function
+
+    Public Sub Run(ByVal Action As Action, Optional ByVal Seconds As Integer = 60)
+        Run(Function()
+                Action()
+                Return True
+            End Function, Seconds)
+    End Sub
+
+    ''' <summary>Closes Main as Data › Exit does; its closing stops the servers and the message loop.</summary>
+    Public Sub Close()
+        If Form IsNot Nothing AndAlso Not Form.IsDisposed Then
+            Form.BeginInvoke(New Action(AddressOf Form.Close))
+            Assert.True(UiThread.Join(TimeSpan.FromSeconds(60)), "Main does not close")
+        End If
+        Assert.Empty(Errors)
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        Try
+            Close()
+        Finally
+            RemoveHandler Application.ThreadException, AddressOf Failed
+            Environment.CurrentDirectory = OldDirectory
+            Directory.Delete(WorkDirectory, True)
+        End Try
+    End Sub
+End Class
