@@ -172,13 +172,13 @@ Public Class GenericOrders
         ' A root node is an order type, not an order, so the fields are cleared and locked.
         If tvAutoOrders.SelectedNode.Parent Is Nothing Then
             bEdit = False
-            cbType.SelectedValue = tvAutoOrders.SelectedNode.Name
+            cbType.SelectedValue = CInt(tvAutoOrders.SelectedNode.Name)
             ClearDisplay()
             disableDisplay()
             Exit Sub
         Else
             bEdit = False
-            cbType.SelectedValue = tvAutoOrders.SelectedNode.Parent.Name
+            cbType.SelectedValue = CInt(tvAutoOrders.SelectedNode.Parent.Name)
             ' The key of an order node is the order ID as text.
             SelectAutoOrder(CInt(tvAutoOrders.SelectedNode.Name))
             disableDisplay()

@@ -363,8 +363,8 @@ Public Class ShowParts
 
     Private Sub bttAddPart_Click(sender As System.Object, e As System.EventArgs) Handles bttAddPart.Click
         ' A type node gives the type, a part node gives its parent's type, and anything else falls
-        ' back to the first type.
-        If tvParts.SelectedNode.Name <> "" Then
+        ' back to the first type (Mono's tree selects no node of its own).
+        If tvParts.SelectedNode IsNot Nothing AndAlso tvParts.SelectedNode.Name <> "" Then
             If tvParts.SelectedNode.Parent Is Nothing Then
                 'wenn note nicht vorhanden ist
                 enableEdit()
@@ -375,7 +375,7 @@ Public Class ShowParts
                 txtPicture.Text = "Pictures/Default/NoPicture.png"
                 txtPNo.Text = ""
                 txtPNo.Enabled = True
-                cbType.SelectedValue = tvParts.SelectedNode.Name
+                cbType.SelectedValue = CInt(tvParts.SelectedNode.Name)
                 Try
                     cbWorkPlan.SelectedValue = 0
                 Catch ex As Exception
@@ -389,7 +389,7 @@ Public Class ShowParts
                 txtPicture.Text = "Pictures/Default/NoPicture.png"
                 txtPNo.Text = ""
                 txtPNo.Enabled = True
-                cbType.SelectedValue = tvParts.SelectedNode.Parent.Name
+                cbType.SelectedValue = CInt(tvParts.SelectedNode.Parent.Name)
                 Try
                     cbWorkPlan.SelectedValue = 0
                 Catch ex As Exception

@@ -75,7 +75,7 @@ Public Class DbCommandTests
         Dim check As DataTable = Sql("SELECT [Default], Description FROM tblChartDef WHERE ChartNo=1")
         Sql("UPDATE tblChartDef SET [Default] = 1, Description = 'Drilling depth' WHERE ChartNo=1")
         Assert.True(saved)
-        Assert.Equal(2S, check.Rows(0)("Default"))
+        Assert.Equal(2, check.Rows(0)("Default"))
         Assert.Equal("Depth in mm", check.Rows(0)("Description"))
     End Sub
 

@@ -9,7 +9,7 @@ CREATE TABLE `tblOrder` (
   `Start` DATETIME,
   `End` DATETIME,
   `CNo` INT,
-  `State` SMALLINT,
+  `State` INT,
   `Enabled` BIT(1) NOT NULL DEFAULT b'0',
   `Release` DATETIME,
   PRIMARY KEY (`ONo`)
@@ -26,11 +26,11 @@ CREATE TABLE `tblOrderPos` (
   `Start` DATETIME,
   `End` DATETIME,
   `WPNo` INT,
-  `StepNo` SMALLINT,
+  `StepNo` INT,
   `MainOPos` INT,
-  `State` SMALLINT,
-  `ResourceID` SMALLINT,
-  `OpNo` SMALLINT,
+  `State` INT,
+  `ResourceID` INT,
+  `OpNo` INT,
   `WONo` INT,
   `PNo` INT,
   `Error` BIT(1) NOT NULL DEFAULT b'0',
@@ -42,21 +42,21 @@ CREATE TABLE `tblFinOrderPos` LIKE `tblOrderPos`;
 
 CREATE TABLE `tblStep` (
   `WPNo` INT,
-  `StepNo` SMALLINT NOT NULL,
+  `StepNo` INT NOT NULL,
   `ONo` INT NOT NULL,
   `OPos` INT NOT NULL,
   `Description` VARCHAR(255),
-  `OpNo` SMALLINT,
-  `NextStepNo` SMALLINT,
+  `OpNo` INT,
+  `NextStepNo` INT,
   `FirstStep` BIT(1) NOT NULL DEFAULT b'0',
-  `ErrorStepNo` SMALLINT,
+  `ErrorStepNo` INT,
   `NewPNo` INT,
   `PlanedStart` DATETIME,
   `PlanedEnd` DATETIME,
   `Start` DATETIME,
   `End` DATETIME,
-  `OpNoType` SMALLINT,
-  `ResourceID` SMALLINT,
+  `OpNoType` INT,
+  `ResourceID` INT,
   `TransportTime` INT,
   `ErrorStep` BIT(1) NOT NULL DEFAULT b'0',
   `ElectricEnergyCalc` DOUBLE,
@@ -69,10 +69,10 @@ ALTER TABLE `tblFinStep` ADD `ElectricEnergyReal` DOUBLE, ADD `CompressedAirReal
 
 CREATE TABLE `tblStepParameter` (
   `WPNo` INT,
-  `StepNo` SMALLINT NOT NULL,
+  `StepNo` INT NOT NULL,
   `ONo` INT NOT NULL,
   `OPos` INT NOT NULL,
-  `ParameterNo` SMALLINT NOT NULL,
+  `ParameterNo` INT NOT NULL,
   `Parameter` INT,
   PRIMARY KEY (`ONo`, `OPos`, `StepNo`, `ParameterNo`)
 );
@@ -81,16 +81,16 @@ CREATE TABLE `tblFinStepParameter` LIKE `tblStepParameter`;
 
 CREATE TABLE `tblStepDef` (
   `WPNo` INT NOT NULL,
-  `StepNo` SMALLINT NOT NULL,
+  `StepNo` INT NOT NULL,
   `Description` VARCHAR(255),
-  `OpNo` SMALLINT,
-  `NextStepNo` SMALLINT,
+  `OpNo` INT,
+  `NextStepNo` INT,
   `FirstStep` BIT(1) NOT NULL DEFAULT b'0',
-  `ErrorStepNo` SMALLINT,
+  `ErrorStepNo` INT,
   `NewPNo` INT,
-  `OpNoType` SMALLINT,
-  `ResourceID` SMALLINT,
-  `TransportTime` SMALLINT,
+  `OpNoType` INT,
+  `ResourceID` INT,
+  `TransportTime` INT,
   `ErrorStep` BIT(1) NOT NULL DEFAULT b'0',
   `SqlWrite` LONGTEXT,
   `WorkingTimeCalc` INT,
@@ -99,10 +99,10 @@ CREATE TABLE `tblStepDef` (
 
 CREATE TABLE `tblStepParameterDef` (
   `WPNo` INT NOT NULL,
-  `StepNo` SMALLINT NOT NULL,
-  `ParameterNo` SMALLINT NOT NULL,
+  `StepNo` INT NOT NULL,
+  `ParameterNo` INT NOT NULL,
   `Parameter` INT,
-  `ParameterType` SMALLINT,
+  `ParameterType` INT,
   `QueryChooseParameter` LONGTEXT,
   PRIMARY KEY (`WPNo`, `StepNo`, `ParameterNo`)
 );
@@ -110,7 +110,7 @@ CREATE TABLE `tblStepParameterDef` (
 CREATE TABLE `tblWorkPlanDef` (
   `WPNo` INT NOT NULL,
   `Description` VARCHAR(255),
-  `Type` SMALLINT,
+  `Type` INT,
   `Short` VARCHAR(255),
   `PictureNo` INT,
   `PNo` INT,
@@ -118,32 +118,32 @@ CREATE TABLE `tblWorkPlanDef` (
 );
 
 CREATE TABLE `tblWorkPlanType` (
-  `Type` SMALLINT NOT NULL,
+  `Type` INT NOT NULL,
   `Description` VARCHAR(255),
   PRIMARY KEY (`Type`)
 );
 
 CREATE TABLE `tblParts` (
   `PNo` INT NOT NULL,
-  `Type` SMALLINT,
+  `Type` INT,
   `Description` VARCHAR(255),
   `Picture` VARCHAR(255),
   `WPNo` INT,
   `BasePallet` INT,
-  `MrpType` SMALLINT,
+  `MrpType` INT,
   `SafetyStock` INT,
   `LotSize` INT,
   PRIMARY KEY (`PNo`)
 );
 
 CREATE TABLE `tblPartsType` (
-  `Type` SMALLINT NOT NULL,
+  `Type` INT NOT NULL,
   `Description` VARCHAR(255),
   PRIMARY KEY (`Type`)
 );
 
 CREATE TABLE `tblMrpType` (
-  `ID` SMALLINT NOT NULL,
+  `ID` INT NOT NULL,
   `Description` VARCHAR(255),
   PRIMARY KEY (`ID`)
 );
@@ -161,31 +161,31 @@ CREATE TABLE `tblPNoGroupDef` (
 );
 
 CREATE TABLE `tblBuffer` (
-  `ResourceId` SMALLINT NOT NULL,
-  `BufNo` SMALLINT NOT NULL,
+  `ResourceId` INT NOT NULL,
+  `BufNo` INT NOT NULL,
   `Description` VARCHAR(255),
-  `Type` SMALLINT,
-  `BeltNo` SMALLINT,
+  `Type` INT,
+  `BeltNo` INT,
   PRIMARY KEY (`ResourceId`, `BufNo`)
 );
 
 CREATE TABLE `tblBufferType` (
-  `Type` SMALLINT NOT NULL,
+  `Type` INT NOT NULL,
   `Description` VARCHAR(255),
   PRIMARY KEY (`Type`)
 );
 
 CREATE TABLE `tblBufferPos` (
-  `ResourceId` SMALLINT NOT NULL,
-  `BufNo` SMALLINT NOT NULL,
-  `BufPos` SMALLINT NOT NULL,
+  `ResourceId` INT NOT NULL,
+  `BufNo` INT NOT NULL,
+  `BufPos` INT NOT NULL,
   `PNo` INT,
   `ONo` INT,
   `OPos` INT,
   `PalletID` INT,
   `BoxID` INT,
   `TimeStamp` DATETIME,
-  `Type` SMALLINT,
+  `Type` INT,
   `Zone` INT,
   `PNoGroup` INT,
   `Booked` BIT(1) NOT NULL DEFAULT b'0',
@@ -193,11 +193,11 @@ CREATE TABLE `tblBufferPos` (
 );
 
 CREATE TABLE `tblBookedBufMsg` (
-  `resResource` SMALLINT NOT NULL,
-  `ResourceId` SMALLINT NOT NULL,
-  `BufNo` SMALLINT NOT NULL,
-  `BufPos` SMALLINT NOT NULL,
-  `EventPos` SMALLINT,
+  `resResource` INT NOT NULL,
+  `ResourceId` INT NOT NULL,
+  `BufNo` INT NOT NULL,
+  `BufPos` INT NOT NULL,
+  `EventPos` INT,
   PRIMARY KEY (`resResource`, `ResourceId`, `BufNo`, `BufPos`)
 );
 
@@ -284,22 +284,22 @@ CREATE TABLE `tblCustomer` (
 );
 
 CREATE TABLE `tblResource` (
-  `ResourceID` SMALLINT NOT NULL,
+  `ResourceID` INT NOT NULL,
   `ResourceName` VARCHAR(255),
   `Description` VARCHAR(255),
-  `PlcType` SMALLINT,
+  `PlcType` INT,
   `IP` VARCHAR(255),
   `Picture` VARCHAR(255),
   `ParallelProcessing` BIT(1) NOT NULL DEFAULT b'0',
   `WebPage` VARCHAR(255),
   `DefaultBrowser` BIT(1) NOT NULL DEFAULT b'0',
-  `TopologyType` SMALLINT,
+  `TopologyType` INT,
   PRIMARY KEY (`ResourceID`)
 );
 
 CREATE TABLE `tblResourceOperation` (
-  `ResourceID` SMALLINT NOT NULL,
-  `OpNo` SMALLINT NOT NULL,
+  `ResourceID` INT NOT NULL,
+  `OpNo` INT NOT NULL,
   `WorkingTime` INT,
   `OffsetTime` INT,
   `ElectricEnergy` DOUBLE,
@@ -308,65 +308,65 @@ CREATE TABLE `tblResourceOperation` (
 );
 
 CREATE TABLE `tblOperation` (
-  `OpNo` SMALLINT NOT NULL,
+  `OpNo` INT NOT NULL,
   `Description` VARCHAR(255),
-  `Type` SMALLINT,
+  `Type` INT,
   `Short` VARCHAR(255),
   PRIMARY KEY (`OpNo`)
 );
 
 CREATE TABLE `tblOperationParameter` (
-  `OpNo` SMALLINT NOT NULL,
-  `ParameterNo` SMALLINT NOT NULL,
+  `OpNo` INT NOT NULL,
+  `ParameterNo` INT NOT NULL,
   `Description` VARCHAR(255),
-  `DataType` SMALLINT,
+  `DataType` INT,
   `LowLimit` INT,
   `HighLimit` INT,
-  `ParameterType` SMALLINT,
+  `ParameterType` INT,
   `Parameter` INT,
   `QuerryChooseParameter` LONGTEXT,
-  `ValueType` SMALLINT,
-  `StringLength` SMALLINT,
+  `ValueType` INT,
+  `StringLength` INT,
   PRIMARY KEY (`OpNo`, `ParameterNo`)
 );
 
 CREATE TABLE `tblParameterTypes` (
-  `Type` SMALLINT NOT NULL,
+  `Type` INT NOT NULL,
   `Description` VARCHAR(255),
   PRIMARY KEY (`Type`)
 );
 
 CREATE TABLE `tblParameterValueTypes` (
-  `Type` SMALLINT NOT NULL,
+  `Type` INT NOT NULL,
   `Description` VARCHAR(255),
   PRIMARY KEY (`Type`)
 );
 
 CREATE TABLE `tblPlcType` (
-  `Type` SMALLINT NOT NULL,
+  `Type` INT NOT NULL,
   `Description` VARCHAR(255),
   PRIMARY KEY (`Type`)
 );
 
 CREATE TABLE `tblTopology` (
   `ID` INT NOT NULL AUTO_INCREMENT,
-  `SourceId` SMALLINT,
-  `TargetId` SMALLINT,
-  `ShuntId` SMALLINT,
-  `SourcePositionId` SMALLINT,
-  `TargetPositionId` SMALLINT,
+  `SourceId` INT,
+  `TargetId` INT,
+  `ShuntId` INT,
+  `SourcePositionId` INT,
+  `TargetPositionId` INT,
   PRIMARY KEY (`ID`)
 );
 
 CREATE TABLE `tblTopologyType` (
-  `ID` SMALLINT NOT NULL,
+  `ID` INT NOT NULL,
   `TopologyName` VARCHAR(255),
   PRIMARY KEY (`ID`)
 );
 
 CREATE TABLE `tblSqlQuery` (
-  `MClass` SMALLINT NOT NULL,
-  `MNo` SMALLINT NOT NULL,
+  `MClass` INT NOT NULL,
+  `MNo` INT NOT NULL,
   `Short` VARCHAR(255),
   `Description` VARCHAR(255),
   `SqlString` LONGTEXT,
@@ -380,8 +380,8 @@ CREATE TABLE `tblSqlQueryParameter` (
   `ParameterId` INT NOT NULL,
   `ParameterListId` INT NOT NULL,
   `ParameterName` VARCHAR(255),
-  `Type` SMALLINT,
-  `StringLength` SMALLINT,
+  `Type` INT,
+  `StringLength` INT,
   `CoDeSysV3_Address` INT,
   `Step7_Address` INT,
   PRIMARY KEY (`ParameterListId`, `ParameterId`)
@@ -394,45 +394,45 @@ CREATE TABLE `tblSqlQueryParameterList` (
 );
 
 CREATE TABLE `tblDataType` (
-  `ID` SMALLINT NOT NULL,
+  `ID` INT NOT NULL,
   `Description` VARCHAR(255),
   PRIMARY KEY (`ID`)
 );
 
 CREATE TABLE `tblMClassType` (
-  `MClass` SMALLINT NOT NULL,
+  `MClass` INT NOT NULL,
   `Description` VARCHAR(255),
   PRIMARY KEY (`MClass`)
 );
 
 CREATE TABLE `tblAutomaticOrder` (
   `ID` INT NOT NULL,
-  `ResourceID` SMALLINT,
+  `ResourceID` INT,
   `PNo` INT,
   `LowLimit` INT,
   `HighLimit` INT,
-  `MClass` SMALLINT,
-  `MNo` SMALLINT,
+  `MClass` INT,
+  `MNo` INT,
   `WPNo` INT,
-  `BufNo` SMALLINT,
+  `BufNo` INT,
   `Active` BIT(1) NOT NULL DEFAULT b'0',
   `Description` VARCHAR(255),
   `NoONo` BIT(1) NOT NULL DEFAULT b'0',
-  `AutoOrderType` SMALLINT,
-  `ResourceIdSend` SMALLINT,
+  `AutoOrderType` INT,
+  `ResourceIdSend` INT,
   `PNoChk` INT,
   `Dispo` BIT(1) NOT NULL DEFAULT b'0',
   PRIMARY KEY (`ID`)
 );
 
 CREATE TABLE `tblAutoOrderType` (
-  `ID` SMALLINT NOT NULL,
+  `ID` INT NOT NULL,
   `Description` VARCHAR(255),
   PRIMARY KEY (`ID`)
 );
 
 CREATE TABLE `tblMachineReport` (
-  `ResourceID` SMALLINT,
+  `ResourceID` INT,
   `TimeStamp` DATETIME,
   `AutomaticMode` BIT(1) NOT NULL DEFAULT b'0',
   `ManualMode` BIT(1) NOT NULL DEFAULT b'0',
@@ -447,27 +447,27 @@ CREATE TABLE `tblMachineReport` (
 
 CREATE TABLE `tblPartsReport` (
   `ID` INT NOT NULL AUTO_INCREMENT,
-  `ResourceID` SMALLINT,
+  `ResourceID` INT,
   `TimeStamp` DATETIME,
   `PNo` INT,
-  `ErrorID` SMALLINT,
+  `ErrorID` INT,
   PRIMARY KEY (`ID`)
 );
 
 CREATE TABLE `tblStates` (
-  `State` SMALLINT NOT NULL,
+  `State` INT NOT NULL,
   `Short` VARCHAR(255),
   PRIMARY KEY (`State`)
 );
 
 CREATE TABLE `tblUserControl` (
-  `UserLevel` SMALLINT NOT NULL,
+  `UserLevel` INT NOT NULL,
   `RoleName` VARCHAR(255),
   PRIMARY KEY (`UserLevel`)
 );
 
 CREATE TABLE `tblErrorCodes` (
-  `ErrorID` SMALLINT NOT NULL,
+  `ErrorID` INT NOT NULL,
   `Short` VARCHAR(255),
   PRIMARY KEY (`ErrorID`)
 );
@@ -475,11 +475,11 @@ CREATE TABLE `tblErrorCodes` (
 CREATE TABLE `tblChartDef` (
   `ChartNo` INT NOT NULL,
   `Description` VARCHAR(255),
-  `OpNo` SMALLINT,
-  `Parameter` SMALLINT,
-  `UpperLimit` SMALLINT,
-  `LowerLimit` SMALLINT,
-  `Default` SMALLINT,
+  `OpNo` INT,
+  `Parameter` INT,
+  `UpperLimit` INT,
+  `LowerLimit` INT,
+  `Default` INT,
   PRIMARY KEY (`ChartNo`)
 );
 
