@@ -23,8 +23,11 @@ Public Class DbEditor
         dtSourceDgv = Db.SqlCommand("SELECT * FROM " & tabelle)
         Db.Close()
         ' Grid edits go into dtSourceDgv, which the Write button sends back using the same SELECT
-        ' on the selected table.
+        ' on the selected table. Mono sizes each column as it is bound, before the new-row line
+        ' has its cell, so the columns are sized once all are bound.
+        dgvTable.AutoSizeColumnsMode = DataGridViewAutoSizeColumnsMode.None
         dgvTable.DataSource = dtSourceDgv
+        dgvTable.AutoSizeColumnsMode = DataGridViewAutoSizeColumnsMode.AllCells
         Cursor.Current = Cursors.Default
     End Sub
 
