@@ -374,7 +374,7 @@ Partial Public Class PlcSim
 
         Try
             ' If the connection fails, the form still opens and only shows a message.
-            Client.Connect2Server("127.0.0.1", 2000)
+            Client.Connect2Server("127.0.0.1", ServerPort)
         Catch ex As Exception
             MsgBox("No Connetion to Server")
         End Try

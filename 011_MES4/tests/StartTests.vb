@@ -87,12 +87,16 @@ Public Class StartTests
         Dim HeaderSend As DataTable = New MES4.dsHeader().dtHeader
         HeaderSend.ReadXml("Configuration\HeaderSend.xml")
         Assert.Equal(HeaderSend.Rows.Count, HeaderGet.Rows.Count)
-        ' The sent header is written field after field from byte 0, so each address must follow
-        ' the previous field (Type 1 = 2 bytes, Type 2 = 4 bytes).
-        Dim Address As Integer = 0
-        For Each Row As DataRow In HeaderSend.Rows
-            Assert.Equal(Address, CInt(Row.Item("CoDeSysV3_Address")))
-            Address += If(CInt(Row.Item("Type")) = 2, 4, 2)
+        ' Fifo writes the answer's header and PlcSim the telegram's field after field in the order
+        ' of the rows, so each address must follow the previous field (Type 1 = 2 bytes, Type 2 =
+        ' 4 bytes); PlcSim takes ID 8, 9 and 20 as ONo, OPos and StepNo.
+        For Each Header As DataTable In {HeaderGet, HeaderSend}
+            Dim Address As Integer = 0
+            For Each Row As DataRow In Header.Rows
+                Assert.Equal(Address, CInt(Row.Item("CoDeSysV3_Address")))
+                Address += If(CInt(Row.Item("Type")) = 2, 4, 2)
+            Next
+            Assert.Equal({"ONo", "OPos", "StepNo"}, Header.Select("ID = 8 OR ID = 9 OR ID = 20", "ID").Select(Function(r) r.Item("ParameterName").ToString().TrimStart("#"c)).ToArray())
         Next
         Assert.Equal(6, CInt(HeaderGet.Select("ParameterName = '#MClass'")(0).Item("CoDeSysV3_Address")))
     End Sub

@@ -22,8 +22,8 @@ INSERT INTO tblUserControl (UserLevel, RoleName) VALUES (0, 'Operator'), (1, 'Pl
 INSERT INTO tblStates (State, Short) VALUES (0, 'new'), (1, 'planned'), (10, 'started'), (90, 'blocked'), (99, 'error'), (100, 'finished');
 INSERT INTO tblErrorCodes (ErrorID, Short) VALUES (0, 'OK'), (1, 'Part missing'), (2, 'Quality check failed');
 INSERT INTO tblPartsType (Type, Description) VALUES (0, 'Raw material'), (3, 'Finished part'), (9, 'Box'), (10, 'Carrier'), (11, 'Pallet'), (99, 'Other');
-INSERT INTO tblMrpType (ID, Description) VALUES (0, 'None'), (1, 'Safety stock');
-INSERT INTO tblWorkPlanType (Type, Description) VALUES (1, 'Production'), (2, 'Transport');
+INSERT INTO tblMrpType (ID, Description) VALUES (0, 'None'), (1, 'Safety stock'), (2, 'Production'), (3, 'Purchase');
+INSERT INTO tblWorkPlanType (Type, Description) VALUES (1, 'Production order'), (2, 'Customer order');
 INSERT INTO tblBufferType (Type, Description) VALUES (1, 'storage'), (2, 'fifo'), (3, 'stack'), (10, 'to AGV'), (11, 'from AGV'), (12, 'from to AGV');
 INSERT INTO tblPlcType (Type, Description) VALUES (1, 'CODESYS V3'), (2, 'S7');
 INSERT INTO tblTopologyType (ID, TopologyName) VALUES (1, 'Line'), (2, 'Ring');
@@ -61,6 +61,8 @@ INSERT INTO tblParts (PNo, Type, Description, Picture, WPNo, BasePallet, MrpType
   (0, 99, 'No part', '', 0, 0, 0, 0, 0),
   (1, 0, 'Housing blank', '', 0, 0, 1, 2, 1),
   (10, 3, 'Housing drilled', '', 1, 0, 0, 0, 1),
+  (11, 3, 'Housing cover', '', 4, 0, 2, 2, 1),
+  (20, 3, 'Housing drilled to order', '', 2, 0, 0, 0, 1),
   (90, 11, 'Pallet', '', 0, 0, 0, 0, 1),
   (91, 9, 'Box', '', 0, 0, 0, 0, 1),
   (92, 10, 'Carrier', '', 0, 0, 0, 0, 1);
@@ -78,6 +80,22 @@ INSERT INTO tblPalletPos (PalletPos, PalletPNo, PalletID, ONo, OPos, PNo) VALUES
 -- Work plan 1 (its steps are above) with its changeable drilling depth; a chart of that parameter.
 INSERT INTO tblWorkPlanDef (WPNo, Description, Type, Short, PictureNo, PNo) VALUES (1, 'Drill housing', 1, 'Drill', 0, 10);
 INSERT INTO tblStepParameterDef (WPNo, StepNo, ParameterNo, Parameter, ParameterType, QueryChooseParameter) VALUES (1, 20, 1, 10, 2, NULL);
+
+-- Work plan 2 (customer orders: the housing drilled to the customer's depth), 3 (delivery of housing blanks
+-- into the store, for the cyclic order rule) and 4 (production of housing covers, kept at their safety stock
+-- by the disposition).
+INSERT INTO tblWorkPlanDef (WPNo, Description, Type, Short, PictureNo, PNo) VALUES
+  (2, 'Drill housing to order', 2, 'Drill to order', 0, 20),
+  (3, 'Deliver housing blank', 1, 'Deliver', 0, 1),
+  (4, 'Make housing cover', 1, 'Cover', 0, 11);
+INSERT INTO tblStepDef (WPNo, StepNo, Description, OpNo, NextStepNo, FirstStep, ErrorStepNo, NewPNo, OpNoType, ResourceID, TransportTime, ErrorStep, SqlWrite, WorkingTimeCalc) VALUES
+  (2, 10, 'Feed part', 210, 20, 1, 0, 0, 1, 1, 0, 0, NULL, NULL),
+  (2, 20, 'Drill', 510, 30, 0, 0, 0, 1, 2, 0, 0, NULL, NULL),
+  (2, 30, 'Store part', 211, 0, 0, 0, 0, 1, 1, 0, 0, NULL, NULL),
+  (3, 10, 'Store part', 211, 0, 1, 0, 0, 1, 1, 0, 0, NULL, NULL),
+  (4, 10, 'Feed part', 210, 20, 1, 0, 0, 1, 1, 0, 0, NULL, NULL),
+  (4, 20, 'Drill', 510, 0, 0, 0, 0, 1, 2, 0, 0, NULL, NULL);
+INSERT INTO tblStepParameterDef (WPNo, StepNo, ParameterNo, Parameter, ParameterType, QueryChooseParameter) VALUES (2, 20, 1, 10, 2, NULL);
 INSERT INTO tblChartDef (ChartNo, Description, OpNo, Parameter, UpperLimit, LowerLimit, `Default`) VALUES (1, 'Drilling depth', 510, 1, 1, 1, 1);
 INSERT INTO tblFinStepParameter (WPNo, StepNo, ONo, OPos, ParameterNo, Parameter) VALUES (1, 20, 1001, 1, 1, 10), (1, 20, 1002, 1, 1, 12);
 INSERT INTO tblFinOrder (ONo, PlanedStart, PlanedEnd, `Start`, `End`, CNo, State, Enabled, `Release`) VALUES
@@ -87,22 +105,29 @@ INSERT INTO tblFinOrderPos (ONo, OPos, PlanedStart, PlanedEnd, `Start`, `End`, W
   (1001, 1, '2024-01-15 08:00:00', '2024-01-15 08:05:00', '2024-01-15 08:00:00', '2024-01-15 08:05:00', 1, 30, 0, 100, 1, 211, 0, 10, 0, 0),
   (1002, 1, '2024-01-15 09:00:00', '2024-01-15 09:05:00', '2024-01-15 09:00:00', '2024-01-15 09:04:50', 1, 30, 0, 100, 1, 211, 0, 10, 0, 0);
 
--- An automatic order for the housing blank, switched off.
+-- Automatic orders, switched off (Orders > Generic Orders Active switches them on): one on a telegram from the
+-- store, and one for the cyclic generation (MClass 0, MNo 0) that keeps three or more housing blanks in the
+-- store or on order and refills to four.
 INSERT INTO tblAutomaticOrder (ID, ResourceID, PNo, LowLimit, HighLimit, MClass, MNo, WPNo, BufNo, Active, Description, NoONo, AutoOrderType, ResourceIdSend, PNoChk, Dispo) VALUES
-  (1, 1, 1, 1, 3, 101, 1, 1, 1, 0, 'Refill housing blanks', 0, 1, 1, 0, 0);
+  (1, 1, 1, 1, 3, 101, 1, 1, 1, 0, 'Refill housing blanks', 0, 1, 1, 0, 0),
+  (2, 1, 1, 3, 4, 0, 0, 3, 1, 0, 'Keep housing blanks in store', 0, 1, 0, 1, 0);
 
 -- Telegram definitions for the PLC messages (PlcSim sends them, Fifo answers them): the classes the code
--- handles itself carry no SQL; class 2 runs its SQL with the header fields (#ResourceID, #PNo; Configuration\HeaderGet.xml)
+-- handles itself (Fifo.SpecialOrder) carry no SQL; class 2 runs its SQL with the header fields (#ResourceID, #PNo; Configuration\HeaderGet.xml)
 -- and its data parameters (@ErrorID) replaced by the received values.
-INSERT INTO tblSqlQueryParameterList (ParameterListId, ParameterListName) VALUES (1, 'Step parameters'), (2, 'Part report');
+INSERT INTO tblSqlQueryParameterList (ParameterListId, ParameterListName) VALUES (1, 'Step parameters'), (2, 'Part report'), (3, 'Order number');
 INSERT INTO tblSqlQueryParameter (ParameterId, ParameterListId, ParameterName, Type, StringLength, CoDeSysV3_Address, Step7_Address) VALUES
   (1, 1, 'Parameter1', 2, 0, 0, 0), (2, 1, 'Parameter2', 2, 0, 4, 4),
-  (1, 2, '@ErrorID', 1, 0, 0, 0);
+  (1, 2, '@ErrorID', 1, 0, 0, 0),
+  (1, 3, 'OrderNo', 3, 14, 0, 0);
 INSERT INTO tblSqlQuery (MClass, MNo, Short, Description, SqlString, AnswerParameterList, QueryParameterList, MaxRecords) VALUES
   (2, 1, 'PartReport', 'Report a produced part', 'INSERT INTO tblPartsReport (ResourceID, [TimeStamp], PNo, ErrorID) VALUES (#ResourceID, Now(), #PNo, @ErrorID)', 0, 2, 0),
-  (10, 1, 'BufferPos', 'Buffer position of a part', '', 1, 0, 0),
-  (100, 20, 'ResourceState', 'State of a resource', '', 0, 0, 0),
+  (10, 1, 'ResourceReport', 'Report of a resource with its error state', '', 0, 0, 0),
+  (100, 20, 'NextOrder', 'Next order position of a resource from its buffers', '', 0, 0, 0),
   (101, 1, 'StepParameters', 'Write step parameters', '', 1, 1, 0),
-  (101, 2, 'StepStart', 'Start of a step', '', 1, 0, 0),
-  (101, 3, 'StepEnd', 'End of a step', '', 1, 0, 0),
-  (110, 1, 'PartDone', 'Part finished', '', 0, 0, 0);
+  (101, 2, 'NewOrder', 'Create an order for a part (#PNo, #WPNo)', '', 0, 0, 0),
+  (101, 3, 'NewOrderAt', 'Create an order for a part, dated by its number (yyyyMMddHHmmss)', '', 0, 3, 0),
+  (101, 10, 'StepStart', 'Start of the current step of an order position', '', 0, 0, 0),
+  (101, 20, 'StepEnd', 'End of the current step: next step, or the position finished', '', 0, 0, 0),
+  (101, 21, 'StepAbort', 'Abort of an order position', '', 0, 0, 0),
+  (110, 1, 'Shunt', 'Shunt on the route between two positions (topology)', '', 0, 0, 0);

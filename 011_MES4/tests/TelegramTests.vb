@@ -1,0 +1,108 @@
+Imports System.Net.Sockets
+
+''' <summary>
+''' Telegrams to Main's two servers, as the stations send them: the event server on Port1 answers
+''' each telegram (128-byte header, PLC type 1 = little endian) after Fifo has run its definition
+''' in tblSqlQuery; the machine-state server on Port2 takes 4-byte state packets.
+''' </summary>
+Public Class TelegramTests
+    ' Header offsets (Configuration\HeaderGet.xml); order creation (101/2) reads the quantity at 68.
+    Private Const Pno As Integer = 36, ResourceID As Integer = 14, ONo As Integer = 16, OPos As Integer = 20, WPNo As Integer = 22, StepNo As Integer = 44, Quantity As Integer = 68
+
+    ''' <summary>Sends one telegram to the event server and returns the answer.</summary>
+    Private Shared Function Send(ByVal Client As TcpClient, ByVal MClass As Short, ByVal MNo As Short, ByVal Fields As Dictionary(Of Integer, Integer), Optional ByVal Data As Byte() = Nothing) As Byte()
+        Data = If(Data, New Byte() {})
+        Dim Telegram(128 + Data.Length - 1) As Byte
+        Telegram(0) = 51 : Telegram(1) = 51 : Telegram(2) = 51 : Telegram(3) = 1
+        BitConverter.GetBytes(MClass).CopyTo(Telegram, 6)
+        BitConverter.GetBytes(MNo).CopyTo(Telegram, 8)
+        BitConverter.GetBytes(CShort(Data.Length)).CopyTo(Telegram, 12)
+        For Each Field In Fields
+            If Field.Key = ONo OrElse Field.Key = Pno Then
+                BitConverter.GetBytes(Field.Value).CopyTo(Telegram, Field.Key)
+            Else
+                BitConverter.GetBytes(CShort(Field.Value)).CopyTo(Telegram, Field.Key)
+            End If
+        Next
+        Data.CopyTo(Telegram, 128)
+        Dim Stream As NetworkStream = Client.GetStream()
+        Stream.Write(Telegram, 0, Telegram.Length)
+        Dim Answer(127) As Byte
+        Dim Count As Integer = 0
+        While Count < 128
+            Dim Read As Integer = Stream.Read(Answer, Count, 128 - Count)
+            Assert.True(Read > 0, "no answer")
+            Count += Read
+        End While
+        Assert.Equal(New Byte() {51, 51, 51, 51}, Answer.Take(4).ToArray())
+        Assert.Equal(MClass, BitConverter.ToInt16(Answer, 6))
+        Assert.Equal(MNo, BitConverter.ToInt16(Answer, 8))
+        Return Answer
+    End Function
+
+    Private Shared Function Connect(ByVal Port As Integer) As TcpClient
+        Connect = New TcpClient("127.0.0.1", Port)
+        Connect.ReceiveTimeout = 30000
+    End Function
+
+    Private Shared Function Sql(ByVal Statement As String) As DataTable
+        Dim Db As New MES4.DbCommand
+        Db.Open()
+        Sql = Db.SqlCommand(Statement)
+        Db.Close()
+    End Function
+
+    <Fact>
+    Public Sub PartReportIsWrittenAndAnsweredAndAnUndefinedTelegramGetsErrorState1()
+        Using W As New MainWindow, Client As TcpClient = Connect(W.Port1)
+            Dim Reports As String = "SELECT ID FROM tblPartsReport WHERE ResourceID = 2 AND PNo = 10 AND ErrorID = 1"
+            Dim Before As Integer = Sql(Reports).Rows.Count
+            Dim Answer As Byte() = Send(Client, 2, 1, New Dictionary(Of Integer, Integer) From {{ResourceID, 2}, {Pno, 10}}, BitConverter.GetBytes(CShort(1)))
+            Assert.Equal(0, BitConverter.ToInt16(Answer, 10))
+            Assert.Equal(Before + 1, Sql(Reports).Rows.Count)
+
+            Answer = Send(Client, 99, 7, New Dictionary(Of Integer, Integer))
+            Assert.Equal(1, BitConverter.ToInt16(Answer, 10))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub StepStartAndEndMoveThePositionAndTheLastEndFinishesTheOrder()
+        Using W As New MainWindow, Client As TcpClient = Connect(W.Port1)
+            ' An order for one drilled housing (work plan 1: steps 10, 20, 30); the answer names its first step.
+            Dim Answer As Byte() = Send(Client, 101, 2, New Dictionary(Of Integer, Integer) From {{Pno, 10}, {WPNo, 1}, {Quantity, 1}})
+            Dim Order As Integer = BitConverter.ToInt32(Answer, ONo)
+            Assert.Equal(1, BitConverter.ToInt16(Answer, OPos))
+            Assert.Equal(10, BitConverter.ToInt16(Answer, StepNo))
+            Dim Position As New Dictionary(Of Integer, Integer) From {{ONo, Order}, {OPos, 1}}
+            For Each [Step] As Integer In {10, 20, 30}
+                Assert.Equal([Step], CInt(Sql("SELECT StepNo FROM tblOrderPos WHERE ONo = " & Order).Rows(0)("StepNo")))
+                Send(Client, 101, 10, Position)
+                Assert.False(IsDBNull(Sql("SELECT Start FROM tblStep WHERE ONo = " & Order & " AND StepNo = " & [Step]).Rows(0)("Start")))
+                Answer = Send(Client, 101, 20, Position)
+                If [Step] < 30 Then Assert.Equal([Step] + 10, BitConverter.ToInt16(Answer, StepNo))
+            Next
+            Assert.Equal(0, Sql("SELECT ONo FROM tblOrder WHERE ONo = " & Order).Rows.Count)
+            Assert.Equal(100, CInt(Sql("SELECT State FROM tblFinOrder WHERE ONo = " & Order).Rows(0)("State")))
+            Assert.Equal(3, Sql("SELECT [End] FROM tblFinStep WHERE [End] IS NOT NULL AND ONo = " & Order).Rows.Count)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub MachineStatePacketWritesTheMachineReport()
+        Using W As New MainWindow, Client As TcpClient = Connect(W.Port2)
+            Dim LastID As Object = Sql("SELECT Max(ID) AS LastID FROM tblMachineReport").Rows(0)("LastID")
+            ' Resource 2, little endian, automatic mode + busy + MES mode.
+            Client.GetStream().Write(New Byte() {2, 0, 1, &H85}, 0, 4)
+            Dim Reports As DataTable = Nothing
+            For i As Integer = 1 To 100
+                Reports = Sql("SELECT * FROM tblMachineReport WHERE ID > " & If(IsDBNull(LastID), 0, LastID))
+                If Reports.Rows.Count > 0 Then Exit For
+                Threading.Thread.Sleep(100)
+            Next
+            Assert.Equal(1, Reports.Rows.Count)
+            Assert.Equal(2, CInt(Reports.Rows(0)("ResourceID")))
+            Assert.Equal({True, False, True, False}, {"AutomaticMode", "ManualMode", "Busy", "ErrorL0"}.Select(Function(c) CBool(Reports.Rows(0)(c))).ToArray())
+        End Using
+    End Sub
+End Class
