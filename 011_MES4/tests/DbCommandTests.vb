@@ -1,3 +1,5 @@
+Imports MES4.Tests.MainWindow
+
 ''' <summary>
 ''' DbCommand on the database stand-in: the program's SQL dialect through SqlCommand, the table editor's
 ''' WriteChanges and getTables. Orders 9001.. belong to these tests; seeded rows are restored.
@@ -6,18 +8,6 @@ Public Class DbCommandTests
     Public Sub New()
         AccessDbStandIn.EnsureStarted()
     End Sub
-
-    Private Shared Function Sql(ByVal statement As String) As DataTable
-        Dim db As New DbCommand
-        db.Open()
-        Try
-            Dim dt As DataTable = db.SqlCommand(statement)
-            Assert.True(dt IsNot Nothing, statement)
-            Return dt
-        Finally
-            db.Close()
-        End Try
-    End Function
 
     <Fact>
     Public Sub SelectsInTheProgramsDialect()

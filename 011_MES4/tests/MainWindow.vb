@@ -75,11 +75,13 @@ Public NotInheritable Class MainWindow
 
     ''' <summary>Answers the dialogs a test drives (Dialog), and each message box as its OK button would.</summary>
     Public Dialog As Action(Of Form)
+    Private ReadOnly Answered As New HashSet(Of Form)
 
     Private Sub AnswerBoxes(sender As Object, e As EventArgs)
         For Each Box As Form In Application.OpenForms.Cast(Of Form).ToArray()
             If Box.Modal AndAlso Dialog IsNot Nothing AndAlso Box.GetType().Name <> "MessageBoxForm" Then
-                Dialog(Box)
+                ' Answered from the dialog's own loop, so that a box it opens is answered in turn.
+                If Answered.Add(Box) Then Box.BeginInvoke(Sub() Dialog(Box))
             ElseIf Box.GetType().Name = "MessageBoxForm" Then
                 SyncLock Boxes
                     Boxes.Add(CStr(Box.GetType().GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(Box)))
@@ -87,6 +89,25 @@ Public NotInheritable Class MainWindow
                 Box.DialogResult = DialogResult.OK
             End If
         Next
+    End Sub
+
+    ''' <summary>Runs one statement through the program's DbCommand.</summary>
+    Public Shared Function Sql(ByVal Statement As String) As DataTable
+        AccessDbStandIn.EnsureStarted()
+        Dim Db As New MES4.DbCommand
+        Db.Open()
+        Sql = Db.SqlCommand(Statement)
+        Db.Close()
+        Assert.True(Sql IsNot Nothing, Statement)
+    End Function
+
+    ''' <summary>Waits until a condition holds (the program's timers and threads work meanwhile).</summary>
+    Public Shared Sub WaitFor(ByVal Condition As Func(Of Boolean), ByVal What As String, Optional ByVal Seconds As Integer = 30)
+        Dim Until As Date = Now.AddSeconds(Seconds)
+        Do Until Condition()
+            Assert.True(Now < Until, What)
+            Thread.Sleep(100)
+        Loop
     End Sub
 
     ''' <summary>Clicks the node of Main's tree with this name, as the user does.</summary>

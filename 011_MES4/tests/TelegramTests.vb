@@ -1,4 +1,5 @@
 Imports System.Net.Sockets
+Imports MES4.Tests.MainWindow
 
 ''' <summary>
 ''' Telegrams to Main's two servers, as the stations send them: the event server on Port1 answers
@@ -45,13 +46,6 @@ Public Class TelegramTests
         Connect.ReceiveTimeout = 30000
     End Function
 
-    Private Shared Function Sql(ByVal Statement As String) As DataTable
-        Dim Db As New MES4.DbCommand
-        Db.Open()
-        Sql = Db.SqlCommand(Statement)
-        Db.Close()
-    End Function
-
     <Fact>
     Public Sub PartReportIsWrittenAndAnsweredAndAnUndefinedTelegramGetsErrorState1()
         Using W As New MainWindow, Client As TcpClient = Connect(W.Port1)
@@ -95,11 +89,10 @@ Public Class TelegramTests
             ' Resource 2, little endian, automatic mode + busy + MES mode.
             Client.GetStream().Write(New Byte() {2, 0, 1, &H85}, 0, 4)
             Dim Reports As DataTable = Nothing
-            For i As Integer = 1 To 100
-                Reports = Sql("SELECT * FROM tblMachineReport WHERE ID > " & If(IsDBNull(LastID), 0, LastID))
-                If Reports.Rows.Count > 0 Then Exit For
-                Threading.Thread.Sleep(100)
-            Next
+            WaitFor(Function()
+                        Reports = Sql("SELECT * FROM tblMachineReport WHERE ID > " & If(IsDBNull(LastID), 0, LastID))
+                        Return Reports.Rows.Count > 0
+                    End Function, "no machine report")
             Assert.Equal(1, Reports.Rows.Count)
             Assert.Equal(2, CInt(Reports.Rows(0)("ResourceID")))
             Assert.Equal({True, False, True, False}, {"AutomaticMode", "ManualMode", "Busy", "ErrorL0"}.Select(Function(c) CBool(Reports.Rows(0)(c))).ToArray())

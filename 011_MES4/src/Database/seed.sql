@@ -56,9 +56,9 @@ INSERT INTO tblBufferPos (ResourceId, BufNo, BufPos, PNo, ONo, OPos, PalletID, B
   (2, 1, 1, 0, 0, 0, 0, 0, NULL, 0, 0, 0, 0);
 INSERT INTO tblTopology (SourceId, TargetId, ShuntId, SourcePositionId, TargetPositionId) VALUES (1, 2, 0, 1, 1), (2, 1, 0, 1, 1);
 
--- Parts, part groups, utilities (box, carrier, pallet).
+-- Parts, part groups, utilities (box, carrier, pallet; their positions in no group take any part).
 INSERT INTO tblParts (PNo, Type, Description, Picture, WPNo, BasePallet, MrpType, SafetyStock, LotSize) VALUES
-  (0, 99, 'No part', '', 0, 0, 0, 0, 0),
+  (0, 0, 'No part', '', 0, 0, 0, 0, 0),
   (1, 0, 'Housing blank', '', 0, 0, 1, 2, 1),
   (10, 3, 'Housing drilled', '', 1, 0, 0, 0, 1),
   (11, 3, 'Housing cover', '', 4, 0, 2, 2, 1),
@@ -70,9 +70,9 @@ INSERT INTO tblPNoGroupDef (Id, Description) VALUES (1, 'Housings');
 INSERT INTO tblPNoGroup (Id, PNo) VALUES (1, 1), (1, 10);
 INSERT INTO tblBoxDef (BoxPNo, Count, PosCount) VALUES (91, 1, 4);
 INSERT INTO tblBox (BoxPNo, BoxID, ONo, OPos, `Full`) VALUES (91, 1, 0, 0, 0);
-INSERT INTO tblBoxPos (BoxPos, BoxPNo, BoxID, ONo, OPos, PNo, PNoGroup) VALUES (1, 91, 1, 0, 0, 0, 1), (2, 91, 1, 0, 0, 0, 1);
+INSERT INTO tblBoxPos (BoxPos, BoxPNo, BoxID, ONo, OPos, PNo, PNoGroup) VALUES (1, 91, 1, 0, 0, 0, 0), (2, 91, 1, 0, 0, 0, 0), (3, 91, 1, 0, 0, 0, 0), (4, 91, 1, 0, 0, 0, 0);
 INSERT INTO tblCarrierDef (CarrierTypeID, PNo, Count, PosCount) VALUES (92, 92, 1, 1);
-INSERT INTO tblCarrier (CarrierTypeID, CarrierID, ONo, OPos, PNo, PNoGroup) VALUES (92, 1, 0, 0, 0, 1);
+INSERT INTO tblCarrier (CarrierTypeID, CarrierID, ONo, OPos, PNo, PNoGroup) VALUES (92, 1, 0, 0, 0, 0);
 INSERT INTO tblPalletDef (PalletPNo, Count, PosCount) VALUES (90, 1, 2);
 INSERT INTO tblPallet (PalletPNo, PalletID, ONo, OPos, PNo) VALUES (90, 1, 0, 0, 0);
 INSERT INTO tblPalletPos (PalletPos, PalletPNo, PalletID, ONo, OPos, PNo) VALUES (1, 90, 1, 0, 0, 0), (2, 90, 1, 0, 0, 0);

@@ -1,0 +1,125 @@
+Imports MES4.Tests.MainWindow
+
+''' <summary>
+''' Master data, settings and windows through Main: a customer and parts, the DB viewer, the
+''' options, window layouts.
+''' </summary>
+Public Class MasterDataTests
+    <Fact>
+    Public Sub AddsACustomerAndParts()
+        Dim PNo As Integer = CInt(Sql("SELECT Max(PNo) AS LastPNo FROM tblParts").Rows(0)("LastPNo")) + 1
+        Dim CNo As Integer
+        Using W As New MainWindow
+            W.OpenNode("Customers")
+            CNo = W.Run(Function()
+                            Dim Customers As MES4.ShowCustomer = MES4.My.MyProject.Forms.ShowCustomer
+                            Customers.bttNewCustomer.PerformClick()
+                            Customers.CompanyTextBox.Text = "Lange Drives"
+                            Customers.LastNameTextBox.Text = "Lange"
+                            Customers.bttOk.PerformClick()
+                            Return CInt(Customers.CNoTextBox.Text)
+                        End Function)
+            W.OpenNode("Parts")
+            W.Run(Sub()
+                      Dim Parts As MES4.ShowParts = MES4.My.MyProject.Forms.ShowParts
+                      ' No node selected: the part takes the first type.
+                      Parts.tvParts.SelectedNode = Nothing
+                      Parts.bttAddPart.PerformClick()
+                      Parts.txtPNo.Text = CStr(PNo)
+                      Parts.txtDescription.Text = "Spare blank"
+                      Parts.bttSave.PerformClick()
+                      ' A type node selected: the part takes that type.
+                      Parts.tvParts.SelectedNode = Parts.tvParts.Nodes("3")
+                      Parts.bttAddPart.PerformClick()
+                      Parts.txtPNo.Text = CStr(PNo + 1)
+                      Parts.txtDescription.Text = "Housing drilled twice"
+                      Parts.cbWorkPlan.SelectedValue = 1
+                      Parts.bttSave.PerformClick()
+                  End Sub)
+            Assert.Empty(W.Boxes)
+        End Using
+        Try
+            Assert.Equal("Lange Drives", Sql("SELECT Company FROM tblCustomer WHERE CNo = " & CNo).Rows(0)("Company"))
+            Dim Parts As DataTable = Sql("SELECT PNo, Type, WPNo FROM tblParts WHERE PNo >= " & PNo & " ORDER BY PNo")
+            Assert.Equal("0/0 3/1", String.Join(" ", Parts.Rows.Cast(Of DataRow).Select(Function(r) r("Type") & "/" & r("WPNo"))))
+        Finally
+            Sql("DELETE FROM tblCustomer WHERE CNo = " & CNo)
+            Sql("DELETE FROM tblParts WHERE PNo >= " & PNo)
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub DbViewerSavesAnEditedCell()
+        Dim Phone As String = CStr(Sql("SELECT Phone FROM tblCustomer WHERE CNo = 2").Rows(0)("Phone"))
+        Try
+            Using W As New MainWindow(3)
+                W.Run(Sub()
+                          W.Form.DBEditorToolStripMenuItem.PerformClick()
+                          Dim Viewer As MES4.DbEditor = MES4.My.MyProject.Forms.DbEditor
+                          Viewer.lsTables.SelectedItem = "tblcustomer"
+                          Viewer.dgvTable.Rows.Cast(Of DataGridViewRow).First(Function(r) CInt(r.Cells("CNo").Value) = 2).Cells("Phone").Value = "0100 2099"
+                          Viewer.bttWriteDB.PerformClick()
+                      End Sub)
+                Assert.Empty(W.Boxes)
+            End Using
+            Assert.Equal("0100 2099", Sql("SELECT Phone FROM tblCustomer WHERE CNo = 2").Rows(0)("Phone"))
+        Finally
+            Sql("UPDATE tblCustomer SET Phone = '" & Phone & "' WHERE CNo = 2")
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub OptionsSaveConfigXml()
+        Using W As New MainWindow
+            Dim Shown As Object = W.Run(Function()
+                                            W.Form.SettingsToolStripMenuItem.PerformClick()
+                                            Dim Settings As MES4.Options = MES4.My.MyProject.Forms.Options
+                                            Dim User As Object = Settings.cbUser.SelectedValue
+                                            Settings.cbUser.SelectedValue = 1
+                                            Settings.txtRefreshTime.Text = "750"
+                                            Settings.bttOk.PerformClick()
+                                            Return User
+                                        End Function)
+            ' The start user of Config.xml (2) was shown.
+            Assert.Equal(2, Shown)
+            Assert.Equal(750, W.Run(Function() W.Form.tRefreshUi.Interval))
+            Assert.Equal({"please restart the software"}, W.Boxes)
+            Dim Config As New MES4.dsConfig
+            Config.ReadXml("Configuration/Config.xml")
+            Assert.Equal(1, CInt(Config.Tables("Config").Rows(0)("User")))
+            Assert.Equal(750, CInt(Config.Tables("Config").Rows(0)("RefreshTime")))
+        End Using
+    End Sub
+
+    Private Shared Function Field(ByVal Owner As Object, ByVal Name As String) As Object
+        Dim Type As Type = Owner.GetType()
+        Do Until Type.GetField(Name, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance) IsNot Nothing
+            Type = Type.BaseType
+        Loop
+        Return Type.GetField(Name, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(Owner)
+    End Function
+
+    <Fact>
+    Public Sub WindowLayoutIsSavedAndLoaded()
+        Using W As New MainWindow
+            Dim Layout As String = Path.Combine(W.WorkDirectory, "Layout.xml")
+            ' The file dialogs (Mono's own forms) are answered with the layout's path.
+            W.Dialog = Sub(Dialog)
+                           For Each Chooser As FileDialog In {W.Form.sfdWindows, W.Form.ofdWindows}
+                               If Field(Chooser, "form") Is Dialog Then
+                                   CType(Field(Chooser, "fileNameComboBox"), ComboBox).Text = Layout
+                                   CType(Field(Chooser, "openSaveButton"), Button).PerformClick()
+                               End If
+                           Next
+                       End Sub
+            W.OpenNode("Customers")
+            W.OpenNode("Parts")
+            W.Run(Sub() W.Form.SaveWindowsToolStripMenuItem.PerformClick())
+            W.Run(Sub() W.Form.CloseAllToolStripMenuItem.PerformClick())
+            Assert.Equal(0, W.Run(Function() W.Form.MdiChildren.Length))
+            W.Run(Sub() W.Form.LoadWindowsToolStripMenuItem.PerformClick())
+            Assert.Equal({"ShowCustomer", "ShowParts"}, W.Run(Function() W.Form.MdiChildren.Select(Function(f) f.Name).OrderBy(Function(n) n).ToArray()))
+            Assert.Empty(W.Boxes)
+        End Using
+    End Sub
+End Class

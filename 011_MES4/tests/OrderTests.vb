@@ -1,0 +1,91 @@
+Imports MES4.Tests.MainWindow
+
+''' <summary>
+''' Orders made through Main's windows and menus: new customer and production orders, planned,
+''' released and shown among the current orders; the disposition; the cyclic generic orders.
+''' </summary>
+Public Class OrderTests
+    ''' <summary>Deletes the orders that have positions of this work plan (made by the test that owns it).</summary>
+    Private Shared Sub DeleteOrdersOf(ByVal WPNo As Integer)
+        For Each Order As DataRow In Sql("SELECT DISTINCT ONo FROM tblOrderPos WHERE WPNo = " & WPNo).Rows
+            For Each Table As String In {"tblStepParameter", "tblStep", "tblOrderPos", "tblOrder"}
+                Sql("DELETE FROM " & Table & " WHERE ONo = " & CInt(Order("ONo")))
+            Next
+        Next
+    End Sub
+
+    ''' <summary>Adds a position of two parts through the position dialog and plans the order.</summary>
+    Private Shared Function PlanOrder(ByVal W As MainWindow, ByVal Node As String, ByVal PNo As Integer) As Integer
+        W.OpenNode(Node)
+        W.Dialog = Sub(Dialog)
+                       Dim Part As ComboBox = CType(Dialog.Controls.Find("cbPart", True)(0), ComboBox)
+                       Part.SelectedValue = PNo
+                       Dialog.Controls.Find("txtQuantity", True)(0).Text = "2"
+                       CType(Dialog.Controls.Find("bttOk", True)(0), Button).PerformClick()
+                   End Sub
+        Return W.Run(Function()
+                         Dim OrderForm As Form = W.Form.ActiveMdiChild
+                         Dim ONo As Integer = CInt(MES4.Main.dtConfigONo.Rows(0)("nextONo"))
+                         CType(OrderForm.Controls.Find("bttAddPosition", True)(0), Button).PerformClick()
+                         CType(OrderForm.Controls.Find("bttCreateOrder", True)(0), Button).PerformClick()
+                         Return ONo
+                     End Function)
+    End Function
+
+    <Fact>
+    Public Sub NewCustomerAndProductionOrdersArePlannedReleasedAndShownAsCurrentOrders()
+        Using W As New MainWindow
+            Dim CustomerOrder As Integer = PlanOrder(W, "CustomerOrder", 20)
+            Dim ProductionOrder As Integer = PlanOrder(W, "ProdOrder", 10)
+            For Each Order As Integer In {CustomerOrder, ProductionOrder}
+                Assert.False(CBool(Sql("SELECT Enabled FROM tblOrder WHERE ONo = " & Order).Rows(0)("Enabled")))
+                Assert.Equal(2, Sql("SELECT OPos FROM tblOrderPos WHERE ONo = " & Order).Rows.Count)
+            Next
+            Assert.Equal("20 20", String.Join(" ", Sql("SELECT PNo FROM tblOrderPos WHERE ONo = " & CustomerOrder).Rows.Cast(Of DataRow).Select(Function(r) r("PNo"))))
+
+            W.OpenNode("PlanedOrders")
+            Dim Planned As TreeView = W.Run(Function() CType(W.Form.ActiveMdiChild.Controls.Find("tvOrder", True)(0), TreeView))
+            Assert.True(W.Run(Function() Planned.Nodes.ContainsKey(CStr(CustomerOrder)) AndAlso Planned.Nodes.ContainsKey(CStr(ProductionOrder))))
+            W.Run(Sub() CType(W.Form.ActiveMdiChild.Controls.Find("bttWriteOrder", True)(0), Button).PerformClick())
+            Assert.Equal(2, Sql("SELECT ONo FROM tblOrder WHERE Enabled = True AND (ONo = " & CustomerOrder & " OR ONo = " & ProductionOrder & ")").Rows.Count)
+
+            W.OpenNode("ActualOrders")
+            Dim Current As TreeView = W.Run(Function() CType(W.Form.ActiveMdiChild.Controls.Find("tvOrder", True)(0), TreeView))
+            WaitFor(Function() W.Run(Function() Current.Nodes.ContainsKey(CStr(CustomerOrder)) AndAlso Current.Nodes.ContainsKey(CStr(ProductionOrder))), "the orders are not among the current orders")
+            Assert.Empty(W.Boxes)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub DispositionMakesTheOrdersItsDemandNeeds()
+        ' Housing covers (part 11, work plan 4) are kept at a safety stock of 2 by production orders.
+        DeleteOrdersOf(4)
+        Using W As New MainWindow
+            W.Run(Sub() W.Form.DispositionToolStripMenuItem.PerformClick())
+            Dim Positions As DataTable = Sql("SELECT tblOrderPos.ONo, tblOrder.Enabled FROM tblOrderPos INNER JOIN tblOrder ON tblOrderPos.ONo = tblOrder.ONo WHERE PNo = 11")
+            Assert.Equal(2, Positions.Rows.Count)
+            Assert.False(CBool(Positions.Rows(0)("Enabled")))
+            ' Its demand is met now: a second run orders nothing more.
+            W.Run(Sub() W.Form.DispositionToolStripMenuItem.PerformClick())
+            Assert.Equal(2, Sql("SELECT ONo FROM tblOrderPos WHERE PNo = 11").Rows.Count)
+            Assert.Empty(W.Boxes)
+        End Using
+        DeleteOrdersOf(4)
+    End Sub
+
+    <Fact>
+    Public Sub GenericOrdersOnMakeTheCyclicOrdersAndOffStopThem()
+        ' The cyclic rule keeps 3 or more housing blanks (work plan 3) in store or on order, refilling to 4;
+        ' the store holds 2.
+        DeleteOrdersOf(3)
+        Using W As New MainWindow
+            W.Run(Sub() W.Form.GenericOrdersActiveToolStripMenuItem.PerformClick())
+            Assert.Equal(0, Sql("SELECT ID FROM tblAutomaticOrder WHERE Active = False").Rows.Count)
+            WaitFor(Function() Sql("SELECT OPos FROM tblOrderPos WHERE WPNo = 3").Rows.Count = 2, "no cyclic order")
+            W.Run(Sub() W.Form.GenericOrdersActiveToolStripMenuItem.PerformClick())
+            Assert.Equal(0, Sql("SELECT ID FROM tblAutomaticOrder WHERE Active = True").Rows.Count)
+            Assert.Empty(W.Boxes)
+        End Using
+        DeleteOrdersOf(3)
+    End Sub
+End Class
