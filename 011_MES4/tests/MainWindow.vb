@@ -40,10 +40,7 @@ Public NotInheritable Class MainWindow
         Configuration.Tables("Config").Rows(0)("Port2") = Port2
         Configuration.Tables("Config").Rows(0)("User") = User
         ' Orders of earlier runs and other tests keep their numbers: this one numbers on from them.
-        Dim Db As New MES4.DbCommand
-        Db.Open()
-        Dim LastONo As Object = Db.SqlCommand("SELECT Max(ONo) AS LastONo FROM (SELECT ONo FROM tblOrder UNION SELECT ONo FROM tblFinOrder) AS Orders").Rows(0)("LastONo")
-        Db.Close()
+        Dim LastONo As Object = Sql("SELECT Max(ONo) AS LastONo FROM (SELECT ONo FROM tblOrder UNION SELECT ONo FROM tblFinOrder) AS Orders").Rows(0)("LastONo")
         Configuration.Tables("ConfigONo").Rows(0)("nextONo") = Math.Max(CInt(Configuration.Tables("ConfigONo").Rows(0)("minONo")), If(IsDBNull(LastONo), 0, CInt(LastONo)) + 1)
         Configuration.WriteXml("Configuration/Config.xml")
 
