@@ -1,3 +1,5 @@
+Imports MES4.Tests.MainWindow
+
 ''' <summary>
 ''' DbCommand on the database stand-in: the program's SQL dialect through SqlCommand, the table editor's
 ''' WriteChanges and getTables. Orders 9001.. belong to these tests; seeded rows are restored.
@@ -6,18 +8,6 @@ Public Class DbCommandTests
     Public Sub New()
         AccessDbStandIn.EnsureStarted()
     End Sub
-
-    Private Shared Function Sql(ByVal statement As String) As DataTable
-        Dim db As New DbCommand
-        db.Open()
-        Try
-            Dim dt As DataTable = db.SqlCommand(statement)
-            Assert.True(dt IsNot Nothing, statement)
-            Return dt
-        Finally
-            db.Close()
-        End Try
-    End Function
 
     <Fact>
     Public Sub SelectsInTheProgramsDialect()
@@ -75,7 +65,7 @@ Public Class DbCommandTests
         Dim check As DataTable = Sql("SELECT [Default], Description FROM tblChartDef WHERE ChartNo=1")
         Sql("UPDATE tblChartDef SET [Default] = 1, Description = 'Drilling depth' WHERE ChartNo=1")
         Assert.True(saved)
-        Assert.Equal(2S, check.Rows(0)("Default"))
+        Assert.Equal(2, check.Rows(0)("Default"))
         Assert.Equal("Depth in mm", check.Rows(0)("Description"))
     End Sub
 
