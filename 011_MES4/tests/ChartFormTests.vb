@@ -1,6 +1,4 @@
 Imports System.Drawing
-Imports System.Reflection
-Imports System.Windows.Forms
 Imports System.Windows.Forms.DataVisualization.Charting
 
 ''' <summary>
@@ -11,46 +9,18 @@ Imports System.Windows.Forms.DataVisualization.Charting
 ''' order 1305's drilling step planned in the hour and ended after it.
 ''' </summary>
 Public Class ChartFormTests
-    Implements IDisposable
-
     Private Shared ReadOnly HourStart As New Date(2024, 3, 4, 10, 0, 0)
-    Private ReadOnly OldDirectory As String = Environment.CurrentDirectory
-    Private ReadOnly WorkDirectory As String = Path.Combine(Path.GetTempPath(), "mes4charts-" & Guid.NewGuid().ToString("N"))
 
-    Public Sub New()
-        AccessDbStandIn.EnsureStarted()
-        ProgramData.CopyTo(WorkDirectory)
-        Environment.CurrentDirectory = WorkDirectory
-    End Sub
-
-    Public Sub Dispose() Implements IDisposable.Dispose
-        Environment.CurrentDirectory = OldDirectory
-        Directory.Delete(WorkDirectory, True)
-    End Sub
-
-    ''' <summary>Starts Main, clicks the tree node NodeName, checks the form it opens and stops Main's servers.</summary>
-    Private Shared Sub WithForm(Of T As Form)(ByVal NodeName As String, ByVal Check As Action(Of T))
-        Dim Run As Task = Task.Run(
-            Sub()
-                Using MainForm As New MES4.Main
-                    MainForm.Show()
-                    ' The reports' default range runs from Main's start (in whole seconds) to now: a user opens
-                    ' them in a later second (OEE_Report divides by that range).
-                    Threading.Thread.Sleep(1000)
-                    Try
-                        Dim Node As TreeNode = MainForm.tvMainMenu.Nodes.Find(NodeName, True)(0)
-                        Node.Parent.Expand()
-                        Dim Click As New TreeNodeMouseClickEventArgs(Node, MouseButtons.Left, 1, Node.Bounds.X + 2, Node.Bounds.Y + 2)
-                        GetType(TreeView).GetMethod("OnNodeMouseClick", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(MainForm.tvMainMenu, {Click})
-                        Check(MainForm.MdiChildren.OfType(Of T)().Single())
-                    Finally
-                        MainForm.TcpMessageHandling.endFiFo()
-                        MainForm.EventServer.CloseTcpServer()
-                        MainForm.CyclicServer.CloseTcpServer()
-                    End Try
-                End Using
-            End Sub)
-        Assert.True(Run.Wait(TimeSpan.FromSeconds(60)), "a message box is waiting")
+    ''' <summary>Shows Main, clicks the tree node NodeName and checks on Main's UI thread the form it opens; no message box shows.</summary>
+    Private Shared Sub WithForm(Of T As Form)(ByVal NodeName As String, ByVal Check As Action(Of MainWindow, T))
+        Using W As New MainWindow
+            ' The reports' default range runs from Main's start (in whole seconds) to now: a user opens
+            ' them in a later second (OEE_Report divides by that range).
+            Threading.Thread.Sleep(1000)
+            W.OpenNode(NodeName)
+            W.Run(Sub() Check(W, W.Form.MdiChildren.OfType(Of T)().Single()))
+            Assert.Empty(W.Boxes)
+        End Using
     End Sub
 
     ''' <summary>Draws the chart (which binds its data source) and returns the points of a series.</summary>
@@ -63,31 +33,6 @@ Public Class ChartFormTests
 
     Private Shared Function YValues(ByVal Chart As Chart, ByVal SeriesName As String) As Double()
         Return Points(Chart, SeriesName).Select(Function(p) p.YValues(0)).ToArray()
-    End Function
-
-    ''' <summary>Clicks Button and answers the save dialog it opens as a user does: types FileName and saves.</summary>
-    Private Shared Sub SaveAs(ByVal Button As Button, ByVal Dialog As SaveFileDialog, ByVal FileName As String)
-        Dim Answer As New Timer With {.Interval = 100}
-        AddHandler Answer.Tick,
-            Sub()
-                For Each Open As Form In Application.OpenForms
-                    Dim Controls As Control() = Descendants(Open).ToArray()
-                    Dim Save As Button = Controls.OfType(Of Button)().FirstOrDefault(Function(b) b.Text.Replace("&", "") = "Save")
-                    If Save IsNot Nothing Then
-                        Answer.Stop()
-                        Controls.OfType(Of ComboBox)().First(Function(c) c.Text = Dialog.FileName).Text = FileName
-                        Save.PerformClick()
-                        Return
-                    End If
-                Next
-            End Sub
-        Answer.Start()
-        Button.PerformClick()
-        Answer.Dispose()
-    End Sub
-
-    Private Shared Function Descendants(ByVal Parent As Control) As IEnumerable(Of Control)
-        Return Parent.Controls.Cast(Of Control)().SelectMany(Function(c) {c}.Concat(Descendants(c)))
     End Function
 
     ''' <summary>Sets the form's range to the seeded hour and applies it.</summary>
@@ -106,7 +51,7 @@ Public Class ChartFormTests
     <Fact>
     Public Sub EfficiencyReportChartsDurationsAndQuantities()
         WithForm(Of MES4.EfficiencyReport)("Efficiency",
-            Sub(Form)
+            Sub(W, Form)
                 ApplyHour(Form.dtStart, Form.dtEnd, Form.bttLoad)
                 SelectResource(Form.dgvMachineReport, 2)
                 ' Work: busy 10:10-10:40; idle: the rest of the hour; error: level 1 10:40-10:50; startup: manual
@@ -120,25 +65,26 @@ Public Class ChartFormTests
 
     <Fact>
     Public Sub EfficiencyReportExportsTheMachineReportsOfTheRange()
-        Dim FileName As String = Path.Combine(WorkDirectory, "hour.csv")
         WithForm(Of MES4.EfficiencyReport)("Efficiency",
-            Sub(Form)
+            Sub(W, Form)
+                Dim FileName As String = Path.Combine(W.WorkDirectory, "hour.csv")
                 ApplyHour(Form.dtStart, Form.dtEnd, Form.bttLoad)
-                SaveAs(Form.bttExport, Form.sfdExport, FileName)
+                W.AnswerFileDialogs(FileName, Form.sfdExport)
+                Form.bttExport.PerformClick()
+                ' ID is the resource's (as in the report's grid); the states as 0 and 1; lines end with CR.
+                Dim Lines As String() = File.ReadAllText(FileName).Split({ControlChars.Cr}, StringSplitOptions.RemoveEmptyEntries)
+                Assert.Equal("ID;TimeStamp;AutomaicMode;ManualMode;Busy;Reset;ErrorL0;ErrorL1;ErrorL2", Lines(0))
+                Assert.Equal({"2;" & HourStart.ToString() & ";1;0;0;0;0;0;0",
+                              "2;" & HourStart.AddMinutes(10).ToString() & ";1;0;1;0;0;0;0",
+                              "2;" & HourStart.AddMinutes(40).ToString() & ";1;0;0;0;0;1;0",
+                              "2;" & HourStart.AddMinutes(50).ToString() & ";0;1;0;1;0;0;0"}, Lines.Skip(1).OrderBy(Function(l) CDate(l.Split(";"c)(1))))
             End Sub)
-        ' ID is the resource's (as in the report's grid); the states as 0 and 1; lines end with CR.
-        Dim Lines As String() = File.ReadAllText(FileName).Split({ControlChars.Cr}, StringSplitOptions.RemoveEmptyEntries)
-        Assert.Equal("ID;TimeStamp;AutomaicMode;ManualMode;Busy;Reset;ErrorL0;ErrorL1;ErrorL2", Lines(0))
-        Assert.Equal({"2;" & HourStart.ToString() & ";1;0;0;0;0;0;0",
-                      "2;" & HourStart.AddMinutes(10).ToString() & ";1;0;1;0;0;0;0",
-                      "2;" & HourStart.AddMinutes(40).ToString() & ";1;0;0;0;0;1;0",
-                      "2;" & HourStart.AddMinutes(50).ToString() & ";0;1;0;1;0;0;0"}, Lines.Skip(1).OrderBy(Function(l) CDate(l.Split(";"c)(1))))
     End Sub
 
     <Fact>
     Public Sub OeeReportChartsTheFactorsOfTheResource()
         WithForm(Of MES4.OEE_Report)("OEE",
-            Sub(Form)
+            Sub(W, Form)
                 ApplyHour(Form.dtStart, Form.dtEnd, Form.bttLoad)
                 SelectResource(Form.dgvOeeReport, 2)
                 ' Availability: automatic 3000 of 3600 s; efficiency: 4 of the 5 steps planned to end in the hour
@@ -155,7 +101,7 @@ Public Class ChartFormTests
     <Fact>
     Public Sub SpcChartsTheMeasuredDepthsAgainstTheLimitsOfTheChartDefinition()
         WithForm(Of MES4.MeasuredCharts)("SPC",
-            Sub(Form)
+            Sub(W, Form)
                 Form.cbPart.SelectedValue = 13
                 Form.cbChart.SelectedValue = 2
                 ApplyHour(Form.dtStart, Form.dtEnd, Form.bttLoad)
@@ -178,7 +124,7 @@ Public Class ChartFormTests
     <Fact>
     Public Sub FinishedOrdersChartTheLeadTimesOfTheSelectedOrder()
         WithForm(Of MES4.ShowFinishedOrders)("FinishedOrders",
-            Sub(Form)
+            Sub(W, Form)
                 ApplyHour(Form.dtStart, Form.dtEnd, Form.bttLoad)
                 ' Newest end first; 1305 ended after the hour.
                 Assert.Equal({"1304", "1303", "1302", "1301"}, Form.tvOrder.Nodes.Cast(Of TreeNode)().Select(Function(n) n.Name).Where(Function(n) n.StartsWith("130")))

@@ -81,6 +81,26 @@ Public NotInheritable Class MainWindow
         Next
     End Sub
 
+    ''' <summary>Answers the file dialogs of these choosers (Mono's own forms) as a user does: types FileName and opens or saves.</summary>
+    Public Sub AnswerFileDialogs(ByVal FileName As String, ByVal ParamArray Choosers As FileDialog())
+        Dialog = Sub(DialogForm)
+                     For Each Chooser As FileDialog In Choosers
+                         If Field(Chooser, "form") Is DialogForm Then
+                             CType(Field(Chooser, "fileNameComboBox"), ComboBox).Text = FileName
+                             CType(Field(Chooser, "openSaveButton"), Button).PerformClick()
+                         End If
+                     Next
+                 End Sub
+    End Sub
+
+    Private Shared Function Field(ByVal Owner As Object, ByVal Name As String) As Object
+        Dim Type As Type = Owner.GetType()
+        Do Until Type.GetField(Name, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance) IsNot Nothing
+            Type = Type.BaseType
+        Loop
+        Return Type.GetField(Name, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(Owner)
+    End Function
+
     ''' <summary>Runs one statement through the program's DbCommand.</summary>
     Public Shared Function Sql(ByVal Statement As String) As DataTable
         AccessDbStandIn.EnsureStarted()

@@ -91,27 +91,11 @@ Public Class MasterDataTests
         End Using
     End Sub
 
-    Private Shared Function Field(ByVal Owner As Object, ByVal Name As String) As Object
-        Dim Type As Type = Owner.GetType()
-        Do Until Type.GetField(Name, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance) IsNot Nothing
-            Type = Type.BaseType
-        Loop
-        Return Type.GetField(Name, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(Owner)
-    End Function
-
     <Fact>
     Public Sub WindowLayoutIsSavedAndLoaded()
         Using W As New MainWindow
             Dim Layout As String = Path.Combine(W.WorkDirectory, "Layout.xml")
-            ' The file dialogs (Mono's own forms) are answered with the layout's path.
-            W.Dialog = Sub(Dialog)
-                           For Each Chooser As FileDialog In {W.Form.sfdWindows, W.Form.ofdWindows}
-                               If Field(Chooser, "form") Is Dialog Then
-                                   CType(Field(Chooser, "fileNameComboBox"), ComboBox).Text = Layout
-                                   CType(Field(Chooser, "openSaveButton"), Button).PerformClick()
-                               End If
-                           Next
-                       End Sub
+            W.AnswerFileDialogs(Layout, W.Form.sfdWindows, W.Form.ofdWindows)
             W.OpenNode("Customers")
             W.OpenNode("Parts")
             W.Run(Sub() W.Form.SaveWindowsToolStripMenuItem.PerformClick())
