@@ -67,7 +67,7 @@ Public Class ChartFormTests
     Public Sub EfficiencyReportExportsTheMachineReportsOfTheRange()
         WithForm(Of MES4.EfficiencyReport)("Efficiency",
             Sub(W, Form)
-                Dim FileName As String = Path.Combine(W.WorkDirectory, "hour.csv")
+                Dim FileName As String = Path.Combine(W.Folder, "hour.csv")
                 ApplyHour(Form.dtStart, Form.dtEnd, Form.bttLoad)
                 W.AnswerFileDialogs(FileName, Form.sfdExport)
                 Form.bttExport.PerformClick()

@@ -10,23 +10,19 @@ Imports System.Threading
 ''' on one; Run fails when an action does not come back in time.
 ''' </summary>
 Public NotInheritable Class MainWindow
-    Implements IDisposable
+    Inherits WorkDirectory
 
-    Public ReadOnly WorkDirectory As String = Path.Combine(Path.GetTempPath(), "mes4main-" & Guid.NewGuid().ToString("N"))
     Public ReadOnly Port1 As Integer = FreePort()
     Public ReadOnly Port2 As Integer = FreePort()
     Public ReadOnly Boxes As New List(Of String)
     ''' <summary>Exceptions that reached the UI thread's message loop (Mono would end the program on them).</summary>
     Public ReadOnly Errors As New List(Of Exception)
     Public Form As MES4.Main
-    Private ReadOnly OldDirectory As String = Environment.CurrentDirectory
     Private ReadOnly UiThread As Thread
     Private ReadOnly Shown As New ManualResetEventSlim
 
     Public Sub New(Optional ByVal User As Integer = 2)
         AccessDbStandIn.EnsureStarted()
-        ProgramData.CopyTo(WorkDirectory)
-        Environment.CurrentDirectory = WorkDirectory
         Dim Configuration As New MES4.dsConfig
         Configuration.ReadXml("Configuration/Config.xml")
         Configuration.Tables("Config").Rows(0)("Port1") = Port1
@@ -153,13 +149,12 @@ Public NotInheritable Class MainWindow
         Assert.Empty(Errors)
     End Sub
 
-    Public Sub Dispose() Implements IDisposable.Dispose
+    Public Overrides Sub Dispose()
         Try
             Close()
         Finally
             RemoveHandler Application.ThreadException, AddressOf Failed
-            Environment.CurrentDirectory = OldDirectory
-            Directory.Delete(WorkDirectory, True)
+            MyBase.Dispose()
         End Try
     End Sub
 End Class

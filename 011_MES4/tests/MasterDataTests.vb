@@ -94,7 +94,7 @@ Public Class MasterDataTests
     <Fact>
     Public Sub WindowLayoutIsSavedAndLoaded()
         Using W As New MainWindow
-            Dim Layout As String = Path.Combine(W.WorkDirectory, "Layout.xml")
+            Dim Layout As String = Path.Combine(W.Folder, "Layout.xml")
             W.AnswerFileDialogs(Layout, W.Form.sfdWindows, W.Form.ofdWindows)
             W.OpenNode("Customers")
             W.OpenNode("Parts")

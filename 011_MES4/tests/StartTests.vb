@@ -7,20 +7,7 @@
 ''' that Main reads. Run under Xvfb (the licence form is a window).
 ''' </summary>
 Public Class StartTests
-    Implements IDisposable
-
-    Private ReadOnly OldDirectory As String = Environment.CurrentDirectory
-    Private ReadOnly WorkDirectory As String = Path.Combine(Path.GetTempPath(), "mes4tests-" & Guid.NewGuid().ToString("N"))
-
-    Public Sub New()
-        Directory.CreateDirectory(WorkDirectory)
-        Environment.CurrentDirectory = WorkDirectory
-    End Sub
-
-    Public Sub Dispose() Implements IDisposable.Dispose
-        Environment.CurrentDirectory = OldDirectory
-        Directory.Delete(WorkDirectory, True)
-    End Sub
+    Inherits WorkDirectory
 
     ''' <summary>Runs an action that could open a message box; fails instead of waiting on it.</summary>
     Private Shared Sub RunWithoutWaiting(ByVal Action As Action)
@@ -61,7 +48,6 @@ Public Class StartTests
 
     <Fact>
     Public Sub ConfigXmlLoadsWithTheValuesMainReads()
-        Environment.CurrentDirectory = AppContext.BaseDirectory
         Dim Configuration As New MES4.dsConfig
         Configuration.ReadXml("Configuration\Config.xml")
         Dim Config As DataRow = Configuration.Tables("Config").Rows(0)
@@ -81,7 +67,6 @@ Public Class StartTests
 
     <Fact>
     Public Sub TelegramHeadersLoadAsFifoReadsThem()
-        Environment.CurrentDirectory = AppContext.BaseDirectory
         Dim HeaderGet As DataTable = New MES4.dsHeader().dtHeader
         HeaderGet.ReadXml("Configuration\HeaderGet.xml")
         Dim HeaderSend As DataTable = New MES4.dsHeader().dtHeader
@@ -104,7 +89,7 @@ Public Class StartTests
     <Fact>
     Public Sub RepairDatabaseCompactsTheFileInPlace()
         File.WriteAllText("mes.db", "data")
-        RunWithoutWaiting(Sub() Call New MES4.DbCommand().CompactAndEncrypt(Path.Combine(WorkDirectory, "mes.db")))
+        RunWithoutWaiting(Sub() Call New MES4.DbCommand().CompactAndEncrypt(Path.Combine(Folder, "mes.db")))
         Assert.Equal("data", File.ReadAllText("mes.db"))
     End Sub
 End Class
