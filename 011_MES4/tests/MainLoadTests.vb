@@ -1,3 +1,5 @@
+Imports MES4.Tests.MainWindow
+
 ''' <summary>
 ''' Main on the database stand-in, behind the licence check: its start-up and its closing.
 ''' </summary>
@@ -12,11 +14,8 @@ Public Class MainLoadTests
                 Dim Role As String = W.Run(Function() W.Form.ToolStripStatusLabel3.Text)
                 Dim Views As String() = W.Run(Function() W.Form.lbView.Items.Cast(Of Object).Select(Function(v) v.ToString()).ToArray())
                 Assert.True(W.Run(Function() W.Form.tvMainMenu.Nodes.Count) > 0)
-                Dim Db As New MES4.DbCommand
-                Db.Open()
-                Dim Expected As DataRow = Db.SqlCommand("SELECT RoleName FROM tblUserControl WHERE UserLevel = 2").Rows(0)
-                Dim Resources As Integer = Db.SqlCommand("SELECT ResourceID FROM tblResource WHERE ResourceID > 0").Rows.Count
-                Db.Close()
+                Dim Expected As DataRow = Sql("SELECT RoleName FROM tblUserControl WHERE UserLevel = 2").Rows(0)
+                Dim Resources As Integer = Sql("SELECT ResourceID FROM tblResource WHERE ResourceID > 0").Rows.Count
                 Assert.Equal(CStr(Expected("RoleName")), Role)
                 Assert.Equal(New String() {"Shift"}, Views)
                 Assert.Equal(Resources, MES4.Main.dtMachineStates.Rows.Count)
