@@ -30,7 +30,7 @@ INSERT INTO tblTopologyType (ID, TopologyName) VALUES (1, 'Line'), (2, 'Ring');
 INSERT INTO tblParameterTypes (Type, Description) VALUES (1, 'Fixed'), (2, 'Changeable'), (3, 'Automatic');
 INSERT INTO tblParameterValueTypes (Type, Description) VALUES (1, 'Number'), (2, 'Text');
 INSERT INTO tblDataType (ID, Description) VALUES (1, 'Int16'), (2, 'Int32'), (3, 'String');
-INSERT INTO tblMClassType (MClass, Description) VALUES (10, 'Buffer'), (11, 'Buffer request'), (100, 'Resource'), (101, 'Order step'), (110, 'Part report'), (151, 'Box'), (200, 'Topology');
+INSERT INTO tblMClassType (MClass, Description) VALUES (2, 'Part report'), (10, 'Resource report'), (11, 'Resource state'), (100, 'Resource'), (101, 'Order step'), (110, 'Shunt'), (151, 'Buffer'), (200, 'Topology');
 INSERT INTO tblAutoOrderType (ID, Description) VALUES (1, 'Stock level'), (2, 'Request');
 
 -- Customers.
