@@ -29,14 +29,16 @@ namespace NDde
     internal sealed class DdeChannel : IDisposable
     {
         private readonly TcpClient m_client;
+        private readonly NetworkStream m_stream;
         private readonly BinaryReader m_reader;
-        private readonly BinaryWriter m_writer;
 
         public DdeChannel(TcpClient client)
         {
             m_client = client;
-            m_reader = new BinaryReader(client.GetStream());
-            m_writer = new BinaryWriter(client.GetStream());
+            // a request waits for its answer: no holding back of small messages.
+            m_client.NoDelay = true;
+            m_stream = client.GetStream();
+            m_reader = new BinaryReader(m_stream);
         }
 
         /// <summary>
@@ -72,17 +74,24 @@ namespace NDde
             return new DdeChannel(client);
         }
 
+        /// <summary>
+        /// Writes the message to the connection in one piece.
+        /// </summary>
         public void Send(DdeMessage message)
         {
-            lock (m_writer)
+            MemoryStream record = new MemoryStream();
+            BinaryWriter writer = new BinaryWriter(record);
+            writer.Write((byte)message.Operation);
+            writer.Write(message.Name ?? "");
+            writer.Write(message.Value ?? "");
+            writer.Write(message.Format);
+            writer.Write(message.Data == null ? -1 : message.Data.Length);
+            if (message.Data != null) writer.Write(message.Data);
+            writer.Flush();
+
+            lock (m_stream)
             {
-                m_writer.Write((byte)message.Operation);
-                m_writer.Write(message.Name ?? "");
-                m_writer.Write(message.Value ?? "");
-                m_writer.Write(message.Format);
-                m_writer.Write(message.Data == null ? -1 : message.Data.Length);
-                if (message.Data != null) m_writer.Write(message.Data);
-                m_writer.Flush();
+                record.WriteTo(m_stream);
             }
         }
 
