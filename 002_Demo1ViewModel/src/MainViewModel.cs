@@ -565,13 +565,6 @@ namespace Demo1.ViewModel
         public RelayCommand RefreshReaderListCommand { get; private set; }
         private void RefreshReaderListCommandExecute()
         {
-            // The setter removes the old reader's DeviceStatus monitoring only when a new non-null
-            // reader is selected, so the refresh removes it before clearing the selection.
-            if (this.SelectedReader != null)
-            {
-                OpcUaService.Instance.RemoveMonitoredItem(this.SelectedReader, "DeviceStatus");
-            }
-
             this.SelectedReader = null;
             this.ReaderStatus = "";
             this.ReaderList.Clear();
@@ -702,15 +695,15 @@ namespace Demo1.ViewModel
                 // when the value is null.
                 this.Tags.Clear();
 
+                // Only one reader at a time has its DeviceStatus monitored. The old item is
+                // removed before the new one is added, and when the selection is cleared.
+                if (this.SelectedReader != null)
+                {
+                    OpcUaService.Instance.RemoveMonitoredItem(this.SelectedReader, "DeviceStatus");
+                }
+
                 if (value != null)
                 {
-                    // Only one reader at a time has its DeviceStatus monitored. The old item is
-                    // removed before the new one is added.
-                    if (this.SelectedReader != null)
-                    {
-                        OpcUaService.Instance.RemoveMonitoredItem(this.SelectedReader, "DeviceStatus");
-                    }
-
                     // The continuous-scan flag belongs to the old reader. If the new reader is
                     // already scanning, Monitored_DataChange sets it again when DeviceStatus
                     // reports Scanning.
