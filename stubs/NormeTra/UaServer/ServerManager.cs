@@ -163,9 +163,13 @@ namespace NormeTra.UaServer
 
             StatusCode[] statuses = results.Select(r => r == null ? (StatusCode)StatusCodes.BadTimeout : (StatusCode)r).ToArray();
 
+            // the history keeps whole values: a write of an index range is kept as the next sample reads it.
             for (int ii = 0; ii < statuses.Length; ii++)
             {
-                if (statuses[ii].IsGood()) History.Record(AddressSpace.Find(nodesToWrite[ii].NodeId), nodesToWrite[ii].Value);
+                if (statuses[ii].IsGood() && String.IsNullOrEmpty(nodesToWrite[ii].IndexRange))
+                {
+                    History.Record(AddressSpace.Find(nodesToWrite[ii].NodeId), nodesToWrite[ii].Value);
+                }
             }
 
             return statuses;
