@@ -50,7 +50,7 @@ namespace NDde.Server
 
         public string Service { get; private set; }
 
-        public bool IsRegistered { get; private set; }
+        public bool IsRegistered { get { return m_listener != null; } }
 
         /// <summary>
         /// Makes the service name known to clients; a name that a running server holds is refused. A name left behind
@@ -70,7 +70,6 @@ namespace NDde.Server
                 listener.Start();
                 File.WriteAllText(DdeChannel.ServicePath(Service), ((IPEndPoint)listener.LocalEndpoint).Port.ToString());
                 m_listener = listener;
-                IsRegistered = true;
                 new Thread(() => Accept(listener)) { IsBackground = true, Name = "DDE server " + Service }.Start();
             }
         }
@@ -87,7 +86,6 @@ namespace NDde.Server
                     m_listener = null;
                     File.Delete(DdeChannel.ServicePath(Service));
                 }
-                IsRegistered = false;
                 open = m_conversations.ToArray();
                 m_conversations.Clear();
                 foreach (DdeConversation conversation in open)
