@@ -42,6 +42,14 @@ namespace NDde
         }
 
         /// <summary>
+        /// Milliseconds a Receive waits before it throws an IOException; 0 waits without end.
+        /// </summary>
+        public int ReceiveTimeout
+        {
+            set { m_client.ReceiveTimeout = value; }
+        }
+
+        /// <summary>
         /// The file that holds the port of the service's server.
         /// </summary>
         public static string ServicePath(string service)

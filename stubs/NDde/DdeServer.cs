@@ -38,6 +38,9 @@ namespace NDde.Server
 
     public abstract class DdeServer : IDisposable
     {
+        /// <summary>Milliseconds Register waits for the answer of the server registered before it.</summary>
+        private const int HelloTimeout = 5000;
+
         private readonly List<DdeConversation> m_conversations = new List<DdeConversation>();
         /// <summary>Held while an override runs.</summary>
         private readonly object m_sync = new object();
@@ -147,7 +150,8 @@ namespace NDde.Server
         protected virtual byte[] OnAdvise(string topic, string item, int format) { return null; }
 
         /// <summary>
-        /// Whether a running server answers for the service at the port registered for it.
+        /// Whether a running server answers for the service at the port registered for it. A program that took the
+        /// port over after the server's process ended may answer nothing: the name is then free.
         /// </summary>
         private static bool IsServed(string service)
         {
@@ -156,6 +160,7 @@ namespace NDde.Server
                 if (channel == null) return false;
                 try
                 {
+                    channel.ReceiveTimeout = HelloTimeout;
                     channel.Send(new DdeMessage { Operation = DdeOperation.Hello, Name = service });
                     return channel.Receive().Format == 1;
                 }
@@ -194,23 +199,27 @@ namespace NDde.Server
                 {
                     DdeMessage message = channel.Receive();
                     DdeMessage reply = new DdeMessage { Operation = DdeOperation.Reply };
-                    lock (m_sync)
+                    if (message.Operation == DdeOperation.Hello)
                     {
-                        if (message.Operation == DdeOperation.Hello)
+                        // answered at once, also while an override runs.
+                        reply.Format = string.Equals(message.Name, Service, StringComparison.OrdinalIgnoreCase) ? 1 : 0;
+                    }
+                    else
+                    {
+                        lock (m_sync)
                         {
-                            reply.Format = string.Equals(message.Name, Service, StringComparison.OrdinalIgnoreCase) ? 1 : 0;
-                        }
-                        else if (message.Operation == DdeOperation.Connect)
-                        {
-                            conversation = Connect(channel, message.Name, message.Value, reply);
-                        }
-                        else if (conversation == null)
-                        {
-                            reply.Name = "The client is not connected.";
-                        }
-                        else
-                        {
-                            Answer(conversation, message, reply);
+                            if (message.Operation == DdeOperation.Connect)
+                            {
+                                conversation = Connect(channel, message.Name, message.Value, reply);
+                            }
+                            else if (conversation == null)
+                            {
+                                reply.Name = "The client is not connected.";
+                            }
+                            else
+                            {
+                                Answer(conversation, message, reply);
+                            }
                         }
                     }
                     channel.Send(reply);
