@@ -69,11 +69,10 @@ Partial Public Class Fifo
                     Try
                         Dim bAnswer As Boolean = True
                         If rowsStmt.Length > 0 Then
-
+                            queryPList = CInt(rowsStmt(0)("QueryParameterList"))
+                            answerPList = CInt(rowsStmt(0)("AnswerParameterList"))
                             If rowsStmt(0)("SqlString").ToString() <> "" Then
                                 sstmt = CStr(rowsStmt(0)("SqlString"))
-                                queryPList = CInt(rowsStmt(0)("QueryParameterList"))
-                                answerPList = CInt(rowsStmt(0)("AnswerParameterList"))
                                 If (sstmt.ToLower().Contains("select") = True) Or (sstmt.ToLower().Contains("delete") = True) Or (sstmt.ToLower().Contains("insert") = True) Or (sstmt.ToLower().Contains("update") = True) Then
 
                                     Dim res2 As String = "0"
