@@ -7,8 +7,9 @@ Imports MES4.Tests.MainWindow
 ''' in tblSqlQuery; the machine-state server on Port2 takes 4-byte state packets.
 ''' </summary>
 Public Class TelegramTests
-    ' Header offsets (Configuration\HeaderGet.xml); order creation (101/2) reads the quantity at 68.
-    Private Const Pno As Integer = 36, ResourceID As Integer = 14, ONo As Integer = 16, OPos As Integer = 20, WPNo As Integer = 22, StepNo As Integer = 44, Quantity As Integer = 68
+    ' Header offsets (Configuration\HeaderGet.xml); order creation (101/2, 101/4) reads the quantity at 68, the next
+    ' order to a free position (100/101) the buffer of the target positions.
+    Private Const Pno As Integer = 36, ResourceID As Integer = 14, ONo As Integer = 16, OPos As Integer = 20, WPNo As Integer = 22, BufNo As Integer = 26, BufPos As Integer = 28, StepNo As Integer = 44, MaxRecords As Integer = 46, Quantity As Integer = 68, TargetBufNo As Integer = 68
 
     ''' <summary>Sends one telegram to the event server and returns the answer.</summary>
     Private Shared Function Send(ByVal Client As TcpClient, ByVal MClass As Short, ByVal MNo As Short, ByVal Fields As Dictionary(Of Integer, Integer), Optional ByVal Data As Byte() = Nothing) As Byte()
@@ -28,12 +29,14 @@ Public Class TelegramTests
         Data.CopyTo(Telegram, 128)
         Dim Stream As NetworkStream = Client.GetStream()
         Stream.Write(Telegram, 0, Telegram.Length)
+        ' The header, then the data whose length it gives.
         Dim Answer(127) As Byte
         Dim Count As Integer = 0
-        While Count < 128
-            Dim Read As Integer = Stream.Read(Answer, Count, 128 - Count)
+        While Count < Answer.Length
+            Dim Read As Integer = Stream.Read(Answer, Count, Answer.Length - Count)
             Assert.True(Read > 0, "no answer")
             Count += Read
+            If Count = 128 Then ReDim Preserve Answer(127 + BitConverter.ToInt16(Answer, 12))
         End While
         Assert.Equal(New Byte() {51, 51, 51, 51}, Answer.Take(4).ToArray())
         Assert.Equal(MClass, BitConverter.ToInt16(Answer, 6))
@@ -79,6 +82,50 @@ Public Class TelegramTests
             Assert.Equal(0, Sql("SELECT ONo FROM tblOrder WHERE ONo = " & Order).Rows.Count)
             Assert.Equal(100, CInt(Sql("SELECT State FROM tblFinOrder WHERE ONo = " & Order).Rows(0)("State")))
             Assert.Equal(3, Sql("SELECT [End] FROM tblFinStep WHERE [End] IS NOT NULL AND ONo = " & Order).Rows.Count)
+        End Using
+    End Sub
+
+    ''' <summary>
+    ''' The telegrams Fifo handles itself, each answered from its definition without error: a resource's message and
+    ''' state, the AGV's transports, an order created unreleased that is then put on the drilling station's fifo,
+    ''' offered there as next order with its step parameter, moved to the store and back, taken off and aborted.
+    ''' </summary>
+    <Fact>
+    Public Sub TelegramsFifoHandlesItselfAreAnsweredAndMoveTheParts()
+        Using W As New MainWindow, Client As TcpClient = Connect(W.Port1)
+            Dim Answered = Function(MClass As Short, MNo As Short, Fields As Dictionary(Of Integer, Integer), Data As Byte()) As Byte()
+                               Dim Answer As Byte() = Send(Client, MClass, MNo, Fields, Data)
+                               Assert.Equal(0S, BitConverter.ToInt16(Answer, 10))
+                               Return Answer
+                           End Function
+            Dim Buffer = Function(Resource As Integer) String.Join(",", Sql("SELECT ONo FROM tblBufferPos WHERE BufNo = 1 AND ResourceId = " & Resource & " ORDER BY BufPos").Rows.Cast(Of DataRow).Select(Function(r) r("ONo")))
+            Answered(10, 10, New Dictionary(Of Integer, Integer) From {{ResourceID, 2}}, Text.Encoding.UTF8.GetBytes("Drill worn"))
+            Assert.NotEmpty(MES4.Main.dtMessages.Select("Text = 'Drill worn'"))
+            Assert.Equal(10, Answered(11, 1, New Dictionary(Of Integer, Integer) From {{ResourceID, 2}}, Nothing).Length - 128)
+            Assert.Equal(32, Answered(200, 21, New Dictionary(Of Integer, Integer) From {{MaxRecords, 2}}, Nothing).Length - 128)
+            Answered(151, 50, New Dictionary(Of Integer, Integer), Nothing)
+
+            Dim Order As Integer = BitConverter.ToInt32(Answered(101, 4, New Dictionary(Of Integer, Integer) From {{Pno, 10}, {WPNo, 1}, {Quantity, 1}}, Nothing), ONo)
+            Assert.False(CBool(Sql("SELECT Enabled FROM tblOrder WHERE ONo = " & Order).Rows(0)("Enabled")))
+            Dim Position As New Dictionary(Of Integer, Integer) From {{ONo, Order}, {OPos, 1}, {StepNo, 20}}
+            Answered(101, 10, Position, Nothing)
+            Answered(101, 20, Position, Nothing)
+            Answered(101, 1, Position, BitConverter.GetBytes(0)) ' the drilling step's parameter 1: 0, any free position
+            Dim Fifo As String = Buffer(2), Store As String = Buffer(1)
+            Answered(151, 1, New Dictionary(Of Integer, Integer) From {{ResourceID, 2}, {BufNo, 1}, {Pno, 10}, {ONo, Order}, {OPos, 1}}, Nothing)
+            Assert.Equal(Fifo & "," & Order, Buffer(2))
+            Dim [Next] As Byte() = Answered(100, 101, New Dictionary(Of Integer, Integer) From {{ResourceID, 2}, {BufNo, 1}, {TargetBufNo, 1}}, Nothing)
+            Assert.Equal({Order, 4}, {BitConverter.ToInt32([Next], ONo), [Next].Length - 128})
+
+            Dim Last As Short = CShort(Fifo.Split(","c).Length + 1)
+            Answered(151, 5, New Dictionary(Of Integer, Integer), {2, 0, 1, 0, CByte(Last), 0, 1, 0, 1, 0, 3, 0}) ' fifo (2, 1, Last) to store (1, 1, 3)
+            Assert.Equal(Fifo, Buffer(2))
+            Assert.EndsWith("," & Order, Buffer(1))
+            Answered(151, 5, New Dictionary(Of Integer, Integer), {1, 0, 1, 0, 3, 0, 2, 0, 1, 0, 1, 0})
+            Answered(151, 2, New Dictionary(Of Integer, Integer) From {{ResourceID, 2}, {BufNo, 1}, {BufPos, Last}}, Nothing)
+            Assert.Equal({Fifo, Store}, {Buffer(2), Buffer(1)})
+            Answered(101, 21, Position, Nothing)
+            Assert.Empty(W.Boxes)
         End Using
     End Sub
 

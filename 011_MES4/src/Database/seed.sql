@@ -114,23 +114,42 @@ INSERT INTO tblAutomaticOrder (ID, ResourceID, PNo, LowLimit, HighLimit, MClass,
 
 -- Telegram definitions for the PLC messages (PlcSim sends them, Fifo answers them): the classes the code
 -- handles itself (Fifo.SpecialOrder) carry no SQL; class 2 runs its SQL with the header fields (#ResourceID, #PNo; Configuration\HeaderGet.xml)
--- and its data parameters (@ErrorID) replaced by the received values.
-INSERT INTO tblSqlQueryParameterList (ParameterListId, ParameterListName) VALUES (1, 'Step parameters'), (2, 'Part report'), (3, 'Order number');
+-- and its data parameters (@ErrorID) replaced by the received values. A query list lays out the data a handler
+-- reads after the header, an answer list the data its answer carries (PlcSim fills and shows them; S7 byte order).
+INSERT INTO tblSqlQueryParameterList (ParameterListId, ParameterListName) VALUES (1, 'Step parameters'), (2, 'Part report'), (3, 'Order number'),
+  (4, 'Message text'), (5, 'Resource state'), (6, 'Route'), (7, 'Shunt'), (8, 'Buffer move'), (9, 'AGV transports');
 INSERT INTO tblSqlQueryParameter (ParameterId, ParameterListId, ParameterName, Type, StringLength, CoDeSysV3_Address, Step7_Address) VALUES
   (1, 1, 'Parameter1', 2, 0, 0, 0), (2, 1, 'Parameter2', 2, 0, 4, 4),
   (1, 2, '@ErrorID', 1, 0, 0, 0),
-  (1, 3, 'OrderNo', 3, 14, 0, 0);
+  (1, 3, 'OrderNo', 3, 14, 0, 0),
+  (1, 4, 'Text', 3, 80, 0, 0),
+  (1, 5, 'MESMode', 1, 0, 0, 0), (2, 5, 'AutomaticMode', 1, 0, 2, 2), (3, 5, 'ManualMode', 1, 0, 4, 4), (4, 5, 'Busy', 1, 0, 6, 6), (5, 5, 'Reset', 1, 0, 8, 8),
+  (1, 6, 'SourceId', 1, 0, 0, 0), (2, 6, 'SourcePositionId', 1, 0, 2, 2), (3, 6, 'TargetId', 1, 0, 4, 4), (4, 6, 'TargetPositionId', 1, 0, 6, 6),
+  (1, 7, 'ShuntId', 1, 0, 0, 0),
+  (1, 8, 'SourceResourceId', 1, 0, 0, 0), (2, 8, 'SourceBufNo', 1, 0, 2, 2), (3, 8, 'SourceBufPos', 1, 0, 4, 4),
+  (4, 8, 'TargetResourceId', 1, 0, 6, 6), (5, 8, 'TargetBufNo', 1, 0, 8, 8), (6, 8, 'TargetBufPos', 1, 0, 10, 10),
+  (1, 9, 'SourceResourceId', 1, 0, 0, 0), (2, 9, 'SourceBufNo', 1, 0, 2, 2), (3, 9, 'SourceBufPos', 1, 0, 4, 4), (4, 9, 'SourceBeltNo', 1, 0, 6, 6),
+  (5, 9, 'TargetResourceId', 1, 0, 8, 8), (6, 9, 'TargetBufNo', 1, 0, 10, 10), (7, 9, 'TargetBufPos', 1, 0, 12, 12), (8, 9, 'TargetBeltNo', 1, 0, 14, 14);
 INSERT INTO tblSqlQuery (MClass, MNo, Short, Description, SqlString, AnswerParameterList, QueryParameterList, MaxRecords) VALUES
   (2, 1, 'PartReport', 'Report a produced part', 'INSERT INTO tblPartsReport (ResourceID, [TimeStamp], PNo, ErrorID) VALUES (#ResourceID, Now(), #PNo, @ErrorID)', 0, 2, 0),
   (10, 1, 'ResourceReport', 'Report of a resource with its error state', '', 0, 0, 0),
-  (100, 20, 'NextOrder', 'Next order position of a resource from its buffers', '', 0, 0, 0),
+  (10, 10, 'ResourceMessage', 'Text message of a resource to the message log, its level at header byte 68', '', 0, 4, 0),
+  (11, 1, 'ResourceState', 'Modes of a resource (#ResourceID: MES, automatic, manual, busy, reset) as its state packets last set them', '', 5, 0, 0),
+  (100, 20, 'NextOrder', 'Next order position of a resource from its buffers', '', 1, 0, 0),
+  (100, 101, 'NextOrderFreePos', 'Next order position on a buffer whose target position (step parameter 1) is free in the buffer at header byte 68', '', 1, 0, 0),
   (101, 1, 'StepParameters', 'Write step parameters', '', 1, 1, 0),
   (101, 2, 'NewOrder', 'Create an order for a part (#PNo, #WPNo)', '', 0, 0, 0),
   (101, 3, 'NewOrderAt', 'Create an order for a part, dated by its number (yyyyMMddHHmmss)', '', 0, 3, 0),
+  (101, 4, 'NewOrderDisabled', 'Create an order for a part (#PNo, #WPNo), not released', '', 0, 0, 0),
   (101, 10, 'StepStart', 'Start of the current step of an order position', '', 0, 0, 0),
   (101, 20, 'StepEnd', 'End of the current step: next step, or the position finished', '', 0, 0, 0),
   (101, 21, 'StepAbort', 'Abort of an order position', '', 0, 0, 0),
-  (110, 1, 'Shunt', 'Shunt on the route between two positions (topology)', '', 0, 0, 0);
+  (110, 1, 'Shunt', 'Shunt on the route between two positions (topology)', '', 7, 6, 0),
+  (151, 1, 'BufferPut', 'Put a part (#PNo, #ONo, #OPos, #PalletID) at the end of a fifo buffer (#ResourceID, #BufNo)', '', 0, 0, 0),
+  (151, 2, 'BufferTake', 'Take the part from a fifo buffer position (#BufPos); the positions behind it move up', '', 0, 0, 0),
+  (151, 5, 'BufferMove', 'Move a part from one buffer position to another', '', 0, 8, 0),
+  (151, 50, 'PalletLoad', 'Load the sub-positions of an order position (#ONo, #OPos, #PNo > 0) onto pallet #PalletID of part 21, or empty it (all 0)', '', 0, 0, 0),
+  (200, 21, 'AgvTransports', 'Transports for the AGV (#MaxRecords): parts waiting at a docking and the free docking of their next resource', '', 9, 0, 0);
 
 -- Chart forms (EfficiencyReport, OEE_Report, MeasuredCharts, ShowFinishedOrders): one hour of the drilling station,
 -- 2024-03-04 10:00 to 11:00. Its states (automatic 10:00, busy 10:10, error level 1 10:40, manual and reset 10:50),
