@@ -6,8 +6,7 @@ Imports MES4.Tests.MainWindow
 Public Class MainLoadTests
     <Fact>
     Public Sub MainLoadsTreeResourceStatesViewsAndUserRole()
-        Dim ViewFile As String = Path.Combine(Windows.Forms.Application.StartupPath, "InitData", "View", "Shift.xml")
-        Directory.CreateDirectory(Path.GetDirectoryName(ViewFile))
+        Dim ViewFile As String = Path.Combine(WorkDirectory.ViewFolder, "Shift.xml")
         File.WriteAllText(ViewFile, "<NewDataSet />")
         Try
             Using W As New MainWindow

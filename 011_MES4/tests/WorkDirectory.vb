@@ -1,10 +1,13 @@
 ''' <summary>
 ''' A work directory of its own as the current directory, holding the data that MES4 reads relative to it
-''' (Configuration\ and Pictures\ of the test output folder); Dispose goes back and deletes it.
+''' (Configuration\ and Pictures\ of the test output folder); Dispose goes back and deletes it. As the build does
+''' beside MES4.exe, InitData\View is made beside the running program (Application.StartupPath, the test host).
 ''' </summary>
 Public Class WorkDirectory
     Implements IDisposable
 
+    ''' <summary>InitData\View beside the running program, where Main reads and saves its window layouts.</summary>
+    Public Shared ReadOnly ViewFolder As String = Directory.CreateDirectory(Path.Combine(Application.StartupPath, "InitData", "View")).FullName
     Public ReadOnly Folder As String = Path.Combine(Path.GetTempPath(), "mes4-" & Guid.NewGuid().ToString("N"))
     Private ReadOnly OldDirectory As String = Environment.CurrentDirectory
 
