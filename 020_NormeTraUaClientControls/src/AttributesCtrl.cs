@@ -26,6 +26,10 @@ namespace NormeTra.UaClient.Controls
         /// Node whose attributes are listed. Null when nothing is shown or the id was absolute.
         /// </summary>
         private NodeId m_nodeId;
+        /// <summary>
+        /// State of the latest read started. Results of any earlier read are dropped.
+        /// </summary>
+        private AsyncState m_state;
         #endregion
 
         #region Public Methods
@@ -67,6 +71,7 @@ namespace NormeTra.UaClient.Controls
             try
             {
                 AttributesLV.Items.Clear();
+                m_state = null;
 
                 // An absolute expanded id carries its namespace as a URI and cannot be cast to a
                 // local NodeId, so the list stays empty.
@@ -98,15 +103,17 @@ namespace NormeTra.UaClient.Controls
                         });
                 }
             
+                m_state = new AsyncState()
+                {
+                    Session = m_session,
+                    NodesToRead = nodesToRead
+                };
+
                 m_session.BeginRead(
                     nodesToRead,
                     0,
                     OnReadAttributesComplete,
-                    new AsyncState()
-                    {
-                        Session = m_session,
-                        NodesToRead = nodesToRead
-                    });
+                    m_state);
             }
             catch (Exception e)
             {
@@ -136,9 +143,9 @@ namespace NormeTra.UaClient.Controls
                 // read results.
                 List<DataValue> values = state.Session.EndRead(result);
                 
-                // The session changed while the read was pending, so these results belong to a
-                // node no longer shown.
-                if (!ReferenceEquals(state.Session, m_session))
+                // The session changed or another read started while the read was pending, so these
+                // results belong to a node no longer shown.
+                if (!ReferenceEquals(state.Session, m_session) || !ReferenceEquals(state, m_state))
                 {
                     return;
                 }

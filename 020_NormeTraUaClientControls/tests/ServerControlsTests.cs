@@ -3,6 +3,7 @@ using System.IO;
 using System.Linq;
 using System.Text;
 using System.Windows.Forms;
+using BindingFlags = System.Reflection.BindingFlags;
 using NormeTra.UaBase;
 using Xunit;
 using YourCompany.Tests;
@@ -141,6 +142,38 @@ namespace NormeTra.UaClient.Controls.Tests
 
             // attributes a variable does not have are left out.
             Assert.DoesNotContain(rows, row => row.StartsWith("IsAbstract|") || row.StartsWith("Executable|"));
+        }
+
+        [Fact]
+        public void AttributesCtrlListsTheAttributesOfANodeClickedInTheBrowseCtrlOnce()
+        {
+            BrowseCtrl browseCtrl = new BrowseCtrl();
+            AttributesCtrl attributesCtrl = new AttributesCtrl();
+            browseCtrl.NodeSelected += (sender, e) => attributesCtrl.DisplayNode(e.Reference.NodeId);
+
+            using (Ui.Show(browseCtrl))
+            using (Ui.Show(attributesCtrl))
+            {
+                browseCtrl.ChangeSession(m_session);
+                attributesCtrl.ChangeSession(m_session);
+                TreeView tree = Ui.Find<TreeView>(browseCtrl, "BrowseTV");
+                TreeNode server = Child(tree.Nodes[0], "Server");
+
+                // a user's click: the tree is told of the button going down and up over the node's text.
+                MouseEventArgs click = new MouseEventArgs(MouseButtons.Left, 1, server.Bounds.X + 2, server.Bounds.Y + server.Bounds.Height / 2, 0);
+                typeof(Control).GetMethod("OnMouseDown", BindingFlags.NonPublic | BindingFlags.Instance).Invoke(tree, new object[] { click });
+                typeof(Control).GetMethod("OnMouseUp", BindingFlags.NonPublic | BindingFlags.Instance).Invoke(tree, new object[] { click });
+
+                ListView list = Ui.Find<ListView>(attributesCtrl, "AttributesLV");
+                Ui.WaitFor(() => list.Items.Count > 0, "the attributes of Server");
+                DateTime settled = DateTime.UtcNow.AddSeconds(1);
+                Ui.WaitFor(() => DateTime.UtcNow > settled, "every read to complete");
+
+                string[] names = list.Items.Cast<ListViewItem>().Select(item => item.Text).ToArray();
+                Assert.Same(server, tree.SelectedNode);
+                Assert.Contains("NodeId", names);
+                Assert.Equal(names.Distinct(), names);
+            }
         }
 
         [Fact]
