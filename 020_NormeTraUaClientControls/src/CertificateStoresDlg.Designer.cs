@@ -81,6 +81,7 @@ namespace NormeTra.UaClient.Controls
             this.OkBTN.TabIndex = 1;
             this.OkBTN.Text = "OK";
             this.OkBTN.UseVisualStyleBackColor = true;
+            this.OkBTN.Click += new System.EventHandler(this.OkBTN_Click);
             // 
             // CancelBTN
             // 

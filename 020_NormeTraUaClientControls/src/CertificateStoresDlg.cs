@@ -47,12 +47,25 @@ namespace NormeTra.UaClient.Controls
                 return null;
             }
 
-            // return selected store.
-            return this.CertificateStoresCTRL.SelectedStore;
+            // return the store selected when OK was clicked.
+            return m_store;
         }
         #endregion
 
+        #region Private Fields
+        /// <summary>
+        /// The store selected when OK was clicked. Mono's TreeView no longer holds the selection once
+        /// the dialog has closed.
+        /// </summary>
+        private ICertificateStore m_store;
+        #endregion
+
         #region Event Handlers
+        private void OkBTN_Click(object sender, EventArgs e)
+        {
+            m_store = this.CertificateStoresCTRL.SelectedStore;
+        }
+
         private void CertificateStoresCTRL_AfterSelect(object sender, EventArgs e)
         {
             try

@@ -140,14 +140,9 @@ namespace NormeTra.UaClient.Controls.Tests
         [Fact]
         public void CertificateStoresDlgFindsTheDirectoryStoreOfAPath()
         {
-            string folder = Path.Combine(Path.GetTempPath(), "stores-" + Guid.NewGuid().ToString("N"));
-            string data = Environment.GetEnvironmentVariable("XDG_DATA_HOME");
-            DefaultSecurityProvider provider = new DefaultSecurityProvider();
-
-            try
+            InDataFolder((folder, provider) =>
             {
-                // the user's data folder (LocalApplicationData) is the temporary folder; it holds one store.
-                Environment.SetEnvironmentVariable("XDG_DATA_HOME", folder);
+                // it holds one store.
                 string storePath = Path.Combine(folder, "pki", "trusted");
                 SecurityUtils.CreateStore(provider, storePath, false, false).Dispose();
                 Directory.CreateDirectory(Path.Combine(folder, "pki", "other"));
@@ -158,6 +153,45 @@ namespace NormeTra.UaClient.Controls.Tests
                     ICertificateStore store = dialog.ShowDialog(provider, "Directory", storePath);
                     Assert.Equal(storePath, store.StorePath);
                 }
+            });
+        }
+
+        [Fact]
+        public void CertificateStoresDlgReturnsTheStoreChosen()
+        {
+            InDataFolder((folder, provider) =>
+            {
+                string trusted = Path.Combine(folder, "pki", "trusted");
+                string own = Path.Combine(folder, "pki", "own");
+                SecurityUtils.CreateStore(provider, trusted, false, false).Dispose();
+                SecurityUtils.CreateStore(provider, own, false, false).Dispose();
+
+                // the dialog opens on trusted; own is chosen before OK.
+                using (CertificateStoresDlg dialog = new CertificateStoresDlg())
+                using (Ui.Answer<CertificateStoresDlg>(form => Ui.Find<Button>(form, "OkBTN").Enabled, form =>
+                {
+                    TreeView tree = Ui.Find<TreeView>(form, "FoldersTV");
+                    tree.SelectedNode = tree.SelectedNode.Parent.Nodes.Cast<TreeNode>().Single(node => node.Text == "own");
+                    Ui.Click(form, "OK");
+                }))
+                {
+                    Assert.Equal(own, dialog.ShowDialog(provider, "Directory", trusted).StorePath);
+                }
+            });
+        }
+
+        /// <summary>
+        /// Runs the test with the user's data folder (LocalApplicationData) a new temporary folder.
+        /// </summary>
+        private static void InDataFolder(Action<string, DefaultSecurityProvider> test)
+        {
+            string folder = Path.Combine(Path.GetTempPath(), "stores-" + Guid.NewGuid().ToString("N"));
+            string data = Environment.GetEnvironmentVariable("XDG_DATA_HOME");
+
+            try
+            {
+                Environment.SetEnvironmentVariable("XDG_DATA_HOME", folder);
+                test(folder, new DefaultSecurityProvider());
             }
             finally
             {
