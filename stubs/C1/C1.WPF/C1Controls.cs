@@ -105,6 +105,7 @@ namespace C1.WPF.DateTimeEditors
         static C1TimeEditor()
         {
             var textBox = new FrameworkElementFactory(typeof(C1MaskedTextBox), "TextBox");
+            textBox.SetBinding(TextBox.TextProperty, new System.Windows.Data.Binding(nameof(Value)) { RelativeSource = System.Windows.Data.RelativeSource.TemplatedParent, Mode = System.Windows.Data.BindingMode.TwoWay });
             TemplateProperty.OverrideMetadata(typeof(C1TimeEditor), new FrameworkPropertyMetadata(new ControlTemplate(typeof(C1TimeEditor)) { VisualTree = textBox }));
         }
 
