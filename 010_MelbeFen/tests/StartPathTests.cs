@@ -5,8 +5,6 @@ using System.IO;
 using System.Runtime.Serialization;
 using MelbeFen.Helper;
 using Model.Configuration;
-using PdfSharp.Fonts;
-using PdfSharp.Snippets.Font;
 using Utiities;
 using Utilities;
 using Xunit;
@@ -15,8 +13,7 @@ namespace MelbeFen.Tests
 {
     /// <summary>
     /// A folder of the test's own as the tool's settings folder (CommonUtilityData.ProgramDataPath),
-    /// put back and deleted afterwards; PDFsharp finds no fonts here by itself, and the tool asks
-    /// for MS Gothic as on Windows.
+    /// put back and deleted afterwards.
     /// </summary>
     public abstract class SettingsFolderFixture : IDisposable
     {
@@ -26,10 +23,6 @@ namespace MelbeFen.Tests
         protected SettingsFolderFixture()
         {
             CommonUtilityData.ProgramDataPath = Root + Path.DirectorySeparatorChar;
-            if (GlobalFontSettings.FallbackFontResolver == null)
-            {
-                GlobalFontSettings.FallbackFontResolver = new FailsafeFontResolver();
-            }
         }
 
         public virtual void Dispose()

@@ -7,7 +7,9 @@ using Model;
 using Model.Configuration;
 using PdfSharp;
 using PdfSharp.Drawing;
+using PdfSharp.Fonts;
 using PdfSharp.Pdf;
+using PdfSharp.Snippets.Font;
 using Utiities;
 using Utilities;
 
@@ -44,6 +46,21 @@ namespace GTReportConverter
         private double pageWidth;
         private double pageHeight;
         private double y;
+
+        /// <summary>
+        /// Sets PDFsharp's font lookup before the first font: the report engine's own, then PDFsharp's
+        /// failsafe face where the asked font is missing (MS Gothic under Mono). A lookup already in
+        /// place stays (here the C1Pdf stand-in's, when a status log was saved as PDF first), as
+        /// PDFsharp takes none after its first font.
+        /// </summary>
+        static ReportLayout()
+        {
+            if (GlobalFontSettings.FontResolver == null && GlobalFontSettings.FallbackFontResolver == null)
+            {
+                GlobalFontSettings.FontResolver = new ReportFontResolver();
+                GlobalFontSettings.FallbackFontResolver = new FailsafeFontResolver();
+            }
+        }
 
         public ReportLayout(PdfDocument document, AppSettings settings, string fileName, ReportTable table)
         {
