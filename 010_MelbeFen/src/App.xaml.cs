@@ -402,6 +402,13 @@ namespace MelbeFen
                                 // otherwise it stays hidden.
                                 ShowNotifications.NotifyIcon.Visible = true;
                                 ShowNotifications.NotifyIcon.Icon = MelbeFen.Properties.Resources.AutoModeON;
+
+                                // The tool's timer converts at each due time of the schedule, as once
+                                // the auto-mode dialog's OK has started it.
+                                if (AutoModeTimer.timerStarted == false)
+                                {
+                                    AutoModeTimer.start();
+                                }
                             }
                             else
                             {

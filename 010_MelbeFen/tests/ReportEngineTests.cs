@@ -2,7 +2,9 @@ using System;
 using System.Collections.Generic;
 using System.IO;
 using System.Linq;
+using System.Reflection;
 using System.Text;
+using System.Threading;
 using GalaSoft.MvvmLight.Messaging;
 using GTReportConverter;
 using MelbeFen.Helper;
@@ -263,6 +265,38 @@ namespace MelbeFen.Tests
             Assert.Equal(now, saved.LastExecutionStartedOn);
             Assert.Equal(new DateTime(2024, 6, 4, 9, 0, 0), saved.NextExecutionTime);
             Assert.False(AutoModeTimer.RunIfDue(now.AddHours(1)));
+        }
+
+        [Fact]
+        public void AnAutoStartWithAnEnabledDueScheduleConvertsTheInputFolder()
+        {
+            // App's auto start needs WPF; this takes it from the schedule it loads and the timer it starts.
+            ConfigFileIo.InstallDefaultSettingsFiles();
+            AutoModeConfig config = AutoModeSettingFileIO.ReadUserFile();
+            config.AutoModeSettings.AutoModeEnable = true;
+            config.AutoModeSettings.EndDateTime = DateTime.Now.AddDays(1);
+            config.NextExecutionTime = DateTime.Now.AddMinutes(-1);
+            AutoModeSettingFileIO.UpdateAutoConfigFile(config);
+            this.settings.FolderDialogData.InputFolderPath = this.Root;
+            this.settings.FolderDialogData.OutputFolderPath = new OutputFolderPath { Path = this.Output, PathType = OutputPathType.Custom };
+            this.Write("night.G2R", "G2R\nNO|VALUE\n1|NightRow\n");
+            var finished = new ManualResetEventSlim();
+            Messenger.Default.Register<NotificationMessage<string>>(this, "Token_SaveStatusLoogInAutoMode", m => finished.Set());
+
+            ToolAutoModeSettingData.Instance.AutoModeConfigData = AutoModeSettingFileIO.ReadUserFile();
+            AutoModeTimer.start();
+            try
+            {
+                Assert.True(finished.Wait(TimeSpan.FromMinutes(1)));
+            }
+            finally
+            {
+                // The timer has no stop in the tool: the test's own ends so that it runs no later test's schedule.
+                ((Timer)typeof(AutoModeTimer).GetField("timer", BindingFlags.NonPublic | BindingFlags.Static).GetValue(null)).Dispose();
+                AutoModeTimer.timerStarted = false;
+            }
+
+            Assert.Contains("NightRow", Text(Path.Combine(this.Output, "G2R", "night.pdf"), null));
         }
     }
 }
