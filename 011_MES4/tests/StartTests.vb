@@ -71,7 +71,8 @@ Public Class StartTests
         HeaderGet.ReadXml("Configuration\HeaderGet.xml")
         Dim HeaderSend As DataTable = New MES4.dsHeader().dtHeader
         HeaderSend.ReadXml("Configuration\HeaderSend.xml")
-        Assert.Equal(HeaderSend.Rows.Count, HeaderGet.Rows.Count)
+        ' The answer's header (HeaderSend) goes to an S7 by HeaderGet's fields, which also name what only telegrams carry.
+        Assert.InRange(HeaderSend.Rows.Count, 1, HeaderGet.Rows.Count)
         ' Fifo writes the answer's header and PlcSim the telegram's field after field in the order
         ' of the rows, so each address must follow the previous field (Type 1 = 2 bytes, Type 2 =
         ' 4 bytes); PlcSim takes ID 8, 9 and 20 as ONo, OPos and StepNo.
