@@ -9,7 +9,7 @@ using Xunit;
 namespace CalculateWorkingtime.Tests
 {
     // Runs CalculateWorkingtime.exe under Mono on the database stand-in (stubs/AccessDb/start.sh), on the
-    // seeded finished steps of work plan 1: orders 1001 and 1002, steps 10 -> 20 -> 30.
+    // seeded finished steps of work plan 1: orders 901 and 902, steps 10 -> 20 -> 30.
     public class ProgramTests
     {
         static ProgramTests()
@@ -63,14 +63,14 @@ namespace CalculateWorkingtime.Tests
             Query("DELETE FROM tblFinStep WHERE WPNo = 1");
             int[] seconds = { 0, 60, 90, 210, 270, 300, 3600, 3680, 3700, 3800, 3840, 3890 };
             using (var con = new OdbcConnection("Dsn=ZalleviaMES"))
-            using (var cmd = new OdbcCommand("INSERT INTO tblFinStep (WPNo, StepNo, ONo, OPos, NextStepNo, [Start], [End]) VALUES (1, ?, ?, 1, ?, ?, ?)", con))
+            using (var cmd = new OdbcCommand("INSERT INTO tblFinStep (WPNo, StepNo, ONo, OPos, NextStepNo, TransportTime, [Start], [End]) VALUES (1, ?, ?, 1, ?, NULL, ?, ?)", con))
             {
                 con.Open();
                 for (int i = 0; i < 6; i++)
                 {
                     cmd.Parameters.Clear();
                     cmd.Parameters.AddWithValue("@StepNo", (i % 3 + 1) * 10);
-                    cmd.Parameters.AddWithValue("@ONo", 1001 + i / 3);
+                    cmd.Parameters.AddWithValue("@ONo", 901 + i / 3);
                     cmd.Parameters.AddWithValue("@NextStepNo", new[] { 20, 30, 0 }[i % 3]);
                     cmd.Parameters.AddWithValue("@Start", new DateTime(2024, 1, 15, 8, 0, 0).AddSeconds(seconds[2 * i]));
                     cmd.Parameters.AddWithValue("@End", new DateTime(2024, 1, 15, 8, 0, 0).AddSeconds(seconds[2 * i + 1]));
@@ -91,7 +91,7 @@ namespace CalculateWorkingtime.Tests
             Assert.Contains("StepNo: 20 Time: 110", output);
             Assert.Equal("10/70/0 20/110/25 30/40/50", Values("SELECT StepNo, WorkingTimeCalc, TransportTime FROM tblStepDef WHERE WPNo = 1 ORDER BY StepNo"));
             // A first step has no predecessor: its transport time stays empty.
-            Assert.Equal("1001/10/- 1001/20/30 1001/30/60 1002/10/- 1002/20/20 1002/30/40",
+            Assert.Equal("901/10/- 901/20/30 901/30/60 902/10/- 902/20/20 902/30/40",
                 Values("SELECT ONo, StepNo, TransportTime FROM tblFinStep WHERE WPNo = 1 ORDER BY ONo, StepNo"));
         }
 

@@ -5,8 +5,8 @@ Imports System.Windows.Forms.DataVisualization.Charting
 ''' The chart forms, opened from Main's tree (as a click on the node opens them) on the database stand-in behind the
 ''' licence check, on the seeded hour of the drilling station (resource 2, 2024-03-04 10:00 to 11:00; seed.sql):
 ''' states automatic from 10:00, busy 10:10, error level 1 10:40, manual and reset 10:50; 4 good parts and 1 scrap;
-''' finished orders 1301-1304 of part 13 with the measured depths 9, 10, 10, 12 (limits 8 and 13, default 10);
-''' order 1305's drilling step planned in the hour and ended after it.
+''' finished orders 931-934 of part 13 with the measured depths 9, 10, 10, 12 (limits 8 and 13, default 10);
+''' order 935's drilling step planned in the hour and ended after it.
 ''' </summary>
 Public Class ChartFormTests
     Private Shared ReadOnly HourStart As New Date(2024, 3, 4, 10, 0, 0)
@@ -126,13 +126,13 @@ Public Class ChartFormTests
         WithForm(Of MES4.ShowFinishedOrders)("FinishedOrders",
             Sub(W, Form)
                 ApplyHour(Form.dtStart, Form.dtEnd, Form.bttLoad)
-                ' Newest end first; 1305 ended after the hour.
-                Assert.Equal({"1304", "1303", "1302", "1301"}, Form.tvOrder.Nodes.Cast(Of TreeNode)().Select(Function(n) n.Name).Where(Function(n) n.StartsWith("130")))
-                Form.tvOrder.SelectedNode = Form.tvOrder.Nodes("1301")
+                ' Newest end first; 935 ended after the hour.
+                Assert.Equal({"934", "933", "932", "931"}, Form.tvOrder.Nodes.Cast(Of TreeNode)().Select(Function(n) n.Name).Where(Function(n) n.StartsWith("93")))
+                Form.tvOrder.SelectedNode = Form.tvOrder.Nodes("931")
                 ' Position 1: 10:00:00-10:06:00, planned to 10:05:00; position 2: 10:01:00-10:05:30, planned to 10:05:00.
                 Assert.Equal(New Double() {360, 270}, YValues(Form.chOrderTime, "Time [s]"))
                 Assert.Equal(New Double() {300, 240}, YValues(Form.chOrderTime, "Calculated Time [s]"))
-                Assert.Equal({"ONo: 1301 [1]", "ONo: 1301 [2]"}, Form.chOrderTime.Series("Time [s]").Points.Select(Function(p) p.AxisLabel))
+                Assert.Equal({"ONo: 931 [1]", "ONo: 931 [2]"}, Form.chOrderTime.Series("Time [s]").Points.Select(Function(p) p.AxisLabel))
             End Sub)
     End Sub
 End Class

@@ -17,10 +17,10 @@ Public Class DbCommandTests
 
         dt = Sql("SELECT TOP 1 tblFinOrder.ONo, tblFinOrder.Enabled FROM tblFinOrder WHERE (((tblFinOrder.End)<=#1/15/2024 09:30:00#) AND ((tblFinOrder.End)>=#2024-01-15 08:00:00#)) ORDER BY tblFinOrder.End DESC")
         Assert.Equal(1, dt.Rows.Count)
-        Assert.Equal(1002, dt.Rows(0)("ONo"))
+        Assert.Equal(902, dt.Rows(0)("ONo"))
         Assert.Equal(True, dt.Rows(0)("Enabled"))
 
-        dt = Sql("SELECT DateDiff('s',[Start],[End]) AS Diff, tblChartDef.[Default] FROM tblFinStep, tblChartDef WHERE tblFinStep.ONo=1001 AND tblFinStep.StepNo=20 AND tblChartDef.Default=1")
+        dt = Sql("SELECT DateDiff('s',[Start],[End]) AS Diff, tblChartDef.[Default] FROM tblFinStep, tblChartDef WHERE tblFinStep.ONo=901 AND tblFinStep.StepNo=20 AND tblChartDef.Default=1")
         Assert.Equal(120L, CLng(dt.Rows(0)("Diff")))
     End Sub
 

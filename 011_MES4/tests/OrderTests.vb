@@ -88,4 +88,25 @@ Public Class OrderTests
         End Using
         DeleteOrdersOf(3)
     End Sub
+
+    <Fact>
+    Public Sub GenericOrderRuleIsSavedWithItsWorkPlan()
+        ' Rule 1 refills the store with housing blanks by work plan 3 (a delivery), one of the types the editor offers.
+        Try
+            Using W As New MainWindow
+                W.Run(Sub()
+                          W.Form.SetGenericOrdersToolStripMenuItem.PerformClick()
+                          Dim Editor As MES4.GenericOrders = MES4.My.MyProject.Forms.GenericOrders
+                          Editor.tvAutoOrders.SelectedNode = Editor.tvAutoOrders.Nodes("1").Nodes("1")
+                          Editor.bttEdit.PerformClick()
+                          Editor.bttSave.PerformClick()
+                      End Sub)
+                Assert.Empty(W.Boxes)
+            End Using
+            Assert.Equal(3, CInt(Sql("SELECT WPNo FROM tblAutomaticOrder WHERE ID = 1").Rows(0)("WPNo")))
+        Finally
+            ' The editor saves a rule of a work plan with part 0 (the work plan's part is made); the seed names the part.
+            Sql("UPDATE tblAutomaticOrder SET PNo = 1 WHERE ID = 1")
+        End Try
+    End Sub
 End Class

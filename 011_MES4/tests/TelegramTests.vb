@@ -7,9 +7,9 @@ Imports MES4.Tests.MainWindow
 ''' in tblSqlQuery; the machine-state server on Port2 takes 4-byte state packets.
 ''' </summary>
 Public Class TelegramTests
-    ' Header offsets (Configuration\HeaderGet.xml); order creation (101/2, 101/4) reads the quantity at 68, the next
-    ' order to a free position (100/101) the buffer of the target positions.
-    Private Const Pno As Integer = 36, ResourceID As Integer = 14, ONo As Integer = 16, OPos As Integer = 20, WPNo As Integer = 22, BufNo As Integer = 26, BufPos As Integer = 28, StepNo As Integer = 44, MaxRecords As Integer = 46, Quantity As Integer = 68, TargetBufNo As Integer = 68
+    ' Header offsets (Configuration\HeaderGet.xml); order creation (101/2, 101/4) reads the quantity at 68 (101/2 the
+    ' customer at 56), the next order to a free position (100/101) the buffer of the target positions.
+    Private Const Pno As Integer = 36, ResourceID As Integer = 14, ONo As Integer = 16, OPos As Integer = 20, WPNo As Integer = 22, BufNo As Integer = 26, BufPos As Integer = 28, StepNo As Integer = 44, MaxRecords As Integer = 46, CNo As Integer = 56, Quantity As Integer = 68, TargetBufNo As Integer = 68
 
     ''' <summary>Sends one telegram to the event server and returns the answer.</summary>
     Private Shared Function Send(ByVal Client As TcpClient, ByVal MClass As Short, ByVal MNo As Short, ByVal Fields As Dictionary(Of Integer, Integer), Optional ByVal Data As Byte() = Nothing) As Byte()
@@ -66,8 +66,8 @@ Public Class TelegramTests
     <Fact>
     Public Sub StepStartAndEndMoveThePositionAndTheLastEndFinishesTheOrder()
         Using W As New MainWindow, Client As TcpClient = Connect(W.Port1)
-            ' An order for one drilled housing (work plan 1: steps 10, 20, 30); the answer names its first step.
-            Dim Answer As Byte() = Send(Client, 101, 2, New Dictionary(Of Integer, Integer) From {{Pno, 10}, {WPNo, 1}, {Quantity, 1}})
+            ' An order of customer 1 for one drilled housing (work plan 1: steps 10, 20, 30); the answer names its first step.
+            Dim Answer As Byte() = Send(Client, 101, 2, New Dictionary(Of Integer, Integer) From {{Pno, 10}, {WPNo, 1}, {CNo, 1}, {Quantity, 1}})
             Dim Order As Integer = BitConverter.ToInt32(Answer, ONo)
             Assert.Equal(1, BitConverter.ToInt16(Answer, OPos))
             Assert.Equal(10, BitConverter.ToInt16(Answer, StepNo))
@@ -82,7 +82,77 @@ Public Class TelegramTests
             Assert.Equal(0, Sql("SELECT ONo FROM tblOrder WHERE ONo = " & Order).Rows.Count)
             Assert.Equal(100, CInt(Sql("SELECT State FROM tblFinOrder WHERE ONo = " & Order).Rows(0)("State")))
             Assert.Equal(3, Sql("SELECT [End] FROM tblFinStep WHERE [End] IS NOT NULL AND ONo = " & Order).Rows.Count)
+
+            ' Its details from the finished orders show the position, which finished on resource 0 and operation 0.
+            W.OpenNode("FinishedOrders")
+            Dim Positions As String() = W.Run(Function()
+                                                  Dim Finished As MES4.ShowFinishedOrders = W.Form.MdiChildren.OfType(Of MES4.ShowFinishedOrders)().Single()
+                                                  Finished.dtStart.Value = Now.AddHours(-1)
+                                                  Finished.dtEnd.Value = Now.AddHours(1)
+                                                  Finished.bttLoad.PerformClick()
+                                                  ' A right click on the order opens its context menu.
+                                                  Dim Node As TreeNode = Finished.tvOrder.Nodes(CStr(Order))
+                                                  GetType(Control).GetMethod("OnMouseDown", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(Finished.tvOrder, {New MouseEventArgs(MouseButtons.Right, 1, Node.Bounds.X + 2, Node.Bounds.Y + 2, 0)})
+                                                  Finished.ShowDetailsToolStripMenuItem.PerformClick()
+                                                  Dim Details As MES4.ShowOrderDetails = W.Form.MdiChildren.OfType(Of MES4.ShowOrderDetails)().Single()
+                                                  Return Details.tvPos.Nodes(CStr(Order)).Nodes.Cast(Of TreeNode).Select(Function(n) n.Name).ToArray()
+                                              End Function)
+            Assert.Equal({"1"}, Positions)
         End Using
+    End Sub
+
+    ''' <summary>Tools › Com.-Simulator sends an order telegram (101/2) with the header fields the handler reads.</summary>
+    <Fact>
+    Public Sub SimulatorOrderTelegramCreatesTheOrderOfItsQuantity()
+        Using W As New MainWindow
+            Dim Order As Integer = W.Run(Function()
+                                             W.Form.PLCSimToolStripMenuItem.PerformClick()
+                                             Dim Simulator As MES4.PlcSim = MES4.My.MyProject.Forms.PlcSim
+                                             Simulator.lvMessages.Items.Cast(Of ListViewItem).First(Function(i) i.Text = "101" AndAlso i.SubItems(1).Text = "2").Selected = True
+                                             For Each Field As DataGridViewRow In Simulator.dgvSendParameter.Rows
+                                                 Select Case CStr(Field.Cells("Parameter").Value)
+                                                     Case "#PNo" : Field.Cells("Value").Value = 10
+                                                     Case "#WPNo" : Field.Cells("Value").Value = 1
+                                                     Case "#Quantity" : Field.Cells("Value").Value = 2
+                                                 End Select
+                                             Next
+                                             Dim Number As Integer = CInt(MES4.Main.dtConfigONo.Rows(0)("nextONo"))
+                                             Simulator.bttSend.PerformClick()
+                                             Simulator.Close()
+                                             Return Number
+                                         End Function)
+            Try
+                Assert.Equal("1 2", String.Join(" ", Sql("SELECT OPos FROM tblOrderPos WHERE PNo = 10 AND ONo = " & Order & " ORDER BY OPos").Rows.Cast(Of DataRow).Select(Function(r) r("OPos"))))
+                Assert.Empty(W.Boxes)
+            Finally
+                For Each Table As String In {"tblStepParameter", "tblStep", "tblOrderPos", "tblOrder"}
+                    Sql("DELETE FROM " & Table & " WHERE ONo = " & Order)
+                Next
+            End Try
+        End Using
+    End Sub
+
+    ''' <summary>Tools › Config SQL saves a telegram definition that has neither a query nor an answer parameter list.</summary>
+    <Fact>
+    Public Sub ConfigSqlSavesADefinitionWithoutParameterLists()
+        Dim Definition As String = "SELECT Description, AnswerParameterList, QueryParameterList FROM tblSqlQuery WHERE MClass = 10 AND MNo = 1"
+        Dim Description As String = CStr(Sql(Definition).Rows(0)("Description"))
+        Try
+            Using W As New MainWindow(3)
+                W.Run(Sub()
+                          W.Form.ConfigSQLToolStripMenuItem.PerformClick()
+                          Dim Config As MES4.ConfigSql = MES4.My.MyProject.Forms.ConfigSql
+                          Config.lvMessages.Items.Cast(Of ListViewItem).First(Function(i) i.Text = "10" AndAlso i.SubItems(1).Text = "1").Selected = True
+                          Config.txtDescription.Text = "Report of a resource"
+                          Config.bttSave.PerformClick()
+                          Config.Close()
+                      End Sub)
+                Assert.Empty(W.Boxes)
+            End Using
+            Assert.Equal({"Report of a resource", "0", "0"}, Sql(Definition).Rows(0).ItemArray.Select(Function(v) CStr(v)))
+        Finally
+            Sql("UPDATE tblSqlQuery SET Description = '" & Description & "' WHERE MClass = 10 AND MNo = 1")
+        End Try
     End Sub
 
     ''' <summary>

@@ -1,6 +1,7 @@
 -- Schema of the MES4 database (DSN ZalleviaMES) for MariaDB, loaded by stubs/AccessDb/start.sh.
 -- Tables and columns as the code of 011_MES4 and 001_CalculateWorkingtime uses them; a primary key on each
--- (the table editor saves through OdbcCommandBuilder); Yes/No columns are BIT(1) so they arrive as Boolean.
+-- (the table editor saves through OdbcCommandBuilder); Yes/No columns are BIT(1) so they arrive as Boolean; a number
+-- column that may be left out of an INSERT defaults to 0, as a new number column of the original engine does.
 
 CREATE TABLE `tblOrder` (
   `ONo` INT NOT NULL,
@@ -8,8 +9,8 @@ CREATE TABLE `tblOrder` (
   `PlanedEnd` DATETIME,
   `Start` DATETIME,
   `End` DATETIME,
-  `CNo` INT,
-  `State` INT,
+  `CNo` INT DEFAULT 0,
+  `State` INT DEFAULT 0,
   `Enabled` BIT(1) NOT NULL DEFAULT b'0',
   `Release` DATETIME,
   PRIMARY KEY (`ONo`)
@@ -25,14 +26,14 @@ CREATE TABLE `tblOrderPos` (
   `PlanedEnd` DATETIME,
   `Start` DATETIME,
   `End` DATETIME,
-  `WPNo` INT,
-  `StepNo` INT,
-  `MainOPos` INT,
-  `State` INT,
-  `ResourceID` INT,
-  `OpNo` INT,
-  `WONo` INT,
-  `PNo` INT,
+  `WPNo` INT DEFAULT 0,
+  `StepNo` INT DEFAULT 0,
+  `MainOPos` INT DEFAULT 0,
+  `State` INT DEFAULT 0,
+  `ResourceID` INT DEFAULT 0,
+  `OpNo` INT DEFAULT 0,
+  `WONo` INT DEFAULT 0,
+  `PNo` INT DEFAULT 0,
   `Error` BIT(1) NOT NULL DEFAULT b'0',
   `subOrderBlocked` BIT(1) NOT NULL DEFAULT b'0',
   PRIMARY KEY (`ONo`, `OPos`)
@@ -41,39 +42,39 @@ CREATE TABLE `tblOrderPos` (
 CREATE TABLE `tblFinOrderPos` LIKE `tblOrderPos`;
 
 CREATE TABLE `tblStep` (
-  `WPNo` INT,
+  `WPNo` INT DEFAULT 0,
   `StepNo` INT NOT NULL,
   `ONo` INT NOT NULL,
   `OPos` INT NOT NULL,
   `Description` VARCHAR(255),
-  `OpNo` INT,
-  `NextStepNo` INT,
+  `OpNo` INT DEFAULT 0,
+  `NextStepNo` INT DEFAULT 0,
   `FirstStep` BIT(1) NOT NULL DEFAULT b'0',
-  `ErrorStepNo` INT,
-  `NewPNo` INT,
+  `ErrorStepNo` INT DEFAULT 0,
+  `NewPNo` INT DEFAULT 0,
   `PlanedStart` DATETIME,
   `PlanedEnd` DATETIME,
   `Start` DATETIME,
   `End` DATETIME,
-  `OpNoType` INT,
-  `ResourceID` INT,
-  `TransportTime` INT,
+  `OpNoType` INT DEFAULT 0,
+  `ResourceID` INT DEFAULT 0,
+  `TransportTime` INT DEFAULT 0,
   `ErrorStep` BIT(1) NOT NULL DEFAULT b'0',
-  `ElectricEnergyCalc` DOUBLE,
-  `CompressedAirCalc` DOUBLE,
+  `ElectricEnergyCalc` DOUBLE DEFAULT 0,
+  `CompressedAirCalc` DOUBLE DEFAULT 0,
   PRIMARY KEY (`ONo`, `OPos`, `StepNo`)
 );
 
 CREATE TABLE `tblFinStep` LIKE `tblStep`;
-ALTER TABLE `tblFinStep` ADD `ElectricEnergyReal` DOUBLE, ADD `CompressedAirReal` DOUBLE, ADD `FID` INT;
+ALTER TABLE `tblFinStep` ADD `ElectricEnergyReal` DOUBLE DEFAULT 0, ADD `CompressedAirReal` DOUBLE DEFAULT 0, ADD `FID` INT DEFAULT 0;
 
 CREATE TABLE `tblStepParameter` (
-  `WPNo` INT,
+  `WPNo` INT DEFAULT 0,
   `StepNo` INT NOT NULL,
   `ONo` INT NOT NULL,
   `OPos` INT NOT NULL,
   `ParameterNo` INT NOT NULL,
-  `Parameter` INT,
+  `Parameter` INT DEFAULT 0,
   PRIMARY KEY (`ONo`, `OPos`, `StepNo`, `ParameterNo`)
 );
 
@@ -83,17 +84,17 @@ CREATE TABLE `tblStepDef` (
   `WPNo` INT NOT NULL,
   `StepNo` INT NOT NULL,
   `Description` VARCHAR(255),
-  `OpNo` INT,
-  `NextStepNo` INT,
+  `OpNo` INT DEFAULT 0,
+  `NextStepNo` INT DEFAULT 0,
   `FirstStep` BIT(1) NOT NULL DEFAULT b'0',
-  `ErrorStepNo` INT,
-  `NewPNo` INT,
-  `OpNoType` INT,
-  `ResourceID` INT,
-  `TransportTime` INT,
+  `ErrorStepNo` INT DEFAULT 0,
+  `NewPNo` INT DEFAULT 0,
+  `OpNoType` INT DEFAULT 0,
+  `ResourceID` INT DEFAULT 0,
+  `TransportTime` INT DEFAULT 0,
   `ErrorStep` BIT(1) NOT NULL DEFAULT b'0',
   `SqlWrite` LONGTEXT,
-  `WorkingTimeCalc` INT,
+  `WorkingTimeCalc` INT DEFAULT 0,
   PRIMARY KEY (`WPNo`, `StepNo`)
 );
 
@@ -101,8 +102,8 @@ CREATE TABLE `tblStepParameterDef` (
   `WPNo` INT NOT NULL,
   `StepNo` INT NOT NULL,
   `ParameterNo` INT NOT NULL,
-  `Parameter` INT,
-  `ParameterType` INT,
+  `Parameter` INT DEFAULT 0,
+  `ParameterType` INT DEFAULT 0,
   `QueryChooseParameter` LONGTEXT,
   PRIMARY KEY (`WPNo`, `StepNo`, `ParameterNo`)
 );
@@ -110,10 +111,10 @@ CREATE TABLE `tblStepParameterDef` (
 CREATE TABLE `tblWorkPlanDef` (
   `WPNo` INT NOT NULL,
   `Description` VARCHAR(255),
-  `Type` INT,
+  `Type` INT DEFAULT 0,
   `Short` VARCHAR(255),
-  `PictureNo` INT,
-  `PNo` INT,
+  `PictureNo` INT DEFAULT 0,
+  `PNo` INT DEFAULT 0,
   PRIMARY KEY (`WPNo`)
 );
 
@@ -125,14 +126,14 @@ CREATE TABLE `tblWorkPlanType` (
 
 CREATE TABLE `tblParts` (
   `PNo` INT NOT NULL,
-  `Type` INT,
+  `Type` INT DEFAULT 0,
   `Description` VARCHAR(255),
   `Picture` VARCHAR(255),
-  `WPNo` INT,
-  `BasePallet` INT,
-  `MrpType` INT,
-  `SafetyStock` INT,
-  `LotSize` INT,
+  `WPNo` INT DEFAULT 0,
+  `BasePallet` INT DEFAULT 0,
+  `MrpType` INT DEFAULT 0,
+  `SafetyStock` INT DEFAULT 0,
+  `LotSize` INT DEFAULT 0,
   PRIMARY KEY (`PNo`)
 );
 
@@ -148,11 +149,15 @@ CREATE TABLE `tblMrpType` (
   PRIMARY KEY (`ID`)
 );
 
+-- The group is Id to most forms and PNoGroup to EditUtility, EditUtilityPos and EditUtilityAllPos: both hold it.
 CREATE TABLE `tblPNoGroup` (
   `Id` INT NOT NULL,
   `PNo` INT NOT NULL,
+  `PNoGroup` INT DEFAULT 0,
   PRIMARY KEY (`Id`, `PNo`)
 );
+CREATE TRIGGER `tblPNoGroupInsert` BEFORE INSERT ON `tblPNoGroup` FOR EACH ROW SET NEW.PNoGroup = NEW.Id;
+CREATE TRIGGER `tblPNoGroupUpdate` BEFORE UPDATE ON `tblPNoGroup` FOR EACH ROW SET NEW.PNoGroup = NEW.Id;
 
 CREATE TABLE `tblPNoGroupDef` (
   `Id` INT NOT NULL,
@@ -164,8 +169,8 @@ CREATE TABLE `tblBuffer` (
   `ResourceId` INT NOT NULL,
   `BufNo` INT NOT NULL,
   `Description` VARCHAR(255),
-  `Type` INT,
-  `BeltNo` INT,
+  `Type` INT DEFAULT 0,
+  `BeltNo` INT DEFAULT 0,
   PRIMARY KEY (`ResourceId`, `BufNo`)
 );
 
@@ -179,15 +184,15 @@ CREATE TABLE `tblBufferPos` (
   `ResourceId` INT NOT NULL,
   `BufNo` INT NOT NULL,
   `BufPos` INT NOT NULL,
-  `PNo` INT,
-  `ONo` INT,
-  `OPos` INT,
-  `PalletID` INT,
-  `BoxID` INT,
+  `PNo` INT DEFAULT 0,
+  `ONo` INT DEFAULT 0,
+  `OPos` INT DEFAULT 0,
+  `PalletID` INT DEFAULT 0,
+  `BoxID` INT DEFAULT 0,
   `TimeStamp` DATETIME,
-  `Type` INT,
-  `Zone` INT,
-  `PNoGroup` INT,
+  `Type` INT DEFAULT 0,
+  `Zone` INT DEFAULT 0,
+  `PNoGroup` INT DEFAULT 0,
   `Booked` BIT(1) NOT NULL DEFAULT b'0',
   PRIMARY KEY (`ResourceId`, `BufNo`, `BufPos`)
 );
@@ -197,23 +202,23 @@ CREATE TABLE `tblBookedBufMsg` (
   `ResourceId` INT NOT NULL,
   `BufNo` INT NOT NULL,
   `BufPos` INT NOT NULL,
-  `EventPos` INT,
+  `EventPos` INT DEFAULT 0,
   PRIMARY KEY (`resResource`, `ResourceId`, `BufNo`, `BufPos`)
 );
 
 CREATE TABLE `tblBox` (
   `BoxPNo` INT NOT NULL,
   `BoxID` INT NOT NULL,
-  `ONo` INT,
-  `OPos` INT,
+  `ONo` INT DEFAULT 0,
+  `OPos` INT DEFAULT 0,
   `Full` BIT(1) NOT NULL DEFAULT b'0',
   PRIMARY KEY (`BoxPNo`, `BoxID`)
 );
 
 CREATE TABLE `tblBoxDef` (
   `BoxPNo` INT NOT NULL,
-  `Count` INT,
-  `PosCount` INT,
+  `Count` INT DEFAULT 0,
+  `PosCount` INT DEFAULT 0,
   PRIMARY KEY (`BoxPNo`)
 );
 
@@ -221,44 +226,44 @@ CREATE TABLE `tblBoxPos` (
   `BoxPos` INT NOT NULL,
   `BoxPNo` INT NOT NULL,
   `BoxID` INT NOT NULL,
-  `ONo` INT,
-  `OPos` INT,
-  `PNo` INT,
-  `PNoGroup` INT,
+  `ONo` INT DEFAULT 0,
+  `OPos` INT DEFAULT 0,
+  `PNo` INT DEFAULT 0,
+  `PNoGroup` INT DEFAULT 0,
   PRIMARY KEY (`BoxPNo`, `BoxID`, `BoxPos`)
 );
 
 CREATE TABLE `tblCarrier` (
   `CarrierTypeID` INT NOT NULL,
   `CarrierID` INT NOT NULL,
-  `ONo` INT,
-  `OPos` INT,
-  `PNo` INT,
-  `PNoGroup` INT,
+  `ONo` INT DEFAULT 0,
+  `OPos` INT DEFAULT 0,
+  `PNo` INT DEFAULT 0,
+  `PNoGroup` INT DEFAULT 0,
   PRIMARY KEY (`CarrierTypeID`, `CarrierID`)
 );
 
 CREATE TABLE `tblCarrierDef` (
   `CarrierTypeID` INT NOT NULL,
-  `PNo` INT,
-  `Count` INT,
-  `PosCount` INT,
+  `PNo` INT DEFAULT 0,
+  `Count` INT DEFAULT 0,
+  `PosCount` INT DEFAULT 0,
   PRIMARY KEY (`CarrierTypeID`)
 );
 
 CREATE TABLE `tblPallet` (
   `PalletPNo` INT NOT NULL,
   `PalletID` INT NOT NULL,
-  `ONo` INT,
-  `OPos` INT,
-  `PNo` INT,
+  `ONo` INT DEFAULT 0,
+  `OPos` INT DEFAULT 0,
+  `PNo` INT DEFAULT 0,
   PRIMARY KEY (`PalletPNo`, `PalletID`)
 );
 
 CREATE TABLE `tblPalletDef` (
   `PalletPNo` INT NOT NULL,
-  `Count` INT,
-  `PosCount` INT,
+  `Count` INT DEFAULT 0,
+  `PosCount` INT DEFAULT 0,
   PRIMARY KEY (`PalletPNo`)
 );
 
@@ -266,9 +271,9 @@ CREATE TABLE `tblPalletPos` (
   `PalletPos` INT NOT NULL,
   `PalletPNo` INT NOT NULL,
   `PalletID` INT NOT NULL,
-  `ONo` INT,
-  `OPos` INT,
-  `PNo` INT,
+  `ONo` INT DEFAULT 0,
+  `OPos` INT DEFAULT 0,
+  `PNo` INT DEFAULT 0,
   PRIMARY KEY (`PalletPNo`, `PalletID`, `PalletPos`)
 );
 
@@ -287,30 +292,30 @@ CREATE TABLE `tblResource` (
   `ResourceID` INT NOT NULL,
   `ResourceName` VARCHAR(255),
   `Description` VARCHAR(255),
-  `PlcType` INT,
+  `PlcType` INT DEFAULT 0,
   `IP` VARCHAR(255),
   `Picture` VARCHAR(255),
   `ParallelProcessing` BIT(1) NOT NULL DEFAULT b'0',
   `WebPage` VARCHAR(255),
   `DefaultBrowser` BIT(1) NOT NULL DEFAULT b'0',
-  `TopologyType` INT,
+  `TopologyType` INT DEFAULT 0,
   PRIMARY KEY (`ResourceID`)
 );
 
 CREATE TABLE `tblResourceOperation` (
   `ResourceID` INT NOT NULL,
   `OpNo` INT NOT NULL,
-  `WorkingTime` INT,
-  `OffsetTime` INT,
-  `ElectricEnergy` DOUBLE,
-  `CompressedAir` DOUBLE,
+  `WorkingTime` INT DEFAULT 0,
+  `OffsetTime` INT DEFAULT 0,
+  `ElectricEnergy` DOUBLE DEFAULT 0,
+  `CompressedAir` DOUBLE DEFAULT 0,
   PRIMARY KEY (`ResourceID`, `OpNo`)
 );
 
 CREATE TABLE `tblOperation` (
   `OpNo` INT NOT NULL,
   `Description` VARCHAR(255),
-  `Type` INT,
+  `Type` INT DEFAULT 0,
   `Short` VARCHAR(255),
   PRIMARY KEY (`OpNo`)
 );
@@ -319,14 +324,14 @@ CREATE TABLE `tblOperationParameter` (
   `OpNo` INT NOT NULL,
   `ParameterNo` INT NOT NULL,
   `Description` VARCHAR(255),
-  `DataType` INT,
-  `LowLimit` INT,
-  `HighLimit` INT,
-  `ParameterType` INT,
-  `Parameter` INT,
+  `DataType` INT DEFAULT 0,
+  `LowLimit` INT DEFAULT 0,
+  `HighLimit` INT DEFAULT 0,
+  `ParameterType` INT DEFAULT 0,
+  `Parameter` INT DEFAULT 0,
   `QuerryChooseParameter` LONGTEXT,
-  `ValueType` INT,
-  `StringLength` INT,
+  `ValueType` INT DEFAULT 0,
+  `StringLength` INT DEFAULT 0,
   PRIMARY KEY (`OpNo`, `ParameterNo`)
 );
 
@@ -350,17 +355,18 @@ CREATE TABLE `tblPlcType` (
 
 CREATE TABLE `tblTopology` (
   `ID` INT NOT NULL AUTO_INCREMENT,
-  `SourceId` INT,
-  `TargetId` INT,
-  `ShuntId` INT,
-  `SourcePositionId` INT,
-  `TargetPositionId` INT,
+  `SourceId` INT DEFAULT 0,
+  `TargetId` INT DEFAULT 0,
+  `ShuntId` INT DEFAULT 0,
+  `SourcePositionId` INT DEFAULT 0,
+  `TargetPositionId` INT DEFAULT 0,
   PRIMARY KEY (`ID`)
 );
 
 CREATE TABLE `tblTopologyType` (
   `ID` INT NOT NULL,
   `TopologyName` VARCHAR(255),
+  `Picture` VARCHAR(255),
   PRIMARY KEY (`ID`)
 );
 
@@ -370,9 +376,9 @@ CREATE TABLE `tblSqlQuery` (
   `Short` VARCHAR(255),
   `Description` VARCHAR(255),
   `SqlString` LONGTEXT,
-  `AnswerParameterList` INT,
-  `QueryParameterList` INT,
-  `MaxRecords` INT,
+  `AnswerParameterList` INT DEFAULT 0,
+  `QueryParameterList` INT DEFAULT 0,
+  `MaxRecords` INT DEFAULT 0,
   PRIMARY KEY (`MClass`, `MNo`)
 );
 
@@ -380,10 +386,10 @@ CREATE TABLE `tblSqlQueryParameter` (
   `ParameterId` INT NOT NULL,
   `ParameterListId` INT NOT NULL,
   `ParameterName` VARCHAR(255),
-  `Type` INT,
-  `StringLength` INT,
-  `CoDeSysV3_Address` INT,
-  `Step7_Address` INT,
+  `Type` INT DEFAULT 0,
+  `StringLength` INT DEFAULT 0,
+  `CoDeSysV3_Address` INT DEFAULT 0,
+  `Step7_Address` INT DEFAULT 0,
   PRIMARY KEY (`ParameterListId`, `ParameterId`)
 );
 
@@ -407,20 +413,20 @@ CREATE TABLE `tblMClassType` (
 
 CREATE TABLE `tblAutomaticOrder` (
   `ID` INT NOT NULL,
-  `ResourceID` INT,
-  `PNo` INT,
-  `LowLimit` INT,
-  `HighLimit` INT,
-  `MClass` INT,
-  `MNo` INT,
-  `WPNo` INT,
-  `BufNo` INT,
+  `ResourceID` INT DEFAULT 0,
+  `PNo` INT DEFAULT 0,
+  `LowLimit` INT DEFAULT 0,
+  `HighLimit` INT DEFAULT 0,
+  `MClass` INT DEFAULT 0,
+  `MNo` INT DEFAULT 0,
+  `WPNo` INT DEFAULT 0,
+  `BufNo` INT DEFAULT 0,
   `Active` BIT(1) NOT NULL DEFAULT b'0',
   `Description` VARCHAR(255),
   `NoONo` BIT(1) NOT NULL DEFAULT b'0',
-  `AutoOrderType` INT,
-  `ResourceIdSend` INT,
-  `PNoChk` INT,
+  `AutoOrderType` INT DEFAULT 0,
+  `ResourceIdSend` INT DEFAULT 0,
+  `PNoChk` INT DEFAULT 0,
   `Dispo` BIT(1) NOT NULL DEFAULT b'0',
   PRIMARY KEY (`ID`)
 );
@@ -432,7 +438,7 @@ CREATE TABLE `tblAutoOrderType` (
 );
 
 CREATE TABLE `tblMachineReport` (
-  `ResourceID` INT,
+  `ResourceID` INT DEFAULT 0,
   `TimeStamp` DATETIME,
   `AutomaticMode` BIT(1) NOT NULL DEFAULT b'0',
   `ManualMode` BIT(1) NOT NULL DEFAULT b'0',
@@ -447,10 +453,10 @@ CREATE TABLE `tblMachineReport` (
 
 CREATE TABLE `tblPartsReport` (
   `ID` INT NOT NULL AUTO_INCREMENT,
-  `ResourceID` INT,
+  `ResourceID` INT DEFAULT 0,
   `TimeStamp` DATETIME,
-  `PNo` INT,
-  `ErrorID` INT,
+  `PNo` INT DEFAULT 0,
+  `ErrorID` INT DEFAULT 0,
   PRIMARY KEY (`ID`)
 );
 
@@ -475,11 +481,11 @@ CREATE TABLE `tblErrorCodes` (
 CREATE TABLE `tblChartDef` (
   `ChartNo` INT NOT NULL,
   `Description` VARCHAR(255),
-  `OpNo` INT,
-  `Parameter` INT,
-  `UpperLimit` INT,
-  `LowerLimit` INT,
-  `Default` INT,
+  `OpNo` INT DEFAULT 0,
+  `Parameter` INT DEFAULT 0,
+  `UpperLimit` INT DEFAULT 0,
+  `LowerLimit` INT DEFAULT 0,
+  `Default` INT DEFAULT 0,
   PRIMARY KEY (`ChartNo`)
 );
 

@@ -1,19 +1,20 @@
 -- Seed data of the MES4 database (DSN ZalleviaMES), loaded after schema.sql by stubs/AccessDb/start.sh:
 -- the plainest rows each job of 011_MES4 and 001_CalculateWorkingtime needs to have something to work on.
 
--- Work plan 1 (steps 10 -> 20 -> 30) and two finished orders on it (001_CalculateWorkingtime).
+-- Work plan 1 (steps 10 -> 20 -> 30) and two finished orders on it (001_CalculateWorkingtime). Finished orders are
+-- numbered below MES4's own order numbers (Configuration\Config.xml, minONo 1000 to maxONo 9999).
 INSERT INTO tblStepDef (WPNo, StepNo, Description, OpNo, NextStepNo, FirstStep, ErrorStepNo, NewPNo, OpNoType, ResourceID, TransportTime, ErrorStep, SqlWrite, WorkingTimeCalc) VALUES
   (1, 10, 'Feed part', 210, 20, 1, 0, 0, 1, 1, 0, 0, NULL, NULL),
   (1, 20, 'Drill', 510, 30, 0, 0, 0, 1, 2, 0, 0, NULL, NULL),
   (1, 30, 'Store part', 211, 0, 0, 0, 0, 1, 1, 0, 0, NULL, NULL);
 
 INSERT INTO tblFinStep (WPNo, StepNo, ONo, OPos, Description, OpNo, NextStepNo, FirstStep, ErrorStepNo, NewPNo, PlanedStart, PlanedEnd, `Start`, `End`, OpNoType, ResourceID, TransportTime, ErrorStep) VALUES
-  (1, 10, 1001, 1, 'Feed part', 210, 20, 1, 0, 0, '2024-01-15 08:00:00', '2024-01-15 08:01:00', '2024-01-15 08:00:00', '2024-01-15 08:01:00', 1, 1, NULL, 0),
-  (1, 20, 1001, 1, 'Drill', 510, 30, 0, 0, 0, '2024-01-15 08:01:30', '2024-01-15 08:03:30', '2024-01-15 08:01:30', '2024-01-15 08:03:30', 1, 2, NULL, 0),
-  (1, 30, 1001, 1, 'Store part', 211, 0, 0, 0, 0, '2024-01-15 08:04:30', '2024-01-15 08:05:00', '2024-01-15 08:04:30', '2024-01-15 08:05:00', 1, 1, NULL, 0),
-  (1, 10, 1002, 1, 'Feed part', 210, 20, 1, 0, 0, '2024-01-15 09:00:00', '2024-01-15 09:01:20', '2024-01-15 09:00:00', '2024-01-15 09:01:20', 1, 1, NULL, 0),
-  (1, 20, 1002, 1, 'Drill', 510, 30, 0, 0, 0, '2024-01-15 09:01:40', '2024-01-15 09:03:20', '2024-01-15 09:01:40', '2024-01-15 09:03:20', 1, 2, NULL, 0),
-  (1, 30, 1002, 1, 'Store part', 211, 0, 0, 0, 0, '2024-01-15 09:04:00', '2024-01-15 09:04:50', '2024-01-15 09:04:00', '2024-01-15 09:04:50', 1, 1, NULL, 0);
+  (1, 10, 901, 1, 'Feed part', 210, 20, 1, 0, 0, '2024-01-15 08:00:00', '2024-01-15 08:01:00', '2024-01-15 08:00:00', '2024-01-15 08:01:00', 1, 1, NULL, 0),
+  (1, 20, 901, 1, 'Drill', 510, 30, 0, 0, 0, '2024-01-15 08:01:30', '2024-01-15 08:03:30', '2024-01-15 08:01:30', '2024-01-15 08:03:30', 1, 2, NULL, 0),
+  (1, 30, 901, 1, 'Store part', 211, 0, 0, 0, 0, '2024-01-15 08:04:30', '2024-01-15 08:05:00', '2024-01-15 08:04:30', '2024-01-15 08:05:00', 1, 1, NULL, 0),
+  (1, 10, 902, 1, 'Feed part', 210, 20, 1, 0, 0, '2024-01-15 09:00:00', '2024-01-15 09:01:20', '2024-01-15 09:00:00', '2024-01-15 09:01:20', 1, 1, NULL, 0),
+  (1, 20, 902, 1, 'Drill', 510, 30, 0, 0, 0, '2024-01-15 09:01:40', '2024-01-15 09:03:20', '2024-01-15 09:01:40', '2024-01-15 09:03:20', 1, 2, NULL, 0),
+  (1, 30, 902, 1, 'Store part', 211, 0, 0, 0, 0, '2024-01-15 09:04:00', '2024-01-15 09:04:50', '2024-01-15 09:04:00', '2024-01-15 09:04:50', 1, 1, NULL, 0);
 
 -- User roles (Main: status bar; Options: levels below 3 can be chosen).
 INSERT INTO tblUserControl (UserLevel, RoleName) VALUES (0, 'Operator'), (1, 'Planner'), (2, 'Service'), (3, 'Administrator');
@@ -23,10 +24,12 @@ INSERT INTO tblStates (State, Short) VALUES (0, 'new'), (1, 'planned'), (10, 'st
 INSERT INTO tblErrorCodes (ErrorID, Short) VALUES (0, 'OK'), (1, 'Part missing'), (2, 'Quality check failed');
 INSERT INTO tblPartsType (Type, Description) VALUES (0, 'Raw material'), (3, 'Finished part'), (9, 'Box'), (10, 'Carrier'), (11, 'Pallet'), (99, 'Other');
 INSERT INTO tblMrpType (ID, Description) VALUES (0, 'None'), (1, 'Safety stock'), (2, 'Production'), (3, 'Purchase');
-INSERT INTO tblWorkPlanType (Type, Description) VALUES (1, 'Production order'), (2, 'Customer order');
+INSERT INTO tblWorkPlanType (Type, Description) VALUES (1, 'Production order'), (2, 'Customer order'), (3, 'Delivery order');
 INSERT INTO tblBufferType (Type, Description) VALUES (1, 'storage'), (2, 'fifo'), (3, 'stack'), (10, 'to AGV'), (11, 'from AGV'), (12, 'from to AGV');
 INSERT INTO tblPlcType (Type, Description) VALUES (1, 'CODESYS V3'), (2, 'S7');
-INSERT INTO tblTopologyType (ID, TopologyName) VALUES (1, 'Line'), (2, 'Ring');
+INSERT INTO tblTopologyType (ID, TopologyName, Picture) VALUES (0, 'none', 'Pictures/Default/Empty.png'),
+  (1, 'P1: J1', 'Pictures/Default/Empty.png'), (2, 'P1, P2', 'Pictures/Default/Empty.png'), (3, 'P1, P2: J1-2', 'Pictures/Default/Empty.png'),
+  (4, 'P1: J1-6', 'Pictures/Default/Empty.png'), (5, 'P1: J1-2', 'Pictures/Default/Empty.png'), (6, 'P1: J1-3', 'Pictures/Default/Empty.png');
 INSERT INTO tblParameterTypes (Type, Description) VALUES (1, 'Fixed'), (2, 'Changeable'), (3, 'Automatic');
 INSERT INTO tblParameterValueTypes (Type, Description) VALUES (1, 'Number'), (2, 'Text');
 INSERT INTO tblDataType (ID, Description) VALUES (1, 'Int16'), (2, 'Int32'), (3, 'String');
@@ -38,12 +41,14 @@ INSERT INTO tblCustomer (CNo, FirstName, LastName, Address, Phone, `E-Mail`, Com
   (1, 'Anna', 'Berger', 'Main Street 1', '0100 1000', 'anna.berger@example.org', 'Berger Tools'),
   (2, 'Ben', 'Kraus', 'Station Road 5', '0100 2000', 'ben.kraus@example.org', 'Kraus Metal');
 
--- Resources with their operations, buffers and buffer positions; topology.
+-- Resources with their operations, buffers and buffer positions; topology (position 1, junction 1 of type 1).
+-- Resource 0 and operation 0 stand for none (a finished position has them).
 INSERT INTO tblResource (ResourceID, ResourceName, Description, PlcType, IP, Picture, ParallelProcessing, WebPage, DefaultBrowser, TopologyType) VALUES
+  (0, 'none', 'No resource (finished positions, no target)', 1, '', 'Pictures/Default/Empty.png', 0, '', 0, 0),
   (1, 'Store', 'High-bay store', 1, '127.0.0.1', 'Pictures/Default/Empty.png', 0, '', 0, 1),
   (2, 'Drilling', 'Drilling station', 1, '127.0.0.1', 'Pictures/Default/Empty.png', 0, '', 0, 1);
 INSERT INTO tblOperation (OpNo, Description, Type, Short) VALUES
-  (210, 'Release part from store', 1, 'Release'), (211, 'Store part', 1, 'Store'), (510, 'Drill', 1, 'Drill'), (1010, 'Injection', 5, 'Inject');
+  (0, 'No operation', 0, 'none'), (210, 'Release part from store', 1, 'Release'), (211, 'Store part', 1, 'Store'), (510, 'Drill', 1, 'Drill'), (1010, 'Injection', 5, 'Inject');
 INSERT INTO tblOperationParameter (OpNo, ParameterNo, Description, DataType, LowLimit, HighLimit, ParameterType, Parameter, QuerryChooseParameter, ValueType, StringLength) VALUES
   (510, 1, 'Depth', 2, 1, 50, 2, 10, NULL, 1, 0);
 INSERT INTO tblResourceOperation (ResourceID, OpNo, WorkingTime, OffsetTime, ElectricEnergy, CompressedAir) VALUES
@@ -54,7 +59,7 @@ INSERT INTO tblBufferPos (ResourceId, BufNo, BufPos, PNo, ONo, OPos, PalletID, B
   (1, 1, 2, 1, 0, 0, 0, 0, '2024-01-15 07:00:00', 0, 1, 1, 0),
   (1, 1, 3, 0, 0, 0, 0, 0, NULL, 0, 1, 1, 0),
   (2, 1, 1, 0, 0, 0, 0, 0, NULL, 0, 0, 0, 0);
-INSERT INTO tblTopology (SourceId, TargetId, ShuntId, SourcePositionId, TargetPositionId) VALUES (1, 2, 0, 1, 1), (2, 1, 0, 1, 1);
+INSERT INTO tblTopology (SourceId, TargetId, ShuntId, SourcePositionId, TargetPositionId) VALUES (1, 2, 1, 1, 1), (2, 1, 1, 1, 1);
 
 -- Parts, part groups, utilities (box, carrier, pallet; their positions in no group take any part).
 INSERT INTO tblParts (PNo, Type, Description, Picture, WPNo, BasePallet, MrpType, SafetyStock, LotSize) VALUES
@@ -63,9 +68,9 @@ INSERT INTO tblParts (PNo, Type, Description, Picture, WPNo, BasePallet, MrpType
   (10, 3, 'Housing drilled', '', 1, 0, 0, 0, 1),
   (11, 3, 'Housing cover', '', 4, 0, 2, 2, 1),
   (20, 3, 'Housing drilled to order', '', 2, 0, 0, 0, 1),
-  (90, 11, 'Pallet', '', 0, 0, 0, 0, 1),
-  (91, 9, 'Box', '', 0, 0, 0, 0, 1),
-  (92, 10, 'Carrier', '', 0, 0, 0, 0, 1);
+  (90, 11, 'Pallet', 'Pictures/Default/Empty.png', 0, 0, 0, 0, 1),
+  (91, 9, 'Box', 'Pictures/Default/Empty.png', 0, 0, 0, 0, 1),
+  (92, 10, 'Carrier', 'Pictures/Default/Empty.png', 0, 0, 0, 0, 1);
 INSERT INTO tblPNoGroupDef (Id, Description) VALUES (1, 'Housings');
 INSERT INTO tblPNoGroup (Id, PNo) VALUES (1, 1), (1, 10);
 INSERT INTO tblBoxDef (BoxPNo, Count, PosCount) VALUES (91, 1, 4);
@@ -86,7 +91,7 @@ INSERT INTO tblStepParameterDef (WPNo, StepNo, ParameterNo, Parameter, Parameter
 -- by the disposition).
 INSERT INTO tblWorkPlanDef (WPNo, Description, Type, Short, PictureNo, PNo) VALUES
   (2, 'Drill housing to order', 2, 'Drill to order', 0, 20),
-  (3, 'Deliver housing blank', 1, 'Deliver', 0, 1),
+  (3, 'Deliver housing blank', 3, 'Deliver', 0, 1),
   (4, 'Make housing cover', 1, 'Cover', 0, 11);
 INSERT INTO tblStepDef (WPNo, StepNo, Description, OpNo, NextStepNo, FirstStep, ErrorStepNo, NewPNo, OpNoType, ResourceID, TransportTime, ErrorStep, SqlWrite, WorkingTimeCalc) VALUES
   (2, 10, 'Feed part', 210, 20, 1, 0, 0, 1, 1, 0, 0, NULL, NULL),
@@ -97,26 +102,26 @@ INSERT INTO tblStepDef (WPNo, StepNo, Description, OpNo, NextStepNo, FirstStep, 
   (4, 20, 'Drill', 510, 0, 0, 0, 0, 1, 2, 0, 0, NULL, NULL);
 INSERT INTO tblStepParameterDef (WPNo, StepNo, ParameterNo, Parameter, ParameterType, QueryChooseParameter) VALUES (2, 20, 1, 10, 2, NULL);
 INSERT INTO tblChartDef (ChartNo, Description, OpNo, Parameter, UpperLimit, LowerLimit, `Default`) VALUES (1, 'Drilling depth', 510, 1, 1, 1, 1);
-INSERT INTO tblFinStepParameter (WPNo, StepNo, ONo, OPos, ParameterNo, Parameter) VALUES (1, 20, 1001, 1, 1, 10), (1, 20, 1002, 1, 1, 12);
+INSERT INTO tblFinStepParameter (WPNo, StepNo, ONo, OPos, ParameterNo, Parameter) VALUES (1, 20, 901, 1, 1, 10), (1, 20, 902, 1, 1, 12);
 INSERT INTO tblFinOrder (ONo, PlanedStart, PlanedEnd, `Start`, `End`, CNo, State, Enabled, `Release`) VALUES
-  (1001, '2024-01-15 08:00:00', '2024-01-15 08:05:00', '2024-01-15 08:00:00', '2024-01-15 08:05:00', 1, 100, 1, '2024-01-15 08:00:00'),
-  (1002, '2024-01-15 09:00:00', '2024-01-15 09:05:00', '2024-01-15 09:00:00', '2024-01-15 09:04:50', 2, 100, 1, '2024-01-15 09:00:00');
+  (901, '2024-01-15 08:00:00', '2024-01-15 08:05:00', '2024-01-15 08:00:00', '2024-01-15 08:05:00', 1, 100, 1, '2024-01-15 08:00:00'),
+  (902, '2024-01-15 09:00:00', '2024-01-15 09:05:00', '2024-01-15 09:00:00', '2024-01-15 09:04:50', 2, 100, 1, '2024-01-15 09:00:00');
 INSERT INTO tblFinOrderPos (ONo, OPos, PlanedStart, PlanedEnd, `Start`, `End`, WPNo, StepNo, MainOPos, State, ResourceID, OpNo, WONo, PNo, `Error`, subOrderBlocked) VALUES
-  (1001, 1, '2024-01-15 08:00:00', '2024-01-15 08:05:00', '2024-01-15 08:00:00', '2024-01-15 08:05:00', 1, 30, 0, 100, 1, 211, 0, 10, 0, 0),
-  (1002, 1, '2024-01-15 09:00:00', '2024-01-15 09:05:00', '2024-01-15 09:00:00', '2024-01-15 09:04:50', 1, 30, 0, 100, 1, 211, 0, 10, 0, 0);
+  (901, 1, '2024-01-15 08:00:00', '2024-01-15 08:05:00', '2024-01-15 08:00:00', '2024-01-15 08:05:00', 1, 30, 0, 100, 1, 211, 0, 10, 0, 0),
+  (902, 1, '2024-01-15 09:00:00', '2024-01-15 09:05:00', '2024-01-15 09:00:00', '2024-01-15 09:04:50', 1, 30, 0, 100, 1, 211, 0, 10, 0, 0);
 
 -- Automatic orders, switched off (Orders > Generic Orders Active switches them on): one on a telegram from the
 -- store, and one for the cyclic generation (MClass 0, MNo 0) that keeps three or more housing blanks in the
 -- store or on order and refills to four.
 INSERT INTO tblAutomaticOrder (ID, ResourceID, PNo, LowLimit, HighLimit, MClass, MNo, WPNo, BufNo, Active, Description, NoONo, AutoOrderType, ResourceIdSend, PNoChk, Dispo) VALUES
-  (1, 1, 1, 1, 3, 101, 1, 1, 1, 0, 'Refill housing blanks', 0, 1, 1, 0, 0),
+  (1, 1, 1, 1, 3, 101, 1, 3, 1, 0, 'Refill housing blanks', 0, 1, 1, 1, 0),
   (2, 1, 1, 3, 4, 0, 0, 3, 1, 0, 'Keep housing blanks in store', 0, 1, 0, 1, 0);
 
 -- Telegram definitions for the PLC messages (PlcSim sends them, Fifo answers them): the classes the code
 -- handles itself (Fifo.SpecialOrder) carry no SQL; class 2 runs its SQL with the header fields (#ResourceID, #PNo; Configuration\HeaderGet.xml)
 -- and its data parameters (@ErrorID) replaced by the received values. A query list lays out the data a handler
 -- reads after the header, an answer list the data its answer carries (PlcSim fills and shows them; S7 byte order).
-INSERT INTO tblSqlQueryParameterList (ParameterListId, ParameterListName) VALUES (1, 'Step parameters'), (2, 'Part report'), (3, 'Order number'),
+INSERT INTO tblSqlQueryParameterList (ParameterListId, ParameterListName) VALUES (0, 'none'), (1, 'Step parameters'), (2, 'Part report'), (3, 'Order number'),
   (4, 'Message text'), (5, 'Resource state'), (6, 'Route'), (7, 'Shunt'), (8, 'Buffer move'), (9, 'AGV transports');
 INSERT INTO tblSqlQueryParameter (ParameterId, ParameterListId, ParameterName, Type, StringLength, CoDeSysV3_Address, Step7_Address) VALUES
   (1, 1, 'Parameter1', 2, 0, 0, 0), (2, 1, 'Parameter2', 2, 0, 4, 4),
@@ -153,9 +158,9 @@ INSERT INTO tblSqlQuery (MClass, MNo, Short, Description, SqlString, AnswerParam
 
 -- Chart forms (EfficiencyReport, OEE_Report, MeasuredCharts, ShowFinishedOrders): one hour of the drilling station,
 -- 2024-03-04 10:00 to 11:00. Its states (automatic 10:00, busy 10:10, error level 1 10:40, manual and reset 10:50),
--- its part reports (4 good, 1 scrap), finished orders 1301-1304 of part 13 (work plan 13, apart from work plan 1 that
+-- its part reports (4 good, 1 scrap), finished orders 931-934 of part 13 (work plan 13, apart from work plan 1 that
 -- 001 computes) whose drilling steps end in that hour with the depth measured against the limits of chart 2, and
--- order 1305, whose drilling step was planned in that hour and ended later.
+-- order 935, whose drilling step was planned in that hour and ended later.
 INSERT INTO tblWorkPlanDef (WPNo, Description, Type, Short, PictureNo, PNo) VALUES (13, 'Drill and measure housing', 1, 'Drill+measure', 0, 13);
 INSERT INTO tblStepDef (WPNo, StepNo, Description, OpNo, NextStepNo, FirstStep, ErrorStepNo, NewPNo, OpNoType, ResourceID, TransportTime, ErrorStep, SqlWrite, WorkingTimeCalc) VALUES
   (13, 20, 'Drill and measure', 510, 0, 1, 0, 0, 1, 2, 0, 0, NULL, NULL);
@@ -174,27 +179,27 @@ INSERT INTO tblOperationParameter (OpNo, ParameterNo, Description, DataType, Low
   (510, 13, 'Depth default', 2, 1, 50, 1, 10, NULL, 1, 0);
 INSERT INTO tblChartDef (ChartNo, Description, OpNo, Parameter, UpperLimit, LowerLimit, `Default`) VALUES (2, 'Drilling depth with limits', 510, 1, 11, 12, 13);
 INSERT INTO tblFinOrder (ONo, PlanedStart, PlanedEnd, `Start`, `End`, CNo, State, Enabled, `Release`) VALUES
-  (1301, '2024-03-04 10:00:00', '2024-03-04 10:05:00', '2024-03-04 10:00:00', '2024-03-04 10:06:00', 1, 100, 1, '2024-03-04 09:55:00'),
-  (1302, '2024-03-04 10:10:00', '2024-03-04 10:15:00', '2024-03-04 10:10:00', '2024-03-04 10:16:00', 2, 100, 1, '2024-03-04 09:55:00'),
-  (1303, '2024-03-04 10:20:00', '2024-03-04 10:25:00', '2024-03-04 10:20:00', '2024-03-04 10:26:00', 1, 100, 1, '2024-03-04 09:55:00'),
-  (1304, '2024-03-04 10:30:00', '2024-03-04 10:35:00', '2024-03-04 10:30:00', '2024-03-04 10:36:00', 2, 100, 1, '2024-03-04 09:55:00'),
-  (1305, '2024-03-04 10:50:00', '2024-03-04 10:56:00', '2024-03-04 10:50:00', '2024-03-04 11:05:00', 1, 100, 1, '2024-03-04 09:55:00');
+  (931, '2024-03-04 10:00:00', '2024-03-04 10:05:00', '2024-03-04 10:00:00', '2024-03-04 10:06:00', 1, 100, 1, '2024-03-04 09:55:00'),
+  (932, '2024-03-04 10:10:00', '2024-03-04 10:15:00', '2024-03-04 10:10:00', '2024-03-04 10:16:00', 2, 100, 1, '2024-03-04 09:55:00'),
+  (933, '2024-03-04 10:20:00', '2024-03-04 10:25:00', '2024-03-04 10:20:00', '2024-03-04 10:26:00', 1, 100, 1, '2024-03-04 09:55:00'),
+  (934, '2024-03-04 10:30:00', '2024-03-04 10:35:00', '2024-03-04 10:30:00', '2024-03-04 10:36:00', 2, 100, 1, '2024-03-04 09:55:00'),
+  (935, '2024-03-04 10:50:00', '2024-03-04 10:56:00', '2024-03-04 10:50:00', '2024-03-04 11:05:00', 1, 100, 1, '2024-03-04 09:55:00');
 INSERT INTO tblFinOrderPos (ONo, OPos, PlanedStart, PlanedEnd, `Start`, `End`, WPNo, StepNo, MainOPos, State, ResourceID, OpNo, WONo, PNo, `Error`, subOrderBlocked) VALUES
-  (1301, 1, '2024-03-04 10:00:00', '2024-03-04 10:05:00', '2024-03-04 10:00:00', '2024-03-04 10:06:00', 13, 20, 0, 100, 2, 510, 0, 13, 0, 0),
-  (1301, 2, '2024-03-04 10:01:00', '2024-03-04 10:05:00', '2024-03-04 10:01:00', '2024-03-04 10:05:30', 13, 20, 0, 100, 2, 510, 0, 13, 0, 0),
-  (1302, 1, '2024-03-04 10:10:00', '2024-03-04 10:15:00', '2024-03-04 10:10:00', '2024-03-04 10:16:00', 13, 20, 0, 100, 2, 510, 0, 13, 0, 0),
-  (1303, 1, '2024-03-04 10:20:00', '2024-03-04 10:25:00', '2024-03-04 10:20:00', '2024-03-04 10:26:00', 13, 20, 0, 100, 2, 510, 0, 13, 0, 0),
-  (1304, 1, '2024-03-04 10:30:00', '2024-03-04 10:35:00', '2024-03-04 10:30:00', '2024-03-04 10:36:00', 13, 20, 0, 100, 2, 510, 0, 13, 0, 0),
-  (1305, 1, '2024-03-04 10:50:00', '2024-03-04 10:56:00', '2024-03-04 10:50:00', '2024-03-04 11:05:00', 13, 20, 0, 100, 2, 510, 0, 13, 0, 0);
+  (931, 1, '2024-03-04 10:00:00', '2024-03-04 10:05:00', '2024-03-04 10:00:00', '2024-03-04 10:06:00', 13, 20, 0, 100, 2, 510, 0, 13, 0, 0),
+  (931, 2, '2024-03-04 10:01:00', '2024-03-04 10:05:00', '2024-03-04 10:01:00', '2024-03-04 10:05:30', 13, 20, 0, 100, 2, 510, 0, 13, 0, 0),
+  (932, 1, '2024-03-04 10:10:00', '2024-03-04 10:15:00', '2024-03-04 10:10:00', '2024-03-04 10:16:00', 13, 20, 0, 100, 2, 510, 0, 13, 0, 0),
+  (933, 1, '2024-03-04 10:20:00', '2024-03-04 10:25:00', '2024-03-04 10:20:00', '2024-03-04 10:26:00', 13, 20, 0, 100, 2, 510, 0, 13, 0, 0),
+  (934, 1, '2024-03-04 10:30:00', '2024-03-04 10:35:00', '2024-03-04 10:30:00', '2024-03-04 10:36:00', 13, 20, 0, 100, 2, 510, 0, 13, 0, 0),
+  (935, 1, '2024-03-04 10:50:00', '2024-03-04 10:56:00', '2024-03-04 10:50:00', '2024-03-04 11:05:00', 13, 20, 0, 100, 2, 510, 0, 13, 0, 0);
 INSERT INTO tblFinStep (WPNo, StepNo, ONo, OPos, Description, OpNo, NextStepNo, FirstStep, ErrorStepNo, NewPNo, PlanedStart, PlanedEnd, `Start`, `End`, OpNoType, ResourceID, TransportTime, ErrorStep) VALUES
-  (13, 20, 1301, 1, 'Drill and measure', 510, 0, 1, 0, 0, '2024-03-04 10:01:00', '2024-03-04 10:04:00', '2024-03-04 10:01:00', '2024-03-04 10:05:00', 1, 2, NULL, 0),
-  (13, 20, 1302, 1, 'Drill and measure', 510, 0, 1, 0, 0, '2024-03-04 10:11:00', '2024-03-04 10:14:00', '2024-03-04 10:11:00', '2024-03-04 10:15:00', 1, 2, NULL, 0),
-  (13, 20, 1303, 1, 'Drill and measure', 510, 0, 1, 0, 0, '2024-03-04 10:21:00', '2024-03-04 10:24:00', '2024-03-04 10:21:00', '2024-03-04 10:25:00', 1, 2, NULL, 0),
-  (13, 20, 1304, 1, 'Drill and measure', 510, 0, 1, 0, 0, '2024-03-04 10:31:00', '2024-03-04 10:34:00', '2024-03-04 10:31:00', '2024-03-04 10:35:00', 1, 2, NULL, 0),
-  (13, 20, 1305, 1, 'Drill and measure', 510, 0, 1, 0, 0, '2024-03-04 10:51:00', '2024-03-04 10:54:00', '2024-03-04 10:51:00', '2024-03-04 11:02:00', 1, 2, NULL, 0);
+  (13, 20, 931, 1, 'Drill and measure', 510, 0, 1, 0, 0, '2024-03-04 10:01:00', '2024-03-04 10:04:00', '2024-03-04 10:01:00', '2024-03-04 10:05:00', 1, 2, NULL, 0),
+  (13, 20, 932, 1, 'Drill and measure', 510, 0, 1, 0, 0, '2024-03-04 10:11:00', '2024-03-04 10:14:00', '2024-03-04 10:11:00', '2024-03-04 10:15:00', 1, 2, NULL, 0),
+  (13, 20, 933, 1, 'Drill and measure', 510, 0, 1, 0, 0, '2024-03-04 10:21:00', '2024-03-04 10:24:00', '2024-03-04 10:21:00', '2024-03-04 10:25:00', 1, 2, NULL, 0),
+  (13, 20, 934, 1, 'Drill and measure', 510, 0, 1, 0, 0, '2024-03-04 10:31:00', '2024-03-04 10:34:00', '2024-03-04 10:31:00', '2024-03-04 10:35:00', 1, 2, NULL, 0),
+  (13, 20, 935, 1, 'Drill and measure', 510, 0, 1, 0, 0, '2024-03-04 10:51:00', '2024-03-04 10:54:00', '2024-03-04 10:51:00', '2024-03-04 11:02:00', 1, 2, NULL, 0);
 INSERT INTO tblFinStepParameter (WPNo, StepNo, ONo, OPos, ParameterNo, Parameter) VALUES
-  (13, 20, 1301, 1, 1, 9), (13, 20, 1301, 1, 11, 13), (13, 20, 1301, 1, 12, 8), (13, 20, 1301, 1, 13, 10),
-  (13, 20, 1302, 1, 1, 10), (13, 20, 1302, 1, 11, 13), (13, 20, 1302, 1, 12, 8), (13, 20, 1302, 1, 13, 10),
-  (13, 20, 1303, 1, 1, 10), (13, 20, 1303, 1, 11, 13), (13, 20, 1303, 1, 12, 8), (13, 20, 1303, 1, 13, 10),
-  (13, 20, 1304, 1, 1, 12), (13, 20, 1304, 1, 11, 13), (13, 20, 1304, 1, 12, 8), (13, 20, 1304, 1, 13, 10),
-  (13, 20, 1305, 1, 1, 11), (13, 20, 1305, 1, 11, 13), (13, 20, 1305, 1, 12, 8), (13, 20, 1305, 1, 13, 10);
+  (13, 20, 931, 1, 1, 9), (13, 20, 931, 1, 11, 13), (13, 20, 931, 1, 12, 8), (13, 20, 931, 1, 13, 10),
+  (13, 20, 932, 1, 1, 10), (13, 20, 932, 1, 11, 13), (13, 20, 932, 1, 12, 8), (13, 20, 932, 1, 13, 10),
+  (13, 20, 933, 1, 1, 10), (13, 20, 933, 1, 11, 13), (13, 20, 933, 1, 12, 8), (13, 20, 933, 1, 13, 10),
+  (13, 20, 934, 1, 1, 12), (13, 20, 934, 1, 11, 13), (13, 20, 934, 1, 12, 8), (13, 20, 934, 1, 13, 10),
+  (13, 20, 935, 1, 1, 11), (13, 20, 935, 1, 11, 13), (13, 20, 935, 1, 12, 8), (13, 20, 935, 1, 13, 10);
