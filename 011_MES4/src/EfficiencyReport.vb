@@ -38,7 +38,7 @@ Public Class EfficiencyReport
 
     Private Sub createEffReportTable()
         Dim dcPicture As New DataColumn("Picture")
-        dcPicture.DataType = GetType(Image)
+        dcPicture.DataType = GetType(Bitmap)
         Dim dcID As New DataColumn("ID")
         dcID.DataType = GetType(Integer)
         Dim dcName As New DataColumn("Name")

@@ -48,7 +48,7 @@ Public Class OEE_Report
 
         ' --- Create the Picture column.
         Dim Picture As New DataColumn("Picture")
-        Picture.DataType = GetType(System.Drawing.Image)
+        Picture.DataType = GetType(System.Drawing.Bitmap)
 
         ' Define ID column.
         Dim ID As New DataColumn("ID")

@@ -52,7 +52,7 @@ Public Class ShowUtilitiDetails
         End If
 
         Dim ImgCol As DataColumn = New DataColumn("Image")
-        ImgCol.DataType = GetType(Image)
+        ImgCol.DataType = GetType(Bitmap)
         dtPositions.Columns.Add(ImgCol)
 
 

@@ -2,7 +2,7 @@ Imports MES4.Tests.MainWindow
 
 ''' <summary>
 ''' Master data, settings and windows through Main: a customer and parts, the DB viewer, the
-''' options, window layouts.
+''' options, window layouts, the resource states view.
 ''' </summary>
 Public Class MasterDataTests
     <Fact>
@@ -88,6 +88,14 @@ Public Class MasterDataTests
             Config.ReadXml("Configuration/Config.xml")
             Assert.Equal(1, CInt(Config.Tables("Config").Rows(0)("User")))
             Assert.Equal(750, CInt(Config.Tables("Config").Rows(0)("RefreshTime")))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub ResourceStatesShowTheLampsAsPictures()
+        Using W As New MainWindow
+            W.OpenNode("ShowResources")
+            Assert.IsType(Of DataGridViewImageColumn)(W.Run(Function() MES4.My.MyProject.Forms.ShowResourcesStates.dgvStates.Columns("MESMode")))
         End Using
     End Sub
 
