@@ -178,12 +178,12 @@ Public Class ShowUtilities
         Select Case Type
             Case 9 'box
                 dtBox = cmd.SqlCommand("SELECT tblBox.BoxID, tblBox.ONo, tblParts.Picture FROM (tblBoxDef INNER JOIN tblBox ON tblBoxDef.BoxPNo = tblBox.BoxPNo) INNER JOIN tblParts ON tblBoxDef.BoxPNo = tblParts.PNo WHERE (((tblBoxDef.BoxPNo)=" & PNo & ")) Order By tblBox.BoxID;")
+                dtBox.Columns.Add("filled", GetType(String))
                 dgvUtility.DataSource = dtBox
                 ' Box grid columns: BoxID 0, ONo 1, Picture 2, then "filled" 3, the image column 4
                 ' and Resource 5. The Cells(4) and Cells(5) indices below depend on this order.
                 dgvUtility.Columns(2).Visible = False 'hide image col
 
-                dtBox.Columns.Add("filled", GetType(String))
                 Dim BoxPNo As Integer = tvUtilitys.SelectedNode.Name
                 ' Capacity is the position count of box 1 of this BoxPNo. The same count is used
                 ' as the denominator for every box of the type.
@@ -364,7 +364,7 @@ Public Class ShowUtilities
     ''' it and the positions grid stays cleared.
     ''' </summary>
     Private Sub dgvUtility_SelectionChanged(sender As Object, e As EventArgs) Handles dgvUtility.SelectionChanged
-        If Not tvUtilitys.SelectedNode.Parent Is Nothing Then
+        If Not Disposing AndAlso Not tvUtilitys.SelectedNode.Parent Is Nothing Then
             Dim db As New DbCommand
             Dim iPNo As Integer = tvUtilitys.SelectedNode.Name
             Dim iType As Integer = tvUtilitys.SelectedNode.Parent.Name

@@ -359,7 +359,7 @@ Public Class ShowWorkplans
 
     Private Sub dgvParameter_SelectionChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles dgvParameter.SelectionChanged
 
-        If Not delParameter Then
+        If Not delParameter AndAlso Not Disposing Then
 
 
             If dgvParameter.RowCount > 0 Then

@@ -2,7 +2,7 @@ Imports MES4.Tests.MainWindow
 
 ''' <summary>
 ''' Master data, settings and windows through Main: a customer and parts, the DB viewer, the
-''' options, window layouts, the resource states view.
+''' options, window layouts, the resource states and utilities views.
 ''' </summary>
 Public Class MasterDataTests
     <Fact>
@@ -96,6 +96,35 @@ Public Class MasterDataTests
         Using W As New MainWindow
             W.OpenNode("ShowResources")
             Assert.IsType(Of DataGridViewImageColumn)(W.Run(Function() MES4.My.MyProject.Forms.ShowResourcesStates.dgvStates.Columns("MESMode")))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub UtilitiesShowTheFillCountOfABox()
+        Using W As New MainWindow
+            W.OpenNode("UtilitiesShow")
+            Dim Filled As Object = W.Run(Function()
+                                             Dim Utilities As MES4.ShowUtilities = MES4.My.MyProject.Forms.ShowUtilities
+                                             Utilities.tvUtilitys.SelectedNode = Utilities.tvUtilitys.Nodes("9").Nodes("91")
+                                             Return Utilities.dgvUtility.Rows(0).Cells(3).Value
+                                         End Function)
+            ' Box 1 of box type 91: none of its 4 positions filled.
+            Assert.Equal("0/4", Filled)
+            Assert.Empty(W.Boxes)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub UtilitiesViewCloses()
+        Using W As New MainWindow
+            W.OpenNode("UtilitiesShow")
+            W.Run(Sub()
+                      Dim Utilities As MES4.ShowUtilities = MES4.My.MyProject.Forms.ShowUtilities
+                      Utilities.tvUtilitys.SelectedNode = Utilities.tvUtilitys.Nodes("9").Nodes("91")
+                      Utilities.Close()
+                  End Sub)
+            Assert.Empty(W.Run(Function() W.Form.MdiChildren))
+            Assert.Empty(W.Errors)
         End Using
     End Sub
 
