@@ -33,7 +33,7 @@ Public Class SetNewCustomerOrder
         'Grunddaten holen
         txtONo.DataBindings.Clear()
         ' The box shows the order number the next save will use.
-        txtONo.DataBindings.Add("Text", bsConfigONo, "NextONo")
+        txtONo.DataBindings.Add("Text", bsConfigONo, "NextONo", False, DataSourceUpdateMode.Never)
 
 
         Dim myDBComm As New DbCommand

@@ -20,7 +20,7 @@ Public Class SetNewProdOrder
         txtONo.DataBindings.Clear()
         ' Cleared first because a second binding on the same property throws when the form loads
         ' again.
-        txtONo.DataBindings.Add("Text", Main.bsConfigONo, "NextONo")
+        txtONo.DataBindings.Add("Text", Main.bsConfigONo, "NextONo", False, DataSourceUpdateMode.Never)
 
         myOrderManagement.InitOrderManagement()
         Dim imlTreeViewImages As ImageList = myOrderManagement.GetPicturelistPNo

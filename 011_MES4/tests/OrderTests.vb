@@ -2,7 +2,7 @@ Imports MES4.Tests.MainWindow
 
 ''' <summary>
 ''' Orders made through Main's windows and menus: new customer and production orders, planned,
-''' released and shown among the current orders; the disposition; the cyclic generic orders.
+''' numbered, released and shown among the current orders; the disposition; the cyclic generic orders.
 ''' </summary>
 Public Class OrderTests
     ''' <summary>Deletes the orders that have positions of this work plan (made by the test that owns it).</summary>
@@ -52,6 +52,22 @@ Public Class OrderTests
             W.OpenNode("ActualOrders")
             Dim Current As TreeView = W.Run(Function() CType(W.Form.ActiveMdiChild.Controls.Find("tvOrder", True)(0), TreeView))
             WaitFor(Function() W.Run(Function() Current.Nodes.ContainsKey(CStr(CustomerOrder)) AndAlso Current.Nodes.ContainsKey(CStr(ProductionOrder))), "the orders are not among the current orders")
+            Assert.Empty(W.Boxes)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub NewOrdersInARowGetConsecutiveNumbers()
+        Using W As New MainWindow
+            Dim Orders As New List(Of Integer)
+            For Each Node As String In {"CustomerOrder", "ProdOrder", "CustomerOrder"}
+                Orders.Add(PlanOrder(W, Node, If(Node = "ProdOrder", 10, 20)))
+                W.Run(Sub() W.Form.ActiveMdiChild.Close())
+            Next
+            Assert.Equal({Orders(0), Orders(0) + 1, Orders(0) + 2}, Orders)
+            For Each Order As Integer In Orders
+                Assert.Equal(2, Sql("SELECT OPos FROM tblOrderPos WHERE ONo = " & Order).Rows.Count)
+            Next
             Assert.Empty(W.Boxes)
         End Using
     End Sub
