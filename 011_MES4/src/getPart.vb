@@ -112,26 +112,26 @@ Public Class getPart
     End Property
 
     Private Sub getPart_LostFocus(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.LostFocus
-        Close()
+        If Not Disposing Then Close()
     End Sub
 
     Private Sub getPart_Leave(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Leave
-        Close()
+        If Not Disposing Then Close()
     End Sub
 
     Private Sub lvParts_Leave(ByVal sender As Object, ByVal e As System.EventArgs) Handles lvParts.Leave
-        Close()
+        If Not Disposing Then Close()
     End Sub
 
     Private Sub lvParts_LostFocus(ByVal sender As Object, ByVal e As System.EventArgs) Handles lvParts.LostFocus
-        Close()
+        If Not Disposing Then Close()
     End Sub
 
     ''' <summary>
     ''' Losing focus or activation closes the drop-down, since it has no border or close button.
     ''' </summary>
     Private Sub getPart_Deactivate(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Deactivate
-        Close()
+        If Not Disposing Then Close()
 
     End Sub
 

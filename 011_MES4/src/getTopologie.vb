@@ -90,21 +90,21 @@ Public Class getTopologie
     End Property
 
     Private Sub getPart_Leave(sender As Object, e As EventArgs) Handles Me.Leave
-        Close()
+        If Not Disposing Then Close()
     End Sub
 
     Private Sub lvParts_Leave(sender As Object, e As EventArgs) Handles lvResourceTop.Leave
-        Close()
+        If Not Disposing Then Close()
     End Sub
 
     Private Sub lvParts_LostFocus(sender As Object, e As EventArgs) Handles lvResourceTop.LostFocus
-        Close()
+        If Not Disposing Then Close()
     End Sub
 
     ''' <summary>
     ''' Closing on Deactivate makes the pop-up vanish when the user clicks another window.
     ''' </summary>
     Private Sub getPart_Deactivate(sender As Object, e As EventArgs) Handles Me.Deactivate
-        Close()
+        If Not Disposing Then Close()
     End Sub
 End Class

@@ -2,7 +2,8 @@ Imports MES4.Tests.MainWindow
 
 ''' <summary>
 ''' Orders made through Main's windows and menus: new customer and production orders, planned,
-''' numbered, released and shown among the current orders; the disposition; the cyclic generic orders.
+''' numbered, released and shown among the current orders; a parameter picked in the picker; the
+''' disposition; the cyclic generic orders.
 ''' </summary>
 Public Class OrderTests
     ''' <summary>Deletes the orders that have positions of this work plan (made by the test that owns it).</summary>
@@ -14,12 +15,13 @@ Public Class OrderTests
         Next
     End Sub
 
-    ''' <summary>Adds a position of two parts through the position dialog and plans the order.</summary>
-    Private Shared Function PlanOrder(ByVal W As MainWindow, ByVal Node As String, ByVal PNo As Integer) As Integer
+    ''' <summary>Adds a position of two parts through the position dialog (where Edit changes its parameters) and plans the order.</summary>
+    Private Shared Function PlanOrder(ByVal W As MainWindow, ByVal Node As String, ByVal PNo As Integer, Optional ByVal Edit As Action(Of Form) = Nothing) As Integer
         W.OpenNode(Node)
         W.Dialog = Sub(Dialog)
                        Dim Part As ComboBox = CType(Dialog.Controls.Find("cbPart", True)(0), ComboBox)
                        Part.SelectedValue = PNo
+                       If Edit IsNot Nothing Then Edit(Dialog)
                        Dialog.Controls.Find("txtQuantity", True)(0).Text = "2"
                        CType(Dialog.Controls.Find("bttOk", True)(0), Button).PerformClick()
                    End Sub
@@ -70,6 +72,32 @@ Public Class OrderTests
             Next
             Assert.Empty(W.Boxes)
         End Using
+    End Sub
+
+    <Fact>
+    Public Sub DepthPickedInThePickerIsThePositionsParameter()
+        ' The customer's drilling depth is picked from the depths drilled before.
+        Sql("UPDATE tblStepParameterDef SET QueryChooseParameter = 'SELECT DISTINCT Parameter AS ValueMember, Parameter AS DisplayMember FROM tblFinStepParameter WHERE ParameterNo = 1 ORDER BY Parameter' WHERE WPNo = 2")
+        Try
+            Using W As New MainWindow
+                Dim Picked As Integer
+                Dim ONo As Integer = PlanOrder(W, "CustomerOrder", 20,
+                    Sub(Dialog)
+                        ' A click on the depth's value opens the picker; picking closes it.
+                        Dim Parameters As DataGridView = CType(Dialog.Controls.Find("dgvParameter", True)(0), DataGridView)
+                        GetType(DataGridView).GetMethod("OnCellClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(Parameters, {New DataGridViewCellEventArgs(2, 0)})
+                        Dim Picker As MES4.getPart = Application.OpenForms.OfType(Of MES4.getPart)().Single()
+                        Dim Deepest As ListViewItem = Picker.lvParts.Items(Picker.lvParts.Items.Count - 1)
+                        Picked = CInt(Deepest.SubItems(1).Text)
+                        Deepest.Selected = True
+                        Assert.True(Picker.IsDisposed)
+                    End Sub)
+                Assert.Equal({Picked, Picked}, Sql("SELECT Parameter FROM tblStepParameter WHERE ONo = " & ONo & " AND StepNo = 20").Rows.Cast(Of DataRow).Select(Function(r) CInt(r("Parameter"))))
+                Assert.Empty(W.Boxes)
+            End Using
+        Finally
+            Sql("UPDATE tblStepParameterDef SET QueryChooseParameter = NULL WHERE WPNo = 2")
+        End Try
     End Sub
 
     <Fact>
