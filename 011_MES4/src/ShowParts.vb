@@ -226,7 +226,6 @@ Public Class ShowParts
                 filepath = filepath.Replace(actPath, "")
             End If
             txtPicture.Text = filepath
-            pbPart.ImageLocation = filepath
         End If
     End Sub
 

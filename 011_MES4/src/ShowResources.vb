@@ -347,7 +347,6 @@ Public Class ShowResources
             ' folder>\Pictures\a.png" becomes "Pictures\a.png".
             If strAktPicture.Contains(you) Then strAktPicture = strAktPicture.Replace(you, "")
             txtPicture.Text = strAktPicture
-            pbResource.ImageLocation = strAktPicture
         End If
     End Sub
 
