@@ -1,5 +1,7 @@
 ''' <summary>
 ''' Shows a web page or document (the manual PDF, a resource's web page) in a browser control.
+''' Mono's browser control has no engine and stays blank: there the system's viewer shows the
+''' address instead.
 ''' </summary>
 Public Class Web
     Inherits Form
@@ -11,6 +13,16 @@ Public Class Web
         Text = Url
         Icon = My.Resources.MES4
         ClientSize = New Size(900, 650)
-        wbPage.Navigate(Url)
+        If Type.GetType("Mono.Runtime") Is Nothing Then
+            wbPage.Navigate(Url)
+        Else
+            Try
+                ' Mono's shell execute does not reach the viewer (xdg-open) by itself, and MONO_IOMAP maps the
+                ' backslashes of a file path for file APIs only.
+                Process.Start("xdg-open", """" & Url.Replace("\"c, IO.Path.DirectorySeparatorChar) & """")
+            Catch ex As ComponentModel.Win32Exception
+                MsgBox(ex.Message)
+            End Try
+        End If
     End Sub
 End Class
