@@ -508,7 +508,7 @@ Public Class Functions
         Dim sSQL1 As String = "DELETE tblStepParameter.* FROM tblOrder INNER JOIN tblStepParameter ON tblOrder.ONo = tblStepParameter.ONo WHERE (((tblStepParameter.ONo)>0) AND ((tblOrder.Enabled)=" & OrderEnabled & ")); "
         Dim sSQL2 As String = "DELETE tblStep.* FROM tblOrder INNER JOIN tblStep ON tblOrder.ONo = tblStep.ONo WHERE (((tblStep.ONo)>0) AND ((tblOrder.Enabled)=" & OrderEnabled & "));"
         Dim sSQL3 As String = "DELETE FROM tblOrder WHERE ONo >0 AND Enabled=" & OrderEnabled
-        Dim sSQL4 As String = "DELETE tblOrderPos.* FROM tblOrder INNER JOIN tblOrderPos ON tblOrder.ONo = tblOrderPos.ONo WHERE (((tblOrder.Enabled)=" & OrderEnabled & ") AND ((tblOrderPos.ONo)=0));"
+        Dim sSQL4 As String = "DELETE tblOrderPos.* FROM tblOrder INNER JOIN tblOrderPos ON tblOrder.ONo = tblOrderPos.ONo WHERE (((tblOrder.Enabled)=" & OrderEnabled & ") AND ((tblOrderPos.ONo)>0));"
 
         Dim sSQL5 As String = "UPDATE tblBufferPos INNER JOIN tblOrder ON tblBufferPos.ONo = tblOrder.ONo SET tblBufferPos.ONo = 0, tblBufferPos.OPos = 0 WHERE (((tblBufferPos.ONo)>0) AND ((tblOrder.Enabled)=" & OrderEnabled & "));"
         Dim sSQL6 As String = "UPDATE tblBoxPos INNER JOIN tblOrder ON tblBoxPos.ONo = tblOrder.ONo SET tblBoxPos.ONo = 0, tblBoxPos.OPos = 0 WHERE (((tblBoxPos.ONo)>0) AND ((tblOrder.Enabled)=" & OrderEnabled & "));"

@@ -2,8 +2,8 @@ Imports MES4.Tests.MainWindow
 
 ''' <summary>
 ''' Orders made through Main's windows and menus: new customer and production orders, planned,
-''' numbered, released and shown among the current orders; a parameter picked in the picker; the
-''' disposition; the cyclic generic orders.
+''' numbered, released and shown among the current orders; a parameter picked in the picker; planned
+''' orders deleted; the disposition; the cyclic generic orders.
 ''' </summary>
 Public Class OrderTests
     ''' <summary>Deletes the orders that have positions of this work plan (made by the test that owns it).</summary>
@@ -98,6 +98,17 @@ Public Class OrderTests
         Finally
             Sql("UPDATE tblStepParameterDef SET QueryChooseParameter = NULL WHERE WPNo = 2")
         End Try
+    End Sub
+
+    <Fact>
+    Public Sub DeleteAllPlannedOrdersLeavesNoPosition()
+        Using W As New MainWindow
+            Dim ONo As Integer = PlanOrder(W, "ProdOrder", 10)
+            W.OpenNode("PlanedOrders")
+            W.Run(Sub() CType(W.Form.ActiveMdiChild.Controls.Find("bttReload", True)(0), Button).PerformClick())
+            Assert.Equal(0, Sql("SELECT ONo FROM tblOrder WHERE ONo = " & ONo).Rows.Count)
+            Assert.Equal(0, Sql("SELECT OPos FROM tblOrderPos WHERE ONo = " & ONo).Rows.Count)
+        End Using
     End Sub
 
     <Fact>
