@@ -567,7 +567,7 @@ Public Class ShowPlanedOrders
 
         path = System.Environment.GetFolderPath(System.Environment.SpecialFolder.MyDocuments)
         sfdExport.InitialDirectory = path
-        sfdExport.Filter = "(*.xml)|*.xml"
+        sfdExport.Filter = "(*.xml)|*.xml|(*.csv)|*.csv"
         sfdExport.FileName = "OrderPos"
 
         If sfdExport.ShowDialog() = Windows.Forms.DialogResult.OK Then

@@ -3,7 +3,7 @@ Imports MES4.Tests.MainWindow
 ''' <summary>
 ''' Orders made through Main's windows and menus: new customer and production orders, planned,
 ''' numbered, released and shown among the current orders; a parameter picked in the picker; planned
-''' orders deleted; the disposition; the cyclic generic orders.
+''' orders deleted and exported; the disposition; the cyclic generic orders.
 ''' </summary>
 Public Class OrderTests
     ''' <summary>Deletes the orders that have positions of this work plan (made by the test that owns it).</summary>
@@ -108,6 +108,26 @@ Public Class OrderTests
             W.Run(Sub() CType(W.Form.ActiveMdiChild.Controls.Find("bttReload", True)(0), Button).PerformClick())
             Assert.Equal(0, Sql("SELECT ONo FROM tblOrder WHERE ONo = " & ONo).Rows.Count)
             Assert.Equal(0, Sql("SELECT OPos FROM tblOrderPos WHERE ONo = " & ONo).Rows.Count)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub PlannedOrdersAreExportedAsCsv()
+        Using W As New MainWindow
+            Dim ONo As Integer = PlanOrder(W, "CustomerOrder", 20)
+            W.OpenNode("PlanedOrders")
+            Dim FileName As String = Path.Combine(W.Folder, "OrderPos.csv")
+            W.Run(Sub()
+                      Dim Planned As MES4.ShowPlanedOrders = MES4.My.MyProject.Forms.ShowPlanedOrders
+                      W.AnswerFileDialogs(FileName, Planned.sfdExport)
+                      ' The CSV type picked (the dialog keeps the type picked last).
+                      Planned.sfdExport.FilterIndex = 2
+                      Planned.bttExport.PerformClick()
+                  End Sub)
+            Dim Lines As String() = File.ReadAllText(FileName).Split({ControlChars.Cr, ControlChars.Lf}, StringSplitOptions.RemoveEmptyEntries)
+            Assert.Equal("ONo;OPos;CNo;PNo;MainOPos;TimeStamp", Lines(0))
+            Assert.Equal(2, Lines.Count(Function(l) l.StartsWith(ONo & ";")))
+            Assert.Empty(W.Boxes)
         End Using
     End Sub
 
