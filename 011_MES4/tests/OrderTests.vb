@@ -2,7 +2,8 @@ Imports MES4.Tests.MainWindow
 
 ''' <summary>
 ''' Orders made through Main's windows and menus: new customer and production orders, planned,
-''' released and shown among the current orders; the disposition; the cyclic generic orders.
+''' numbered, released and shown among the current orders; a parameter picked in the picker; planned
+''' orders deleted and exported; the disposition; the cyclic generic orders.
 ''' </summary>
 Public Class OrderTests
     ''' <summary>Deletes the orders that have positions of this work plan (made by the test that owns it).</summary>
@@ -14,12 +15,13 @@ Public Class OrderTests
         Next
     End Sub
 
-    ''' <summary>Adds a position of two parts through the position dialog and plans the order.</summary>
-    Private Shared Function PlanOrder(ByVal W As MainWindow, ByVal Node As String, ByVal PNo As Integer) As Integer
+    ''' <summary>Adds a position of two parts through the position dialog (where Edit changes its parameters) and plans the order.</summary>
+    Private Shared Function PlanOrder(ByVal W As MainWindow, ByVal Node As String, ByVal PNo As Integer, Optional ByVal Edit As Action(Of Form) = Nothing) As Integer
         W.OpenNode(Node)
         W.Dialog = Sub(Dialog)
                        Dim Part As ComboBox = CType(Dialog.Controls.Find("cbPart", True)(0), ComboBox)
                        Part.SelectedValue = PNo
+                       If Edit IsNot Nothing Then Edit(Dialog)
                        Dialog.Controls.Find("txtQuantity", True)(0).Text = "2"
                        CType(Dialog.Controls.Find("bttOk", True)(0), Button).PerformClick()
                    End Sub
@@ -52,6 +54,79 @@ Public Class OrderTests
             W.OpenNode("ActualOrders")
             Dim Current As TreeView = W.Run(Function() CType(W.Form.ActiveMdiChild.Controls.Find("tvOrder", True)(0), TreeView))
             WaitFor(Function() W.Run(Function() Current.Nodes.ContainsKey(CStr(CustomerOrder)) AndAlso Current.Nodes.ContainsKey(CStr(ProductionOrder))), "the orders are not among the current orders")
+            Assert.Empty(W.Boxes)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub NewOrdersInARowGetConsecutiveNumbers()
+        Using W As New MainWindow
+            Dim Orders As New List(Of Integer)
+            For Each Node As String In {"CustomerOrder", "ProdOrder", "CustomerOrder"}
+                Orders.Add(PlanOrder(W, Node, If(Node = "ProdOrder", 10, 20)))
+                W.Run(Sub() W.Form.ActiveMdiChild.Close())
+            Next
+            Assert.Equal({Orders(0), Orders(0) + 1, Orders(0) + 2}, Orders)
+            For Each Order As Integer In Orders
+                Assert.Equal(2, Sql("SELECT OPos FROM tblOrderPos WHERE ONo = " & Order).Rows.Count)
+            Next
+            Assert.Empty(W.Boxes)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub DepthPickedInThePickerIsThePositionsParameter()
+        ' The customer's drilling depth is picked from the depths drilled before.
+        Sql("UPDATE tblStepParameterDef SET QueryChooseParameter = 'SELECT DISTINCT Parameter AS ValueMember, Parameter AS DisplayMember FROM tblFinStepParameter WHERE ParameterNo = 1 ORDER BY Parameter' WHERE WPNo = 2")
+        Try
+            Using W As New MainWindow
+                Dim Picked As Integer
+                Dim ONo As Integer = PlanOrder(W, "CustomerOrder", 20,
+                    Sub(Dialog)
+                        ' A click on the depth's value opens the picker; picking closes it.
+                        Dim Parameters As DataGridView = CType(Dialog.Controls.Find("dgvParameter", True)(0), DataGridView)
+                        GetType(DataGridView).GetMethod("OnCellClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(Parameters, {New DataGridViewCellEventArgs(2, 0)})
+                        Dim Picker As MES4.getPart = Application.OpenForms.OfType(Of MES4.getPart)().Single()
+                        Dim Deepest As ListViewItem = Picker.lvParts.Items(Picker.lvParts.Items.Count - 1)
+                        Picked = CInt(Deepest.SubItems(1).Text)
+                        Deepest.Selected = True
+                        Assert.True(Picker.IsDisposed)
+                    End Sub)
+                Assert.Equal({Picked, Picked}, Sql("SELECT Parameter FROM tblStepParameter WHERE ONo = " & ONo & " AND StepNo = 20").Rows.Cast(Of DataRow).Select(Function(r) CInt(r("Parameter"))))
+                Assert.Empty(W.Boxes)
+            End Using
+        Finally
+            Sql("UPDATE tblStepParameterDef SET QueryChooseParameter = NULL WHERE WPNo = 2")
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub DeleteAllPlannedOrdersLeavesNoPosition()
+        Using W As New MainWindow
+            Dim ONo As Integer = PlanOrder(W, "ProdOrder", 10)
+            W.OpenNode("PlanedOrders")
+            W.Run(Sub() CType(W.Form.ActiveMdiChild.Controls.Find("bttReload", True)(0), Button).PerformClick())
+            Assert.Equal(0, Sql("SELECT ONo FROM tblOrder WHERE ONo = " & ONo).Rows.Count)
+            Assert.Equal(0, Sql("SELECT OPos FROM tblOrderPos WHERE ONo = " & ONo).Rows.Count)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub PlannedOrdersAreExportedAsCsv()
+        Using W As New MainWindow
+            Dim ONo As Integer = PlanOrder(W, "CustomerOrder", 20)
+            W.OpenNode("PlanedOrders")
+            Dim FileName As String = Path.Combine(W.Folder, "OrderPos.csv")
+            W.Run(Sub()
+                      Dim Planned As MES4.ShowPlanedOrders = MES4.My.MyProject.Forms.ShowPlanedOrders
+                      W.AnswerFileDialogs(FileName, Planned.sfdExport)
+                      ' The CSV type picked (the dialog keeps the type picked last).
+                      Planned.sfdExport.FilterIndex = 2
+                      Planned.bttExport.PerformClick()
+                  End Sub)
+            Dim Lines As String() = File.ReadAllText(FileName).Split({ControlChars.Cr, ControlChars.Lf}, StringSplitOptions.RemoveEmptyEntries)
+            Assert.Equal("ONo;OPos;CNo;PNo;MainOPos;TimeStamp", Lines(0))
+            Assert.Equal(2, Lines.Count(Function(l) l.StartsWith(ONo & ";")))
             Assert.Empty(W.Boxes)
         End Using
     End Sub
