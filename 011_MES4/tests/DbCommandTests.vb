@@ -11,7 +11,7 @@ Public Class DbCommandTests
 
     <Fact>
     Public Sub SelectsInTheProgramsDialect()
-        Dim dt As DataTable = Sql("SELECT tblCustomer.CNo, [CNo] & ' | ' & [Company] AS DisplayedName, tblCustomer.[FirstName] + ' ' +  tblCustomer.[LastName] AS Name FROM tblCustomer ORDER BY CNo;")
+        Dim dt As DataTable = Sql("SELECT tblCustomer.CNo, [CNo] & ' | ' & [Company] AS DisplayedName, tblCustomer.[FirstName] + ' ' +  tblCustomer.[LastName] AS Name FROM tblCustomer WHERE CNo > 0 ORDER BY CNo;")
         Assert.Equal("1 | Berger Tools", dt.Rows(0)("DisplayedName"))
         Assert.Equal("Anna Berger", dt.Rows(0)("Name"))
 

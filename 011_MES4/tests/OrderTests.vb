@@ -101,6 +101,23 @@ Public Class OrderTests
     End Sub
 
     <Fact>
+    Public Sub PlanningListsTheProductionOrdersPositions()
+        Using W As New MainWindow
+            Dim ONo As Integer = PlanOrder(W, "ProdOrder", 10)
+            W.OpenNode("PlanedOrders")
+            Dim Listed As Object() = Nothing
+            W.Dialog = Sub(Dialog)
+                           Dim Planning As MES4.PlanningOrders = CType(Dialog, MES4.PlanningOrders)
+                           Listed = Planning.dgvOrdersPos.Rows.Cast(Of DataGridViewRow).Select(Function(r) r.Cells("ONo").Value).ToArray()
+                           Planning.bttCancel.PerformClick()
+                       End Sub
+            W.Run(Sub() MES4.My.MyProject.Forms.ShowPlanedOrders.bttPlanPos.PerformClick())
+            Assert.Equal(2, Listed.Count(Function(o) CInt(o) = ONo))
+            Assert.Empty(W.Boxes)
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub DeleteAllPlannedOrdersLeavesNoPosition()
         Using W As New MainWindow
             Dim ONo As Integer = PlanOrder(W, "ProdOrder", 10)

@@ -66,8 +66,8 @@ Public Class TelegramTests
     <Fact>
     Public Sub StepStartAndEndMoveThePositionAndTheLastEndFinishesTheOrder()
         Using W As New MainWindow, Client As TcpClient = Connect(W.Port1)
-            ' An order of customer 1 for one drilled housing (work plan 1: steps 10, 20, 30); the answer names its first step.
-            Dim Answer As Byte() = Send(Client, 101, 2, New Dictionary(Of Integer, Integer) From {{Pno, 10}, {WPNo, 1}, {CNo, 1}, {Quantity, 1}})
+            ' A production order (customer 0) for one drilled housing (work plan 1: steps 10, 20, 30); the answer names its first step.
+            Dim Answer As Byte() = Send(Client, 101, 2, New Dictionary(Of Integer, Integer) From {{Pno, 10}, {WPNo, 1}, {CNo, 0}, {Quantity, 1}})
             Dim Order As Integer = BitConverter.ToInt32(Answer, ONo)
             Assert.Equal(1, BitConverter.ToInt16(Answer, OPos))
             Assert.Equal(10, BitConverter.ToInt16(Answer, StepNo))
@@ -83,7 +83,7 @@ Public Class TelegramTests
             Assert.Equal(100, CInt(Sql("SELECT State FROM tblFinOrder WHERE ONo = " & Order).Rows(0)("State")))
             Assert.Equal(3, Sql("SELECT [End] FROM tblFinStep WHERE [End] IS NOT NULL AND ONo = " & Order).Rows.Count)
 
-            ' Its details from the finished orders show the position, which finished on resource 0 and operation 0.
+            ' It is listed among the finished orders, and its details show the position, which finished on resource 0 and operation 0.
             W.OpenNode("FinishedOrders")
             Dim Positions As String() = W.Run(Function()
                                                   Dim Finished As MES4.ShowFinishedOrders = W.Form.MdiChildren.OfType(Of MES4.ShowFinishedOrders)().Single()

@@ -36,8 +36,9 @@ INSERT INTO tblDataType (ID, Description) VALUES (1, 'Int16'), (2, 'Int32'), (3,
 INSERT INTO tblMClassType (MClass, Description) VALUES (2, 'Part report'), (10, 'Resource report'), (11, 'Resource state'), (100, 'Resource'), (101, 'Order step'), (110, 'Shunt'), (151, 'Buffer'), (200, 'Topology');
 INSERT INTO tblAutoOrderType (ID, Description) VALUES (1, 'Stock level'), (2, 'Request');
 
--- Customers.
+-- Customers. Customer 0 stands for none (production orders have it).
 INSERT INTO tblCustomer (CNo, FirstName, LastName, Address, Phone, `E-Mail`, Company) VALUES
+  (0, '', '', '', '', '', 'none'),
   (1, 'Anna', 'Berger', 'Main Street 1', '0100 1000', 'anna.berger@example.org', 'Berger Tools'),
   (2, 'Ben', 'Kraus', 'Station Road 5', '0100 2000', 'ben.kraus@example.org', 'Kraus Metal');
 
