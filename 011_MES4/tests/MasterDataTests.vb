@@ -100,6 +100,20 @@ Public Class MasterDataTests
     End Sub
 
     <Fact>
+    Public Sub ResourceStatesOpenNoWebPageBelowTheRows()
+        Using W As New MainWindow
+            W.OpenNode("ShowResources")
+            W.Run(Sub()
+                      Dim States As MES4.ShowResourcesStates = MES4.My.MyProject.Forms.ShowResourcesStates
+                      ' A right click below the rows of the fresh window offers the item with no address.
+                      GetType(Control).GetMethod("OnMouseDown", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(States.dgvStates, {New MouseEventArgs(MouseButtons.Right, 1, 5, States.dgvStates.Height - 3, 0)})
+                      States.OpenWebPageToolStripMenuItem.PerformClick()
+                  End Sub)
+            Assert.Empty(W.Boxes)
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub UtilitiesShowTheFillCountOfABox()
         Using W As New MainWindow
             W.OpenNode("UtilitiesShow")
