@@ -58,7 +58,8 @@ Public Class ShowResourcesStates
     End Sub
 
     Private Sub OpenWebPageToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles OpenWebPageToolStripMenuItem.Click
-        If DefaultBrowser Then
+        ' Under Mono, whose shell execute does not reach the default browser, Web hands the page to it.
+        If DefaultBrowser And Type.GetType("Mono.Runtime") Is Nothing Then
             Process.Start(WebPage)
         Else
             Dim frm As New Web(WebPage)

@@ -114,6 +114,35 @@ Public Class MasterDataTests
     End Sub
 
     <Fact>
+    Public Sub ResourceStatesHandTheWebPageToTheDefaultBrowser()
+        Dim SearchPath As String = Environment.GetEnvironmentVariable("PATH")
+        Sql("UPDATE tblResource SET WebPage = 'http://127.0.0.1:9/drilling', DefaultBrowser = True WHERE ResourceID = 2")
+        Try
+            Using W As New MainWindow
+                ' The system's viewer: it writes down the address it is given.
+                File.WriteAllText("xdg-open", "#!/bin/sh" & vbLf & "echo ""$1"" > opened.tmp && mv opened.tmp opened" & vbLf)
+                Process.Start("chmod", "+x xdg-open").WaitForExit()
+                Environment.SetEnvironmentVariable("PATH", W.Folder & ":" & SearchPath)
+                W.OpenNode("ShowResources")
+                W.Run(Sub()
+                          Dim States As MES4.ShowResourcesStates = MES4.My.MyProject.Forms.ShowResourcesStates
+                          Dim Cell As Drawing.Rectangle = States.dgvStates.GetCellDisplayRectangle(2, States.dgvStates.Rows.Cast(Of DataGridViewRow).First(Function(r) CInt(r.Cells("ID").Value) = 2).Index, False)
+                          GetType(Control).GetMethod("OnMouseDown", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(States.dgvStates, {New MouseEventArgs(MouseButtons.Right, 1, Cell.X + 2, Cell.Y + 2, 0)})
+                          States.OpenWebPageToolStripMenuItem.PerformClick()
+                      End Sub)
+                WaitFor(Function() File.Exists("opened"), "the page is not handed to the viewer")
+                Assert.Equal("http://127.0.0.1:9/drilling", File.ReadAllText("opened").Trim())
+                ' Its window, which has nothing to show, closed.
+                Assert.Empty(W.Run(Function() W.Form.MdiChildren.OfType(Of MES4.Web)().ToArray()))
+                Assert.Empty(W.Boxes)
+            End Using
+        Finally
+            Environment.SetEnvironmentVariable("PATH", SearchPath)
+            Sql("UPDATE tblResource SET WebPage = '', DefaultBrowser = False WHERE ResourceID = 2")
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub UtilitiesShowTheFillCountOfABox()
         Using W As New MainWindow
             W.OpenNode("UtilitiesShow")
