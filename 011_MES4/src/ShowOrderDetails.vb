@@ -29,6 +29,11 @@ Public Class ShowOrderDetails
 
         getONo = ONo
         getOPos = OPos
+        ' Mono's TextBox shows its own menu on a right click whatever ContextMenuStrip it has; only the
+        ' classic ContextMenu takes its place, so there it offers the box's Details.
+        If Type.GetType("Mono.Runtime") IsNot Nothing Then
+            txtPallet.ContextMenu = New ContextMenu({New MenuItem(DetailsToolStripMenuItem.Text, AddressOf DetailsToolStripMenuItem_Click)})
+        End If
     End Sub
 
     Private Sub ShowOrderDetails_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
@@ -506,6 +511,8 @@ Public Class ShowOrderDetails
             Else
                 DetailsToolStripMenuItem.Enabled = True
             End If
+            ' Under Mono the classic menu's Details (see New) follows the strip's.
+            If txtPallet.ContextMenu IsNot Nothing Then txtPallet.ContextMenu.MenuItems(0).Enabled = DetailsToolStripMenuItem.Enabled
         End If
     End Sub
 

@@ -118,6 +118,35 @@ Public Class OrderTests
     End Sub
 
     <Fact>
+    Public Sub BoxDetailsOpenFromTheDetailsMenuOfAnOrder()
+        Using W As New MainWindow
+            Dim ONo As Integer = PlanOrder(W, "ProdOrder", 10)
+            ' Its first position lies in box 1 of the box part 91.
+            Sql("UPDATE tblBoxPos SET ONo = " & ONo & ", OPos = 1 WHERE BoxPNo = 91 AND BoxId = 1 AND BoxPos = 1")
+            Try
+                W.OpenNode("PlanedOrders")
+                W.Run(Sub()
+                          Dim Planned As MES4.ShowPlanedOrders = MES4.My.MyProject.Forms.ShowPlanedOrders
+                          Dim Node As TreeNode = Planned.tvOrder.Nodes(CStr(ONo))
+                          Dim MouseDown As Reflection.MethodInfo = GetType(Control).GetMethod("OnMouseDown", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
+                          MouseDown.Invoke(Planned.tvOrder, {New MouseEventArgs(MouseButtons.Right, 1, Node.Bounds.X + 2, Node.Bounds.Y + 2, 0)})
+                          Planned.ShowDetailsToolStripMenuItem.PerformClick()
+                          ' The details show position 1 with its box; a right click on the box's text box opens its menu.
+                          Dim Details As MES4.ShowOrderDetails = W.Form.MdiChildren.OfType(Of MES4.ShowOrderDetails)().Single()
+                          MouseDown.Invoke(Details.txtPallet, {New MouseEventArgs(MouseButtons.Right, 1, 2, 2, 0)})
+                          Dim Item As MenuItem = Details.txtPallet.ContextMenu.MenuItems(0)
+                          Assert.Equal({"Details", "True"}, {Item.Text, CStr(Item.Enabled)})
+                          Item.PerformClick()
+                      End Sub)
+                Assert.Single(W.Run(Function() W.Form.MdiChildren.OfType(Of MES4.ShowUtilitiDetails)().ToArray()))
+                Assert.Empty(W.Boxes)
+            Finally
+                Sql("UPDATE tblBoxPos SET ONo = 0, OPos = 0 WHERE BoxPNo = 91 AND BoxId = 1")
+            End Try
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub DeleteAllPlannedOrdersLeavesNoPosition()
         Using W As New MainWindow
             Dim ONo As Integer = PlanOrder(W, "ProdOrder", 10)
