@@ -42,6 +42,10 @@ namespace MelbeFen
 
         protected override void OnStartup(StartupEventArgs e)
         {
+            // The report engine's font lookup before any PDF is drawn, the status log's included:
+            // PDFsharp takes no other after its first font.
+            GTReportConverter.GTReportGenerator.SetFontResolvers();
+
             // Each starts true and turns false only when the check for its logo position returns 1
             // below.
             bool InsertLogo = true;

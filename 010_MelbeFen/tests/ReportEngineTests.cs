@@ -2,12 +2,14 @@ using System;
 using System.Collections.Generic;
 using System.IO;
 using System.Linq;
+using System.Globalization;
 using System.Reflection;
 using System.Text;
 using System.Threading;
 using GalaSoft.MvvmLight.Messaging;
 using GTReportConverter;
 using MelbeFen.Helper;
+using MelbeFen.StatusView.ViewModel;
 using Model;
 using Model.Configuration;
 using PdfSharp.Pdf.IO;
@@ -175,6 +177,103 @@ namespace MelbeFen.Tests
             this.settings.ProjectSetting.G2ASelectedLanguage = CommonUtilityData.ProjectSettingJapaneseLanguage_en;
             Assert.Equal(string.Empty, generator.GetReport(Select(alarms), out status));
             Assert.Contains(CommonUtilityData.ProjectCredentailsIncorrect_JP, status);
+        }
+    }
+
+    /// <summary>
+    /// PDFsharp takes one font lookup an application domain, before its first font: these tests draw
+    /// their PDFs in domains of their own, which have none yet, as a fresh start of the program.
+    /// </summary>
+    public class FontLookupTests : IDisposable
+    {
+        private readonly string root = Path.Combine(Path.GetTempPath(), "MelbeFenTests_" + Guid.NewGuid().ToString("N"));
+
+        public FontLookupTests()
+        {
+            Directory.CreateDirectory(this.root);
+        }
+
+        public void Dispose()
+        {
+            Directory.Delete(this.root, true);
+        }
+
+        [Fact]
+        public void AReportDrawnAfterAStatusLogPdfIsSetInTheEnginesFace()
+        {
+            string enginesFace = Faces(this.InFreshDomain(ReportFirst));
+            Assert.Equal(enginesFace, Faces(this.InFreshDomain(StartThenStatusLogThenReport)));
+        }
+
+        private static void ReportFirst()
+        {
+            AppDomain.CurrentDomain.SetData("result", Report("first.G2R", "FirstRow"));
+        }
+
+        private static void StartThenStatusLogThenReport()
+        {
+            // What App does where the program starts.
+            GTReportGenerator.SetFontResolvers();
+            string statusLog = Path.Combine((string)AppDomain.CurrentDomain.GetData("root"), "status.pdf");
+            Settings();
+            new StatusViewModel().BuildStatusLogPDF(statusLog);
+            Assert.True(File.Exists(statusLog));
+            AppDomain.CurrentDomain.SetData("result", Report("after.G2R", "AfterRow"));
+        }
+
+        /// <summary>
+        /// Runs action in a new application domain that finds this test's folder as its data
+        /// "root"; answers the domain's data "result".
+        /// </summary>
+        private string InFreshDomain(CrossAppDomainDelegate action)
+        {
+            CultureInfo culture = Thread.CurrentThread.CurrentUICulture;
+            AppDomain domain = AppDomain.CreateDomain("fresh start", null, AppDomain.CurrentDomain.SetupInformation);
+            try
+            {
+                domain.SetData("root", this.root);
+                domain.DoCallBack(action);
+                return (string)domain.GetData("result");
+            }
+            finally
+            {
+                AppDomain.Unload(domain);
+                Thread.CurrentThread.CurrentUICulture = culture;
+            }
+        }
+
+        /// <summary>
+        /// The shipped settings, in the domain's folder.
+        /// </summary>
+        private static void Settings()
+        {
+            CommonUtilityData.ProgramDataPath = (string)AppDomain.CurrentDomain.GetData("root") + Path.DirectorySeparatorChar;
+            ConfigFileIo.InstallDefaultSettingsFiles();
+            ToolSettingsData.Instance.ConfigData = ConfigFileIo.ReadUserFile();
+        }
+
+        /// <summary>
+        /// Converts a G2R file of one row into the domain's folder; answers the report's path.
+        /// </summary>
+        private static string Report(string name, string row)
+        {
+            Settings();
+            string root = (string)AppDomain.CurrentDomain.GetData("root");
+            string file = Path.Combine(root, name);
+            File.WriteAllText(file, "G2R\nNO\tTEXT\n1\t" + row + "\n");
+            Assert.True(new GTReportGenerator().ConvertToPDF(new GTOutputData { FileName = file, FileContents = File.ReadAllText(file) }, root, out string status), status);
+            return Path.Combine(root, "G2R", Path.GetFileNameWithoutExtension(name) + ".pdf");
+        }
+
+        /// <summary>
+        /// The faces the PDF's text is set in, without their subset tags.
+        /// </summary>
+        private static string Faces(string pdf)
+        {
+            using (var document = UglyToad.PdfPig.PdfDocument.Open(pdf))
+            {
+                return string.Join(", ", document.GetPages().SelectMany(page => page.Letters).Select(letter => letter.FontName.Substring(letter.FontName.IndexOf('+') + 1)).Distinct().OrderBy(face => face));
+            }
         }
     }
 

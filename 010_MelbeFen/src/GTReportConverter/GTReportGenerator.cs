@@ -9,8 +9,10 @@ using GTExternalFileParser;
 using Model;
 using Model.Configuration;
 using PdfSharp.Drawing;
+using PdfSharp.Fonts;
 using PdfSharp.Pdf;
 using PdfSharp.Pdf.Signatures;
+using PdfSharp.Snippets.Font;
 using Utiities;
 using Utilities;
 
@@ -30,6 +32,22 @@ namespace GTReportConverter
         /// Pages a preview holds at most; the records after them are left out.
         /// </summary>
         public const int PreviewMaxPages = 50;
+
+        /// <summary>
+        /// Sets PDFsharp's font lookup: the report engine's own, then PDFsharp's failsafe face where
+        /// the asked font is missing (MS Gothic under Mono). PDFsharp takes none after its first font,
+        /// so the program sets it where it starts, before any PDF is drawn: the status log (C1Pdf
+        /// stand-in, which then sets no lookup of its own) finds MS Gothic through it too, and the
+        /// reports after it keep their face. A lookup already in place stays.
+        /// </summary>
+        public static void SetFontResolvers()
+        {
+            if (GlobalFontSettings.FontResolver == null && GlobalFontSettings.FallbackFontResolver == null)
+            {
+                GlobalFontSettings.FontResolver = new ReportFontResolver();
+                GlobalFontSettings.FallbackFontResolver = new FailsafeFontResolver();
+            }
+        }
 
         /// <summary>
         /// Report of the first selected file as a temporary PDF for the preview; empty when none

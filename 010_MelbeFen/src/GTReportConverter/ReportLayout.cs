@@ -7,9 +7,7 @@ using Model;
 using Model.Configuration;
 using PdfSharp;
 using PdfSharp.Drawing;
-using PdfSharp.Fonts;
 using PdfSharp.Pdf;
-using PdfSharp.Snippets.Font;
 using Utiities;
 using Utilities;
 
@@ -48,18 +46,12 @@ namespace GTReportConverter
         private double y;
 
         /// <summary>
-        /// Sets PDFsharp's font lookup before the first font: the report engine's own, then PDFsharp's
-        /// failsafe face where the asked font is missing (MS Gothic under Mono). A lookup already in
-        /// place stays (here the C1Pdf stand-in's, when a status log was saved as PDF first), as
-        /// PDFsharp takes none after its first font.
+        /// The report engine's font lookup before the first font, where the program's start has not
+        /// set it already (GTReportGenerator.SetFontResolvers).
         /// </summary>
         static ReportLayout()
         {
-            if (GlobalFontSettings.FontResolver == null && GlobalFontSettings.FallbackFontResolver == null)
-            {
-                GlobalFontSettings.FontResolver = new ReportFontResolver();
-                GlobalFontSettings.FallbackFontResolver = new FailsafeFontResolver();
-            }
+            GTReportGenerator.SetFontResolvers();
         }
 
         public ReportLayout(PdfDocument document, AppSettings settings, string fileName, ReportTable table)
