@@ -12,7 +12,9 @@ using MelbeFen.Helper;
 using MelbeFen.StatusView.ViewModel;
 using Model;
 using Model.Configuration;
+using PdfSharp.Fonts;
 using PdfSharp.Pdf.IO;
+using PdfSharp.Snippets.Font;
 using UglyToad.PdfPig;
 using Utiities;
 using Utilities;
@@ -66,7 +68,7 @@ namespace MelbeFen.Tests
         /// <summary>
         /// The words of all pages of the PDF.
         /// </summary>
-        protected static string Text(string pdf, string password)
+        internal static string Text(string pdf, string password)
         {
             using (var document = UglyToad.PdfPig.PdfDocument.Open(pdf, new ParsingOptions { Password = password }))
             {
@@ -205,6 +207,21 @@ namespace MelbeFen.Tests
             Assert.Equal(enginesFace, Faces(this.InFreshDomain(StartThenStatusLogThenReport)));
         }
 
+        [Fact]
+        public void AColumnsWidestTextStaysOnOneLine()
+        {
+            Assert.Contains("closed", ReportRunFixture.Text(this.InFreshDomain(ReportInAFaceOf1000UnitsPerEm), null).Split(' '));
+        }
+
+        private static void ReportInAFaceOf1000UnitsPerEm()
+        {
+            // A face of 1000 units per em, set before the engine, which keeps a lookup in place (its
+            // failsafe face of 2048 measures in 1/256 points, which the sums keep exact). "Motor
+            // closed" is 61.368 points wide in it, and (61.368 + 4) - 4 comes out below 61.368.
+            GlobalFontSettings.FontResolver = new ObliviousFontResolver();
+            AppDomain.CurrentDomain.SetData("result", Report("wide.G2R", "Motor closed"));
+        }
+
         private static void ReportFirst()
         {
             AppDomain.CurrentDomain.SetData("result", Report("first.G2R", "FirstRow"));
@@ -273,6 +290,27 @@ namespace MelbeFen.Tests
             using (var document = UglyToad.PdfPig.PdfDocument.Open(pdf))
             {
                 return string.Join(", ", document.GetPages().SelectMany(page => page.Letters).Select(letter => letter.FontName.Substring(letter.FontName.IndexOf('+') + 1)).Distinct().OrderBy(face => face));
+            }
+        }
+    }
+
+    /// <summary>
+    /// Every face is PDFsharp's Oblivious (1000 units per em), which its snippets carry.
+    /// </summary>
+    internal class ObliviousFontResolver : IFontResolver
+    {
+        public FontResolverInfo ResolveTypeface(string familyName, bool isBold, bool isItalic)
+        {
+            return new FontResolverInfo("Oblivious", isBold, isItalic);
+        }
+
+        public byte[] GetFont(string faceName)
+        {
+            using (Stream font = typeof(FailsafeFontResolver).Assembly.GetManifestResourceStream("PdfSharp.Snippets.assets.fonts.Oblivious.ttf"))
+            using (var data = new MemoryStream())
+            {
+                font.CopyTo(data);
+                return data.ToArray();
             }
         }
     }

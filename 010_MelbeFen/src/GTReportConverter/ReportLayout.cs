@@ -287,7 +287,9 @@ namespace GTReportConverter
         }
 
         /// <summary>
-        /// The text cut into lines that fit the column.
+        /// The text cut into lines that fit the column. The text and its padding are compared with
+        /// the width, summed as the width was: the column's widest text stays on one line (width -
+        /// 2 * Padding can come out just below it).
         /// </summary>
         private List<string> Wrap(string text, double width, XFont cellFont)
         {
@@ -298,7 +300,7 @@ namespace GTReportConverter
                 do
                 {
                     int take = rest.Length;
-                    while (take > 1 && this.Measure(rest.Substring(0, take), cellFont) > width - 2 * Padding)
+                    while (take > 1 && this.Measure(rest.Substring(0, take), cellFont) + 2 * Padding > width)
                     {
                         take--;
                     }
