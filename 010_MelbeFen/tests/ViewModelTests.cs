@@ -293,6 +293,23 @@ namespace MelbeFen.Tests
         }
     }
 
+    public class StatusLogTests : ViewModelTestBase
+    {
+        [Fact]
+        public void TheStatusLogPdfSeparatesTheNumberTimeAndTextOfALine()
+        {
+            // What App does where the program starts.
+            GTReportConverter.GTReportGenerator.SetFontResolvers();
+            var status = new StatusViewModel();
+            string pdf = Path.Combine(Folder("log"), "status.pdf");
+
+            status.BuildStatusLogPDF(pdf);
+
+            StatusModel line = Assert.Single(status.InformationList);
+            Assert.Contains("1 " + line.LogTime + " " + line.StatusText, ReportRunFixture.Text(pdf, null));
+        }
+    }
+
     public class LogoSettingsTests : ViewModelTestBase
     {
         [Fact]

@@ -61,6 +61,9 @@ namespace C1.C1Pdf
         /// returns how many characters were drawn.</summary>
         public int DrawString(string text, Font font, Brush brush, RectangleF rect)
         {
+            // A tab separates as a space: PDFsharp would draw it as the missing glyph. One character
+            // for one, so the count drawn is that of the caller's text.
+            text = text.Replace('\t', ' ');
             XGraphics gfx = CurrentGraphics();
             var style = font.Bold ? XFontStyleEx.Bold : XFontStyleEx.Regular;
             var options = new XPdfFontOptions(PdfFontEncoding.Unicode, FontType == FontTypeEnum.Embedded ? PdfFontEmbedding.EmbedCompleteFontFile : PdfFontEmbedding.TryComputeSubset);
