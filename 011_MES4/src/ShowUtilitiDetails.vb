@@ -22,9 +22,9 @@ Public Class ShowUtilitiDetails
 
     Private Sub LoadData()
         Dim DB As New DbCommand
-        ' The box's part number comes from UtilityId, and the box id from TypeId.
-        Dim _PNo = Me.GetUtilityId
-        Dim _BoxId = Me.GetTypeId
+        ' The box's part number is its type, and the box id the utility's id.
+        Dim _PNo = Me.GetTypeId
+        Dim _BoxId = Me.GetUtilityId
         txtPNo.Text = _PNo
 
         Me.Text = "Box No.: " & _BoxId

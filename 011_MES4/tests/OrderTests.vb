@@ -138,7 +138,9 @@ Public Class OrderTests
                           Assert.Equal({"Details", "True"}, {Item.Text, CStr(Item.Enabled)})
                           Item.PerformClick()
                       End Sub)
-                Assert.Single(W.Run(Function() W.Form.MdiChildren.OfType(Of MES4.ShowUtilitiDetails)().ToArray()))
+                ' They show box 1 of the box part 91 with its four positions.
+                Dim Box As MES4.ShowUtilitiDetails = W.Run(Function() W.Form.MdiChildren.OfType(Of MES4.ShowUtilitiDetails)().Single())
+                Assert.Equal({"91", "Box No.: 1", "4"}, W.Run(Function() {Box.txtPNo.Text, Box.Text, CStr(Box.dgvPositions.Rows.Count)}))
                 Assert.Empty(W.Boxes)
             Finally
                 Sql("UPDATE tblBoxPos SET ONo = 0, OPos = 0 WHERE BoxPNo = 91 AND BoxId = 1")
