@@ -116,6 +116,11 @@ Public NotInheritable Class MainWindow
         Loop
     End Sub
 
+    ''' <summary>Presses the right mouse button on a control at X, Y, as the user does before its menu opens.</summary>
+    Public Shared Sub RightClick(ByVal Target As Control, ByVal X As Integer, ByVal Y As Integer)
+        GetType(Control).GetMethod("OnMouseDown", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(Target, {New MouseEventArgs(MouseButtons.Right, 1, X, Y, 0)})
+    End Sub
+
     ''' <summary>Clicks the node of Main's tree with this name, as the user does.</summary>
     Public Sub OpenNode(ByVal Name As String)
         Run(Sub()

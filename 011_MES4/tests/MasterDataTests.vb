@@ -106,7 +106,7 @@ Public Class MasterDataTests
             W.Run(Sub()
                       Dim States As MES4.ShowResourcesStates = MES4.My.MyProject.Forms.ShowResourcesStates
                       ' A right click below the rows of the fresh window offers the item with no address.
-                      GetType(Control).GetMethod("OnMouseDown", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(States.dgvStates, {New MouseEventArgs(MouseButtons.Right, 1, 5, States.dgvStates.Height - 3, 0)})
+                      RightClick(States.dgvStates, 5, States.dgvStates.Height - 3)
                       States.OpenWebPageToolStripMenuItem.PerformClick()
                   End Sub)
             Assert.Empty(W.Boxes)
@@ -127,7 +127,7 @@ Public Class MasterDataTests
                 W.Run(Sub()
                           Dim States As MES4.ShowResourcesStates = MES4.My.MyProject.Forms.ShowResourcesStates
                           Dim Cell As Drawing.Rectangle = States.dgvStates.GetCellDisplayRectangle(2, States.dgvStates.Rows.Cast(Of DataGridViewRow).First(Function(r) CInt(r.Cells("ID").Value) = 2).Index, False)
-                          GetType(Control).GetMethod("OnMouseDown", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(States.dgvStates, {New MouseEventArgs(MouseButtons.Right, 1, Cell.X + 2, Cell.Y + 2, 0)})
+                          RightClick(States.dgvStates, Cell.X + 2, Cell.Y + 2)
                           States.OpenWebPageToolStripMenuItem.PerformClick()
                       End Sub)
                 WaitFor(Function() File.Exists("opened"), "the page is not handed to the viewer")

@@ -128,12 +128,11 @@ Public Class OrderTests
                 W.Run(Sub()
                           Dim Planned As MES4.ShowPlanedOrders = MES4.My.MyProject.Forms.ShowPlanedOrders
                           Dim Node As TreeNode = Planned.tvOrder.Nodes(CStr(ONo))
-                          Dim MouseDown As Reflection.MethodInfo = GetType(Control).GetMethod("OnMouseDown", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
-                          MouseDown.Invoke(Planned.tvOrder, {New MouseEventArgs(MouseButtons.Right, 1, Node.Bounds.X + 2, Node.Bounds.Y + 2, 0)})
+                          RightClick(Planned.tvOrder, Node.Bounds.X + 2, Node.Bounds.Y + 2)
                           Planned.ShowDetailsToolStripMenuItem.PerformClick()
                           ' The details show position 1 with its box; a right click on the box's text box opens its menu.
                           Dim Details As MES4.ShowOrderDetails = W.Form.MdiChildren.OfType(Of MES4.ShowOrderDetails)().Single()
-                          MouseDown.Invoke(Details.txtPallet, {New MouseEventArgs(MouseButtons.Right, 1, 2, 2, 0)})
+                          RightClick(Details.txtPallet, 2, 2)
                           Dim Item As MenuItem = Details.txtPallet.ContextMenu.MenuItems(0)
                           Assert.Equal({"Details", "True"}, {Item.Text, CStr(Item.Enabled)})
                           Item.PerformClick()

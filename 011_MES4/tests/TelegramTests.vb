@@ -92,7 +92,7 @@ Public Class TelegramTests
                                                   Finished.bttLoad.PerformClick()
                                                   ' A right click on the order opens its context menu.
                                                   Dim Node As TreeNode = Finished.tvOrder.Nodes(CStr(Order))
-                                                  GetType(Control).GetMethod("OnMouseDown", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(Finished.tvOrder, {New MouseEventArgs(MouseButtons.Right, 1, Node.Bounds.X + 2, Node.Bounds.Y + 2, 0)})
+                                                  RightClick(Finished.tvOrder, Node.Bounds.X + 2, Node.Bounds.Y + 2)
                                                   Finished.ShowDetailsToolStripMenuItem.PerformClick()
                                                   Dim Details As MES4.ShowOrderDetails = W.Form.MdiChildren.OfType(Of MES4.ShowOrderDetails)().Single()
                                                   Return Details.tvPos.Nodes(CStr(Order)).Nodes.Cast(Of TreeNode).Select(Function(n) n.Name).ToArray()
