@@ -117,11 +117,14 @@ namespace CalculateWorkingtime
             try
             {
                 // For an UPDATE, Fill still executes the statement and yields an empty table. Any
-                // database error also yields an empty table instead of an exception, so callers
-                // see zero rows.
+                // database error is written to the console and passed on to the caller.
                 da.Fill(dtable);
             }
-            catch { }
+            catch (Exception ex)
+            {
+                Console.WriteLine(ex.ToString());
+                throw;
+            }
             return dtable;
         }
 
