@@ -52,16 +52,21 @@ namespace Demo2.ViewModel
 
         private async void ConnectCommandExecute()
         {
+            // Port must be a number from 0 to 65535; CanConnectCommand only checks that it is
+            // non-empty, so other text leaves the connection untouched.
+            int port;
+            if (!int.TryParse(Port, out port) || port < 0 || port > 65535)
+            {
+                return;
+            }
             RunningConnect = true;
 
-            // Port must parse as an int; int.Parse throws on non-numeric text, and
-            // CanConnectCommand only checks that it is non-empty.
-            if (await OpcUaService.Instance.ConnectAsync(Server, int.Parse(Port)))
+            if (await OpcUaService.Instance.ConnectAsync(Server, port))
             {
                 // The address and port are saved only after a successful connect, so a failed
                 // attempt does not overwrite the remembered values.
                 Settings.Default.Server = Server;
-                Settings.Default.Port = int.Parse(Port);
+                Settings.Default.Port = port;
                 Settings.Default.Save();
                 Connected = true;
                 RefreshReaderListCommandExecute();
