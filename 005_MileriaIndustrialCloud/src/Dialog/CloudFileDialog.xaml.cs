@@ -135,6 +135,7 @@ namespace Mileria.IndustrialCloud.Dialog
                 {
                     ApplicationEnvironment.GetInstance().OperationResult.Result = IndustrialCloudResult.Unauthorized;
                     this.Dispatcher.Invoke(() => this.Close());
+                    return;
                 }
 
                 // FilePath check for SaveAs
