@@ -386,10 +386,9 @@ namespace Mileria.IndustrialCloud.Dialog
                         ApplicationEnvironment.GetInstance().OperationResult.Result = IndustrialCloudResult.Canceled;
                     }
 
-                    // Only a close that still has no result after the check above writes to the
-                    // pipe; any path that set a result, including the cancel set just above, skips
-                    // this write.
-                    if (ApplicationEnvironment.GetInstance().OperationResult.Result == IndustrialCloudResult.NotSet)
+                    // A close that has a result after the check above writes it to the pipe,
+                    // including the cancel set just above.
+                    if (ApplicationEnvironment.GetInstance().OperationResult.Result != IndustrialCloudResult.NotSet)
                     {
                         ApplicationEnvironment.GetInstance().OperationResult.WritePipe();
                     }
