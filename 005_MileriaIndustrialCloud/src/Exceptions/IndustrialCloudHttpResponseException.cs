@@ -37,7 +37,7 @@ namespace Mileria.IndustrialCloud.Exceptions
         }
 
         public virtual string GetErrorMessage() {
-            // PaymentRequired (402) is shown with the payload-too-large text. BadGateway shares
+            // RequestEntityTooLarge (413) is shown with the payload-too-large text. BadGateway shares
             // the timeout text, and any unlisted code, including 400, falls back to the
             // internal-error text.
             return StatusCode switch {
@@ -47,7 +47,7 @@ namespace Mileria.IndustrialCloud.Exceptions
                 HttpStatusCode.RequestTimeout => Resources.Timeout,
                 HttpStatusCode.Conflict => Resources.Conflict,
                 HttpStatusCode.PreconditionFailed => Resources.PreconditionFailed,
-                HttpStatusCode.PaymentRequired => Resources.PayloadTooLarge,
+                HttpStatusCode.RequestEntityTooLarge => Resources.PayloadTooLarge,
                 HttpStatusCode.BadGateway => Resources.Timeout,
                 _ => Resources.InternalError,
             };
@@ -65,7 +65,7 @@ namespace Mileria.IndustrialCloud.Exceptions
                 HttpStatusCode.RequestTimeout => IndustrialCloudResult.Timeout,
                 HttpStatusCode.Conflict => IndustrialCloudResult.Conflict,
                 HttpStatusCode.PreconditionFailed => IndustrialCloudResult.PreconditionFailed,
-                HttpStatusCode.PaymentRequired => IndustrialCloudResult.PayloadTooLarge,
+                HttpStatusCode.RequestEntityTooLarge => IndustrialCloudResult.PayloadTooLarge,
                 HttpStatusCode.BadGateway => IndustrialCloudResult.Timeout,
                 _ => IndustrialCloudResult.InternalError,
             };
