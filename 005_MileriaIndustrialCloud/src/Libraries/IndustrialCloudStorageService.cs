@@ -59,7 +59,7 @@ namespace Mileria.IndustrialCloud.Libraries {
             Uri uri;
             // Single quotes are doubled so a name such as O'Neil stays inside the quoted filter
             // literal: tenantName eq 'O''Neil'.
-            var filterName = tenantName?.Replace("'", "''");
+            var filterName = Uri.EscapeDataString(tenantName?.Replace("'", "''") ?? string.Empty);
             // Get tenant with projects
             if (includeProject) uri = new Uri(TenantsUri().ToString() + "?$filter=tenantName eq '" + filterName + "'&$expand=projects($select=projectId,projectName)");
             // Get tenant without projects
@@ -86,16 +86,16 @@ namespace Mileria.IndustrialCloud.Libraries {
 
         public static async Task<FolderResponse> GetFoldersAsync(Guid guid, string path) {
             using var logger = new Logger();
-            // The path is appended without escaping, so characters like '&' or '#' in it change
-            // the query.
-            var response = await GetAsync<FolderResponse>(new Uri(FolderUri(guid).ToString() + "?path=" + path)).ConfigureAwait(false);
+            // The path is escaped, so characters like '&' or '#' in it stay part of the path
+            // value.
+            var response = await GetAsync<FolderResponse>(new Uri(FolderUri(guid).ToString() + "?path=" + Uri.EscapeDataString(path))).ConfigureAwait(false);
             if (response == null) throw (new IndustrialCloudHttpResponseException(System.Net.HttpStatusCode.NotFound));
             return response;
         }
         
         public static async Task<VersionResponse> GetVersionsAsync(Guid guid, string path) {
             using var logger = new Logger();
-            var response = await GetAsync<VersionResponse>(new Uri(VersionUri(guid).ToString() + "?path=" + path)).ConfigureAwait(false);
+            var response = await GetAsync<VersionResponse>(new Uri(VersionUri(guid).ToString() + "?path=" + Uri.EscapeDataString(path))).ConfigureAwait(false);
             if (response == null) throw (new IndustrialCloudHttpResponseException(System.Net.HttpStatusCode.NotFound));
             return response;
         }
@@ -104,7 +104,7 @@ namespace Mileria.IndustrialCloud.Libraries {
             using var logger = new Logger();
             // The date is formatted with a literal Z and no conversion, so the caller must pass a
             // UTC value or the wrong version is requested.
-            var response = await GetAsync<SasResponse>(new Uri(VersionDownloadUri(guid).ToString() + $"?path={path}&modifiedDate={dateTime:yyyy-MM-ddTHH:mm:ss.fffffffZ}")).ConfigureAwait(false);
+            var response = await GetAsync<SasResponse>(new Uri(VersionDownloadUri(guid).ToString() + $"?path={Uri.EscapeDataString(path)}&modifiedDate={dateTime:yyyy-MM-ddTHH:mm:ss.fffffffZ}")).ConfigureAwait(false);
             if (response == null) throw (new IndustrialCloudHttpResponseException(System.Net.HttpStatusCode.InternalServerError));
             // The length check runs after the link request, so a too-long target still costs one
             // API call but never creates a file.
@@ -116,7 +116,7 @@ namespace Mileria.IndustrialCloud.Libraries {
 
         public static async Task<string> DownloadFileAsync(Guid guid, string path, string saveFolder) {
             using var logger = new Logger();
-            var response = await GetAsync<SasResponse>(new Uri(FileUri(guid).ToString() + "?path=" + path)).ConfigureAwait(false);
+            var response = await GetAsync<SasResponse>(new Uri(FileUri(guid).ToString() + "?path=" + Uri.EscapeDataString(path))).ConfigureAwait(false);
             if (response == null) throw (new IndustrialCloudHttpResponseException(System.Net.HttpStatusCode.InternalServerError));
             else return await DownloadBlobWithSasTokenAsync(response.SasUrl, System.IO.Path.Combine(saveFolder, System.IO.Path.GetFileName(path))).ConfigureAwait(false);
         }
@@ -125,7 +125,7 @@ namespace Mileria.IndustrialCloud.Libraries {
             using var logger = new Logger();
             // This PUT only obtains a signed upload link; the file body is sent afterwards by
             // UploadBlobWithSasTokenAsync.
-            var response = await PutAsync<SasResponse>(new Uri(FileUri(guid).ToString() + "?path=" + path + "&applicationId=" + ApplicationId)).ConfigureAwait(false);
+            var response = await PutAsync<SasResponse>(new Uri(FileUri(guid).ToString() + "?path=" + Uri.EscapeDataString(path) + "&applicationId=" + ApplicationId)).ConfigureAwait(false);
             if (response == null) throw (new IndustrialCloudHttpResponseException(System.Net.HttpStatusCode.InternalServerError));
             else return await UploadBlobWithSasTokenAsync(response.SasUrl, modifiedDate, sourceFilePath).ConfigureAwait(false);
         }

@@ -22,7 +22,7 @@ namespace Mileria.IndustrialCloud.Services
                 {
                     Process.Start(new ProcessStartInfo()
                     {
-                        FileName = CloudEnvironment.GetInstance().StorageServiceFeUri + "?path=" + path,
+                        FileName = CloudEnvironment.GetInstance().StorageServiceFeUri + "?path=" + Uri.EscapeDataString(path),
                         UseShellExecute = true,
                     });
                 }
