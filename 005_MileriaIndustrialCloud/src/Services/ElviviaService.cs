@@ -117,7 +117,7 @@ namespace Mileria.IndustrialCloud.Services
                     var processStartInfo = new ProcessStartInfo()
                     {
                         FileName = GetElviviaPath(),
-                        Arguments = filePath,
+                        Arguments = "\"" + filePath + "\"",
                         UseShellExecute = true
                     };
                     var process = new Process() { StartInfo = processStartInfo };
