@@ -8,6 +8,7 @@ namespace BCSLib
     /// </summary>
     [System.Runtime.InteropServices.GuidAttribute("7FF3CDC2-5364-11D5-AA53-0000E23CC613")]
     [System.Runtime.InteropServices.CoClassAttribute(typeof(BCSLwClass))]
+    [System.Runtime.InteropServices.ComImportAttribute()]
     public interface BCSLw : IBCSLw
     {
     }
