@@ -143,6 +143,7 @@ namespace BCSLib
     /// CoClass attribute redirects the construction. The GUID must stay equal to the one registered
     /// by the type library, or the cast to this interface fails at run time.
     /// </summary>
+    [System.Runtime.InteropServices.ComImportAttribute()]
     [System.Runtime.InteropServices.GuidAttribute("FC672131-7934-42CE-ABCE-E74BAE30313F")]
     [System.Runtime.InteropServices.CoClassAttribute(typeof(BCSInfoClass))]
     public interface BCSInfo : IBCSInfo
