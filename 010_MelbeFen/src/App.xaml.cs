@@ -39,6 +39,7 @@ namespace MelbeFen
         public static bool StoredLang = false;
         private bool _isLoggedIn;
         private bool isOpenFromContextMenuCalled;
+        private bool _startupAborted;
 
         protected override void OnStartup(StartupEventArgs e)
         {
@@ -162,6 +163,11 @@ namespace MelbeFen
                     // prompts below so their Properties.Resources strings appear in the selected
                     // language.
                     LoadUserData();
+
+                    if (_startupAborted)
+                    {
+                        return;
+                    }
 
                     // The logo and header/footer checks prompt the user, so they run only on
                     // interactive launches. An "auto" launch keeps the stored settings unchecked.
@@ -340,11 +346,21 @@ namespace MelbeFen
                         // through SaveUserData, which runs on exit or when a header or footer is
                         // disabled.
                         validateHeaderFooterSettings();
+
+                        if (_startupAborted)
+                        {
+                            return;
+                        }
                     }
 
                     // Must run before the EnableUserLogin check below, which reads the values it
                     // loads.
                     LoadUserMgtSettingData();
+
+                    if (_startupAborted)
+                    {
+                        return;
+                    }
 
                     Utiities.CommonUtilityFunctions.ReadToolVersion(MelbeFen.Properties.Resources.ToolName);
 
@@ -661,6 +677,8 @@ namespace MelbeFen
                 if (IsStartFromStartUp.ToLower() != "auto")
                 {
                     GetLanguageSettings();
+                    _startupAborted = true;
+                    Current.Shutdown();
                 }
             }
         }
@@ -706,6 +724,7 @@ namespace MelbeFen
                     // error is logged and Shutdown is called.
                     GetLanguageSettings();
                     Logger.Logger.Log(ex);
+                    _startupAborted = true;
                     Current.Shutdown();
                 }
             }
@@ -1139,6 +1158,7 @@ namespace MelbeFen
                     }
                     else
                     {
+                        _startupAborted = true;
                         Current.Shutdown();
                         return;
                     }
@@ -1174,6 +1194,7 @@ namespace MelbeFen
                     }
                     else
                     {
+                        _startupAborted = true;
                         Current.Shutdown();
                         return;
                     }
@@ -1209,6 +1230,7 @@ namespace MelbeFen
                     }
                     else
                     {
+                        _startupAborted = true;
                         Current.Shutdown();
                         return;
                     }
@@ -1244,6 +1266,7 @@ namespace MelbeFen
                     }
                     else
                     {
+                        _startupAborted = true;
                         Current.Shutdown();
                         return;
                     }
@@ -1279,6 +1302,7 @@ namespace MelbeFen
                     }
                     else
                     {
+                        _startupAborted = true;
                         Current.Shutdown();
                         return;
                     }
@@ -1314,6 +1338,7 @@ namespace MelbeFen
                     }
                     else
                     {
+                        _startupAborted = true;
                         Current.Shutdown();
                         return;
                     }
@@ -1348,6 +1373,7 @@ namespace MelbeFen
                     }
                     else
                     {
+                        _startupAborted = true;
                         Current.Shutdown();
                         return;
                     }
@@ -1383,6 +1409,7 @@ namespace MelbeFen
                     }
                     else
                     {
+                        _startupAborted = true;
                         Current.Shutdown();
                         return;
                     }
