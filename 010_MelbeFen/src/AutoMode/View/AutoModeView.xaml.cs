@@ -336,11 +336,14 @@ namespace MelbeFen.AutoMode.View
             {
                 // The typed text matched none of the formats, so the box text is rebuilt from the
                 // editor's last committed Value. For example, "25:00:00" fails to parse, and a
-                // Value of 9h5m becomes "09:05:00" again. This expects Value to hold a time here.
-                var oldTimeOfDay = endTime.Value.Value;
-                // Adding the TimeSpan to DateTime.MinValue and taking TimeOfDay drops any day
-                // part, so the text is always written in the "hh:mm:ss" form.
-                c1maskedTextBox.Text = new DateTime().Add(oldTimeOfDay).TimeOfDay.ToString();
+                // Value of 9h5m becomes "09:05:00" again. With no committed Value, the text is left as typed.
+                if (endTime.Value.HasValue)
+                {
+                    var oldTimeOfDay = endTime.Value.Value;
+                    // Adding the TimeSpan to DateTime.MinValue and taking TimeOfDay drops any day
+                    // part, so the text is always written in the "hh:mm:ss" form.
+                    c1maskedTextBox.Text = new DateTime().Add(oldTimeOfDay).TimeOfDay.ToString();
+                }
             }
             else
             {
@@ -406,8 +409,11 @@ namespace MelbeFen.AutoMode.View
             DateTime result;
             if (!DateTime.TryParseExact(c1maskedTextBox.Text, formats, CultureInfo.InvariantCulture, DateTimeStyles.AssumeLocal, out result))
             {
-                var oldTimeOfDay = startTime.Value.Value;
-                c1maskedTextBox.Text = new DateTime().Add(oldTimeOfDay).TimeOfDay.ToString();
+                if (startTime.Value.HasValue)
+                {
+                    var oldTimeOfDay = startTime.Value.Value;
+                    c1maskedTextBox.Text = new DateTime().Add(oldTimeOfDay).TimeOfDay.ToString();
+                }
             }
             else
             {
@@ -449,8 +455,11 @@ namespace MelbeFen.AutoMode.View
             DateTime result;
             if (!DateTime.TryParseExact(c1maskedTextBox.Text, formats, CultureInfo.InvariantCulture, DateTimeStyles.AssumeLocal, out result))
             {
-                var oldTimeOfDay = timepickerDaily.Value.Value;
-                c1maskedTextBox.Text = new DateTime().Add(oldTimeOfDay).TimeOfDay.ToString();
+                if (timepickerDaily.Value.HasValue)
+                {
+                    var oldTimeOfDay = timepickerDaily.Value.Value;
+                    c1maskedTextBox.Text = new DateTime().Add(oldTimeOfDay).TimeOfDay.ToString();
+                }
             }
             else
             {
@@ -492,8 +501,11 @@ namespace MelbeFen.AutoMode.View
             DateTime result;
             if (!DateTime.TryParseExact(c1maskedTextBox.Text, formats, CultureInfo.InvariantCulture, DateTimeStyles.AssumeLocal, out result))
             {
-                var oldTimeOfDay = timePikerWeekly.Value.Value;
-                c1maskedTextBox.Text = new DateTime().Add(oldTimeOfDay).TimeOfDay.ToString();
+                if (timePikerWeekly.Value.HasValue)
+                {
+                    var oldTimeOfDay = timePikerWeekly.Value.Value;
+                    c1maskedTextBox.Text = new DateTime().Add(oldTimeOfDay).TimeOfDay.ToString();
+                }
             }
             else
             {
@@ -533,8 +545,11 @@ namespace MelbeFen.AutoMode.View
             DateTime result;
             if (!DateTime.TryParseExact(c1maskedTextBox.Text, formats, CultureInfo.InvariantCulture, DateTimeStyles.AssumeLocal, out result))
             {
-                var oldTimeOfDay = timePickerMonthly.Value.Value;
-                c1maskedTextBox.Text = new DateTime().Add(oldTimeOfDay).TimeOfDay.ToString();
+                if (timePickerMonthly.Value.HasValue)
+                {
+                    var oldTimeOfDay = timePickerMonthly.Value.Value;
+                    c1maskedTextBox.Text = new DateTime().Add(oldTimeOfDay).TimeOfDay.ToString();
+                }
             }
             else
             {
