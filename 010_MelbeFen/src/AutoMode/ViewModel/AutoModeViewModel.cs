@@ -996,8 +996,9 @@ namespace MelbeFen.AutoMode.ViewModel
                                     if (EveryXMinutes > 0)
                                     {
                                         // EveryXMinutes here is the combo index (0 to 3), not
-                                        // minutes, so index 2 adds 2 minutes rather than 30.
-                                        tempEveryXHours = tempEveryXHours.AddMinutes(EveryXMinutes);
+                                        // minutes, so each index step is 15 minutes and index 2
+                                        // adds 30.
+                                        tempEveryXHours = tempEveryXHours.AddMinutes(EveryXMinutes * 15);
                                     }
                                     // A change of day relative to the last stored execution time
                                     // marks the start of the next recurring day.
