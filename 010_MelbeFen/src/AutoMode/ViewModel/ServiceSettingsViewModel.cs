@@ -402,11 +402,12 @@ namespace MelbeFen.AutoMode.ViewModel
                                 args[6] = UserName;
                                 args[7] = Password;
                                 // A nonzero return code means WMI rejected the change. A warning
-                                // is shown, but the method still goes on to restart the service
-                                // and save the new account.
+                                // is shown and the method stops without restarting the service
+                                // or saving the new account.
                                 if (Convert.ToInt16(service.InvokeMethod("Change", args)) != 0)
                                 {
                                     dialogService.ShowMessageBox(Resources.NetworkDriveCredentialsError, MessageTypes.WARNING);
+                                    return;
                                 }
 
                                 service.Dispose();
@@ -455,9 +456,9 @@ namespace MelbeFen.AutoMode.ViewModel
                             {
                                 // The right is taken from the old account only if it differs from
                                 // the new one. LocalSystem is skipped because it is not an account
-                                // that holds this right. This step also runs when the change above
-                                // failed.
-                                if (previousUserName != UserName && previousUserName != "LocalSystem")
+                                // that holds this right. This step only acts once the new account
+                                // has been saved.
+                                if (previousUserName != UserName && previousUserName != "LocalSystem" && ToolAutoModeSettingData.Instance.AutoModeConfigData.NetworkDriveSettings.NetworkDriveUserName == UserName)
                                 {
                                     LSAWrapper.RemoveRight(previousUserName, "SeServiceLogonRight");
                                 }
