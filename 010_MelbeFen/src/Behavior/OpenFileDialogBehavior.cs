@@ -1,8 +1,10 @@
+using GalaSoft.MvvmLight.Messaging;
 using Microsoft.Win32;
 using System;
 using System.Windows;
 using System.Windows.Controls;
 using System.Windows.Interactivity;
+using Utilities;
 
 namespace MelbeFen.Behavior
 {
@@ -89,8 +91,7 @@ namespace MelbeFen.Behavior
         /// <param name="e">RoutedEventArgs</param>
         private void AssociatedObject_Click(object sender, RoutedEventArgs e)
         {
-            // The dialog is configured but never shown, so a click on this button has no visible
-            // effect and sends no message.
+            // The dialog is shown, and the chosen file is sent under MessageIdentifier.
             try
             {
                 OpenFileDialog fileDialog = new OpenFileDialog
@@ -101,6 +102,10 @@ namespace MelbeFen.Behavior
                     Filter = FileExtension,
                     Multiselect = false,
                 };
+                if (fileDialog.ShowDialog() == true)
+                {
+                    Messenger.Default.Send(new NotificationMessage<OpenFolderMessage>(new OpenFolderMessage(fileDialog.FileName), string.Empty), this.MessageIdentifier);
+                }
             }
             catch (Exception ex)
             {
