@@ -8,6 +8,7 @@ using System.Windows;
 using System.Windows.Controls;
 using System.Windows.Interactivity;
 using Utilities;
+using Utiities;
 using WinForms = System.Windows.Forms;
 
 namespace MelbeFen.Behavior
@@ -76,8 +77,8 @@ namespace MelbeFen.Behavior
                 return false;
             }
 
-            // Starts true, so a folder with no matching rule is reported writable; only a matching
-            // Deny rule with a write right returns false.
+            // A matching Deny rule with a write right returns false; otherwise the folder counts
+            // as writable only when a file can be created in it, so read rights alone refuse it.
             bool hasAccessToFolder = true;
             var currentUserSid = identity.User.Value;
 
@@ -109,7 +110,7 @@ namespace MelbeFen.Behavior
                 }
             }
 
-            return hasAccessToFolder;
+            return hasAccessToFolder && CommonUtilityFunctions.HasWriteAccessToFolder(folderPath);
         }
 
         /// <summary>
