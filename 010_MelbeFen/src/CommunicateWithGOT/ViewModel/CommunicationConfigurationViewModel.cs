@@ -711,15 +711,15 @@ namespace MelbeFen.CommunicateWithGOT.ViewModel
 
                 Mouse.OverrideCursor = Cursors.Wait;
                 Tuple<string, bool> communicationsettingcommandvalues = CommonUtilityFunctionsForCWG.ExecuteCommunicationSettingCommand(gotcommandtype);
-                // The cursor is cleared only on success; if the call throws, the catch does not
-                // clear it, and OnTestButtonClick cannot either, because this method catches the
-                // exception and returns normally.
+                // The cursor is cleared here on success; if the call throws, the catch block
+                // clears it before this method returns normally.
                 Mouse.OverrideCursor = null;
                 Tuple<string, ResponseTypes> checkissettingsuccesful = CommonUtilityFunctionsForCWG.CheckIfCommunicationSettingIsSuccessfulNew(communicationsettingcommandvalues.Item1);
                 return checkissettingsuccesful;
             }
             catch (Exception exception)
             {
+                Mouse.OverrideCursor = null;
                 Logger.Logger.Log(exception);
                 // Any exception is turned into OperationNotSuccesful, which the caller reports
                 // with its generic failure message.
@@ -737,8 +737,8 @@ namespace MelbeFen.CommunicateWithGOT.ViewModel
                 string commandtocheckcommunication = CommonUtilityFunctionsForCWG.BuildCommunicationTestCommand();
                 Mouse.OverrideCursor = Cursors.Wait;
                 Tuple<string, bool> communicationtestcommandvalues = CommonUtilityFunctionsForCWG.ExecuteCommunicationTestCommand(commandtocheckcommunication);
-                // The same rule applies here: if the call throws, the wait cursor stays set,
-                // because this method handles the exception itself.
+                // The same rule applies here: if the call throws, the catch block clears the
+                // wait cursor, because this method handles the exception itself.
                 Mouse.OverrideCursor = null;
                 Tuple<string, bool> checkiscommdone = CommonUtilityFunctionsForCWG.CheckIfCommunicationTestIsSuccessful(communicationtestcommandvalues.Item1);
 
@@ -762,6 +762,7 @@ namespace MelbeFen.CommunicateWithGOT.ViewModel
             }
             catch (Exception exception)
             {
+                Mouse.OverrideCursor = null;
                 Logger.Logger.Log(exception);
             }
         }

@@ -107,6 +107,8 @@ namespace MelbeFen.CommunicateWithGOT.ViewModel
             }
             catch (Exception ex)
             {
+                // Reset Mouse
+                Mouse.OverrideCursor = null;
                 Logger.Logger.Log(ex);
                 return new Tuple<string, ResponseTypes>(string.Empty, ResponseTypes.InternalError);
             }
