@@ -284,7 +284,7 @@ namespace MelbeFen.ExplorerView.ViewModel
                     }
                     else if (CommonUtilityFunctions.IsLogicalDrive(filepath))
                     {
-                        if (explorerModel.getOutputDataList().Find(i => i.FileName.Equals(filepath + file.Name)) != null)
+                        if (explorerModel.getOutputDataList()?.Find(i => i.FileName.Equals(filepath + file.Name)) != null)
                         {
                             DirInfo.Add(new DirInformation
                             {
@@ -305,7 +305,7 @@ namespace MelbeFen.ExplorerView.ViewModel
                         {
                             filepath = filepath + @"\";
                         }
-                        if (explorerModel.getOutputDataList().Find(i => i.FileName.Equals(filepath + file.Name)) != null)
+                        if (explorerModel.getOutputDataList()?.Find(i => i.FileName.Equals(filepath + file.Name)) != null)
                         {
                             DirInfo.Add(new DirInformation
                             {
