@@ -889,7 +889,7 @@ namespace MelbeFen.G2ASettingsDialog.ViewModel
                             projectUserName,
                             projectPassword,
                             CommonUtilityData.ColumnNumberMin,
-                            CommonUtilityData.ProjectSettingEnglishLanguage_en);
+                            CommonUtilityData.EnglishConversionLanguage);
                         result = string.Empty;
                         cliHelper.ExecuteCommmand(conversionCommand, ref result);
                     }
