@@ -274,8 +274,8 @@ namespace MelbeFen.MainWindow.ViewModel
         }
         /// <summary>
         /// Closing takes one of three paths. A normal close in auto mode is cancelled and the
-        /// window is hidden to the tray. In manual mode the status-log files are deleted. The user
-        /// may then be asked whether to save the log, and can cancel the close.
+        /// window is hidden to the tray. In manual mode the user may first be asked whether to save
+        /// the log, and can cancel the close; then the status-log files are deleted.
         /// </summary>
         private void OnClosing(CancelEventArgs e)
         {
@@ -283,6 +283,33 @@ namespace MelbeFen.MainWindow.ViewModel
             // window closes.
             IOViewModel.EnterKeyPressed = true;
             IOViewModel.EnterKeyPressedOutput = true;
+            // The save-log prompt is skipped in auto mode, when the app was started at startup
+            // with "auto", and on a tray exit. No dialog can block a close that nobody is
+            // watching.
+            if (ToolSettingsData.Instance.ConfigData.AppSettings.StatusLog.SaveLogFile)
+            {
+                if (!ToolAutoModeSettingData.Instance.AutoModeConfigData.AutoModeSettings.AutoModeEnable && (App.IsStartFromStartUp.ToLower() != "auto") && !_isExit)
+                {
+                    DialogService objDialog = new DialogService();
+                    MessageBoxResult result = objDialog.ShowYesNoCancelMsgBox(Properties.Resources.StatusLogSave, MessageTypes.Information);
+
+                    if (result == System.Windows.MessageBoxResult.Yes)
+                    {
+                        Messenger.Default.Send(new GalaSoft.MvvmLight.Messaging.NotificationMessage<string>(Properties.Resources.WarningMsg, string.Empty),
+                                                            Properties.Resources.TokenSaveStatusLog);
+                        // When the user aborts the save dialog, the window stays open so the log
+                        // is not lost.
+                        if (StatusViewModel.IsSaveCancelled)
+                            e.Cancel = true;
+                    }
+                    else if (result == System.Windows.MessageBoxResult.Cancel)
+                    {
+                        e.Cancel = true;
+                    }
+                }
+            }
+            if (e.Cancel)
+                return;
             try
             {
                 // _isExit is true only when the exit came from the tray. That path has already
@@ -355,31 +382,6 @@ namespace MelbeFen.MainWindow.ViewModel
             catch(Exception ex)
             {
                 Logger.Logger.Log(ex);
-            }
-            // The save-log prompt is skipped in auto mode, when the app was started at startup
-            // with "auto", and on a tray exit. No dialog can block a close that nobody is
-            // watching.
-            if (ToolSettingsData.Instance.ConfigData.AppSettings.StatusLog.SaveLogFile)
-            {
-                if (!ToolAutoModeSettingData.Instance.AutoModeConfigData.AutoModeSettings.AutoModeEnable && (App.IsStartFromStartUp.ToLower() != "auto") && !_isExit)
-                {
-                    DialogService objDialog = new DialogService();
-                    MessageBoxResult result = objDialog.ShowYesNoCancelMsgBox(Properties.Resources.StatusLogSave, MessageTypes.Information);
-
-                    if (result == System.Windows.MessageBoxResult.Yes)
-                    {
-                        Messenger.Default.Send(new GalaSoft.MvvmLight.Messaging.NotificationMessage<string>(Properties.Resources.WarningMsg, string.Empty),
-                                                            Properties.Resources.TokenSaveStatusLog);
-                        // When the user aborts the save dialog, the window stays open so the log
-                        // is not lost.
-                        if (StatusViewModel.IsSaveCancelled)
-                            e.Cancel = true;
-                    }
-                    else if (result == System.Windows.MessageBoxResult.Cancel)
-                    {
-                        e.Cancel = true;
-                    }
-                }
             }
         }
 
