@@ -62,7 +62,7 @@ namespace galteTo
         /// Applied only when the subscription is created or when UpdateSubscription runs. Setting
         /// the property alone does not reach the server.
         /// </summary>
-        private double m_PublishingInterval = 5000000000;
+        private double m_PublishingInterval = 1000;
 
         public MonitoredItemsControl()
         {
