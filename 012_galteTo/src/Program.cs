@@ -104,7 +104,8 @@ namespace galteTo
                                         stLogLevel = stValue.Remove(0, 1);
                                     }
 
-                                    inLogLevel = Convert.ToInt32(stLogLevel, 16);
+                                    try { inLogLevel = Convert.ToInt32(stLogLevel, 16); }
+                                    catch (Exception) { inLogLevel = 1; } // not hexadecimal: default level
 
                                     if (inLogLevel > ValidLogLevel)
                                     {
@@ -115,15 +116,15 @@ namespace galteTo
                                 }
                                 else if (stParameter.Equals(M_LOGPATH))
                                 {
-                                    // A relative path resolves against the current working
-                                    // directory before environment variables are expanded.
-                                    String stLogPath = System.IO.Path.GetFullPath(stValue);
-                                    m_options.stOptLogPath = Environment.ExpandEnvironmentVariables(stLogPath);
+                                    // Environment variables are expanded before a relative path
+                                    // resolves against the current working directory.
+                                    String stLogPath = Environment.ExpandEnvironmentVariables(stValue);
+                                    m_options.stOptLogPath = System.IO.Path.GetFullPath(stLogPath);
                                 }
                                 else if (stParameter.Equals(M_DDECFGXMLFPATH))
                                 {
-                                    String stLogPath = System.IO.Path.GetFullPath(stValue);
-                                    m_options.stOptDPath = Environment.ExpandEnvironmentVariables(stLogPath);
+                                    String stLogPath = Environment.ExpandEnvironmentVariables(stValue);
+                                    m_options.stOptDPath = System.IO.Path.GetFullPath(stLogPath);
                                 }
                             }
                         }
