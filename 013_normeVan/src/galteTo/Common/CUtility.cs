@@ -433,9 +433,9 @@ namespace galteTo.Common
                 {
                     return false;
                 }
-                // Only null, empty and characters from GetInvalidPathChars are rejected; the file
+                // Only null, empty and characters from GetInvalidFileNameChars are rejected; the file
                 // or folder need not exist.
-                return (Path.GetInvalidPathChars().Any(ch => fileName.Contains(ch)) == false);
+                return (Path.GetInvalidFileNameChars().Any(ch => fileName.Contains(ch)) == false);
             }
             catch (Exception )
             {
