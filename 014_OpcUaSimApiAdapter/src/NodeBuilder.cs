@@ -195,7 +195,14 @@ namespace OpcUaSimApi.Adapter
                 {
                     // create a node for the tags to handle arrays, since duplicate tags cannot exist in SIMCA
                     var node = CreateNode(parent, reference);
-                    parent.AddNode(node);
+                    if (parent == null)
+                    {
+                        topLevelNodes.Add(node);
+                    }
+                    else
+                    {
+                        parent.AddNode(node);
+                    }
                     for (var i = 0; i < arrayLength; ++i)
                     {
                         // One tag is made per element. A length of 3 gives indexes 0, 1 and 2, all
@@ -208,7 +215,8 @@ namespace OpcUaSimApi.Adapter
                 {
                     // add a new tag to the parent node if this is a variable.
                     var tag = new Tag(GetUniqueName(parent, reference), tagIO, (NodeId)reference.NodeId);
-                    parent.AddTag(tag);
+                    // With a null parent, meaning a child of the default root, this tag is dropped.
+                    parent?.AddTag(tag);
                 }
             }
             else if (reference.NodeClass == NodeClass.Variable)
