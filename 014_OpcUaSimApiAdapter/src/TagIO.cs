@@ -371,7 +371,7 @@ namespace OpcUaSimApi.Adapter
                 logger?.LogWarningMessage("TagIO.WriteLastObservationWithUAWrite", logMessage);
             }
             // check mandatory!
-            if (result.Count != tagsAndColumns.Count || result.Exists(status => !status.IsGood()))
+            if (result.Count != writeValues.Count || result.Exists(status => !status.IsGood()))
             {
                 logger?.LogWarningMessage("TagIO.WriteLastObservationWithUAWrite", "Status not good for all tags." +
                                           $"\nTags: {Utils.FormatTags(tagsAndColumns)}\nStatus: {string.Join(", ", result)}");
