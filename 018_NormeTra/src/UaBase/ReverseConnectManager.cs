@@ -159,19 +159,22 @@ namespace NormeTra.UaBase
                         m_transportListeners.Remove(url);
 
                         // remove still open connections belonging to this transport listener.
-                        foreach (var group in m_connectionGroups)
+                        lock (m_connectionGroups)
                         {
-                            var connections = new List<IncomingReverseConnection>();
-                            foreach (var connection in group.Value.Connections)
+                            foreach (var group in m_connectionGroups)
                             {
-                                // Only connections that are neither disposed nor disconnected are
-                                // kept; the filtered list replaces the group's list.
-                                if (connection.Connection.State != ConnectionState.Disposed && connection.Connection.State != ConnectionState.Disconnected)
+                                var connections = new List<IncomingReverseConnection>();
+                                foreach (var connection in group.Value.Connections)
                                 {
-                                    connections.Add(connection);
+                                    // Only connections that are neither disposed nor disconnected are
+                                    // kept; the filtered list replaces the group's list.
+                                    if (connection.Connection.State != ConnectionState.Disposed && connection.Connection.State != ConnectionState.Disconnected)
+                                    {
+                                        connections.Add(connection);
+                                    }
                                 }
+                                group.Value.Connections = connections;
                             }
-                            group.Value.Connections = connections;
                         }
                     }
                 }
@@ -402,7 +405,9 @@ namespace NormeTra.UaBase
                         // was stored when it was opened.
                         if (ReferenceEquals(e.Connection, group.Connections[ii].Connection))
                         {
-                            group.Connections.RemoveAt(ii);
+                            var remaining = new List<IncomingReverseConnection>(group.Connections);
+                            remaining.RemoveAt(ii);
+                            group.Connections = remaining;
                             if (TraceBase<TraceStackModuleInfo>.IncludeData) TraceBase<TraceStackModuleInfo>.Data("IncomingReverseConnectionGroup with EndpointUrl {0} not removed.");
                             break;
                         }
