@@ -142,6 +142,7 @@ namespace NormeTra.UaClient.Controls
             // The requested ids are recorded before the connection check so a later Connected
             // event rebuilds with them.
             BrowseTV.Nodes.Clear();
+            m_data = null;
             m_rootId = rootId;
             m_referenceTypeId = referenceTypeId;
 
@@ -516,10 +517,12 @@ namespace NormeTra.UaClient.Controls
                 }
 
                 // select node that user requested.
-                if (m_data != null)
+                if (m_data != null && ReferenceEquals(m_data.Node, state.ParentNode))
                 {
                     // A parked selection resumes only after the last page has arrived.
-                    SelectNode(m_data.References, m_data.Index, m_data.Node.Nodes);
+                    SelectNodeAsyncData data = m_data;
+                    m_data = null;
+                    SelectNode(data.References, data.Index, data.Node.Nodes);
                 }
             }
             catch (Exception e)
