@@ -137,6 +137,7 @@ namespace NormeTra.UaClient.Controls
             {
                 // disable buttons.
                 this.RemoveTrustBTN.Enabled = false;
+                this.m_certificate = null;
 
                 // iterate over selected items.
                 foreach (ICertificate certificate in this.CertificatesCTRL.SelectedCertificates)
