@@ -54,6 +54,7 @@ namespace NormeTra.UaClient.Controls
             try
             {
                 ReferencesLV.Items.Clear();
+                m_browseState = null;
 
                 // Only a local NodeId can be browsed; null or absolute ids clear the view.
                 if (NodeId.IsNull(nodeId) || nodeId.IsAbsolute)
@@ -83,9 +84,11 @@ namespace NormeTra.UaClient.Controls
                 browseContext.ResultMask = (uint)BrowseResultMask.All;
                 browseContext.MaxReferencesToReturn = 0;
 
-                // The issuing session travels as async state, so completion uses it even if
+                // The issuing session travels in the async state, so completion uses it even if
                 // m_session has changed.
-                m_session.BeginBrowse(m_nodeId, browseContext, OnBrowseReferencesComplete, m_session);
+                m_browseState = new BrowseState();
+                m_browseState.Session = m_session;
+                m_session.BeginBrowse(m_nodeId, browseContext, OnBrowseReferencesComplete, m_browseState);
             }
             catch (Exception e)
             {
@@ -105,7 +108,8 @@ namespace NormeTra.UaClient.Controls
             }
 
             // Read before the try so the catch can compare it with the current session.
-            Session session = (Session)result.AsyncState;
+            BrowseState state = (BrowseState)result.AsyncState;
+            Session session = state.Session;
 
             try
             {
@@ -115,7 +119,7 @@ namespace NormeTra.UaClient.Controls
                 List<ReferenceDescription> references = session.EndBrowse(result, out continuationPoint);
 
                 // Results for a replaced session are dropped.
-                if (!object.ReferenceEquals(session, m_session))
+                if (!object.ReferenceEquals(session, m_session) || !object.ReferenceEquals(state, m_browseState))
                 {
                     return;
                 }
@@ -142,7 +146,7 @@ namespace NormeTra.UaClient.Controls
                 {
                     // Each batch is appended and this handler runs again until no continuation
                     // point is returned.
-                    session.BeginBrowseNext(continuationPoint, OnBrowseReferencesComplete, session);
+                    session.BeginBrowseNext(continuationPoint, OnBrowseReferencesComplete, state);
                 }
             }
             catch (Exception e)
@@ -228,6 +232,12 @@ namespace NormeTra.UaClient.Controls
         #region Private Members
         private Session m_session;
         private NodeId m_nodeId;
+        private BrowseState m_browseState;
+
+        private class BrowseState
+        {
+            public Session Session;
+        }
         #endregion
     }
 }
