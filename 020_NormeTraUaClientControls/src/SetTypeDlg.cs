@@ -188,9 +188,9 @@ namespace NormeTra.UaClient.Controls
             { 
             
                 // Validate that the dimensions are valid numbers.
-			    int[] dimensions = GetDimensions();
+			    int[] dimensions = IsScalarCK.Checked ? new int[0] : GetDimensions();
 
-			    // The rank comes only from the parsed dimensions text: an empty list gives Scalar,
+			    // The rank comes only from the dimensions (none when Scalar is checked): an empty list gives Scalar,
 			    // otherwise the count of entries, so "4, 5" gives rank 2.
 			    int valueRank = (dimensions.Length < 1)?ValueRanks.Scalar:dimensions.Length;
 
@@ -202,7 +202,7 @@ namespace NormeTra.UaClient.Controls
                 m_result.UseDefaultOnError = ErrorHandlingCB.SelectedIndex == 0;
 
                 // update data type id.
-                if (m_typeInfo.BuiltInType == BuiltInType.ExtensionObject)
+                if ((BuiltInType)DataTypeCB.SelectedItem == BuiltInType.ExtensionObject)
                 {
                     // For any other type DataTypeId stays null.
                     m_result.DataTypeId = StructureTypeBTN.SelectedNode;
