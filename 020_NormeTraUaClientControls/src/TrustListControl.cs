@@ -457,7 +457,7 @@ namespace NormeTra.UaClient.Controls
                 }
 
                 // A certificate already in a store is moved, which also updates its row. A new one
-                // only gets a grid row from AddCertificate, which changes no store.
+                // gets a grid row from AddCertificate and is then added to its store.
                 if (GetCertificateStatus(certificate.Thumbprint) != 0)
                 {
                     MoveCertificate(certificate, status);
@@ -465,6 +465,7 @@ namespace NormeTra.UaClient.Controls
                 else
                 {
                     AddCertificate(status, certificate);
+                    MoveCertificate(certificate, status);
                 }
 
                 // Commits the row changes so the table keeps no pending edits.
