@@ -136,6 +136,23 @@ namespace Mileria.IndustrialCloud.Tests
         }
 
         [Fact]
+        public async Task AmpersandHashPlusAndPercentStayInTheFolderAndFileNames()
+        {
+            var folder = TenantA + "/share/R&D #1+2%";
+            var blob = folder + "/a&b #1+2%.gx3";
+            Directory.CreateDirectory(cloud.StoredFile(folder));
+            var one = await UploadFileAsync(TenantA, blob, DateTime.UtcNow, cloud.LocalFile("ab.gx3", "one"));
+            await UploadFileAsync(TenantA, blob, one, cloud.LocalFile("ab.gx3", "two"));
+
+            Assert.Equal("two", File.ReadAllText(cloud.StoredFile(blob)));
+            Assert.Equal(blob, Assert.Single((await GetFoldersAsync(TenantA, folder)).Value).PhysicalPath);
+            Assert.Equal("two", File.ReadAllText(await DownloadFileAsync(TenantA, blob, FilePathCollection.GetInstance().TempPath)));
+            var versions = (await GetVersionsAsync(TenantA, blob)).Value;
+            Assert.Equal(2, versions.Length);
+            Assert.Equal("one", File.ReadAllText(await DownloadVersionAsync(TenantA, blob, versions[1].ModifiedDate, Path.Combine(cloud.Root, "local", "ab (1).gx3"))));
+        }
+
+        [Fact]
         public async Task ABadFileNameIsRejected()
         {
             Assert.True(Validator.ValidateFileNameString("plan.gx3"));
