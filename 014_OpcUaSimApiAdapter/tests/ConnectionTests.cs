@@ -58,6 +58,23 @@ namespace OpcUaSimApi.Adapter.Tests
         }
 
         [Fact]
+        public void BuildsNodeTreeFromObjectsWithoutTopLevelNodes()
+        {
+            var configuration = Settings();
+            configuration.TopLevelNodeIds.Clear();
+
+            using (var adapter = new WiredAdapter(new OpcUaConnection(), configuration))
+            {
+                // the children of Objects are the top-level nodes: the array right under Objects gets a node of its own,
+                // the scalar beside it has no node to hold its tag.
+                Assert.Contains(adapter.Nodes, node => node.Name == "Reactor");
+                var feeds = Assert.Single(adapter.Nodes, node => node.Name == "Feeds");
+                Assert.Equal(new[] { "[0]", "[1]" }, feeds.Tags.Select(tag => tag.Name));
+                Assert.DoesNotContain(adapter.Nodes, node => node.Name == "Ambient");
+            }
+        }
+
+        [Fact]
         public void ReadCurrentDataConvertsValues()
         {
             using (var adapter = Open())
