@@ -39,6 +39,27 @@ namespace NormeTra.UaClient.Controls.Tests
         }
 
         [Fact]
+        public void SetTypeDlgReturnsTheScalarAndTypeChosenOverTheOriginal()
+        {
+            // opened for an array of a structure type; the user picks a scalar Double.
+            using (SetTypeDlg dialog = new SetTypeDlg())
+            using (Ui.Answer<SetTypeDlg>(form => true, form =>
+            {
+                Ui.Find<ComboBox>(form, "DataTypeCB").SelectedItem = BuiltInType.Double;
+                Ui.Find<CheckBox>(form, "IsScalarCK").Checked = true;
+                Ui.Click(form, "OK");
+            }))
+            {
+                SetTypeDlg.SetTypeResult result = dialog.ShowDialog(new TypeInfo(BuiltInType.ExtensionObject, 1), new[] { 3 }, new NodeId(3001, 2), true);
+
+                Assert.Equal(BuiltInType.Double, result.TypeInfo.BuiltInType);
+                Assert.Equal(ValueRanks.Scalar, result.TypeInfo.ValueRank);
+                Assert.Empty(result.ArrayDimensions);
+                Assert.Null(result.DataTypeId);
+            }
+        }
+
+        [Fact]
         public void EventFilterDlgBuildsClausesFromDroppedNodes()
         {
             ReferenceDescription type = Reference(58, 0, "BaseObjectType", NodeClass.ObjectType);
