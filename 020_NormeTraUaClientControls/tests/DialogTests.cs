@@ -159,6 +159,34 @@ namespace NormeTra.UaClient.Controls.Tests
         }
 
         [Fact]
+        public void CertificatesDlgReturnsNoCertificateOnceTheSelectionIsCleared()
+        {
+            string folder = Path.Combine(Path.GetTempPath(), "certificates-" + Guid.NewGuid().ToString("N"));
+            DefaultSecurityProvider provider = new DefaultSecurityProvider();
+
+            try
+            {
+                provider.CreateCertificateFactory().CreateCertificate(folder, new CreateCertificateSettings { CommonName = "Dropped", KeySize = 1024 });
+
+                using (CertificatesDlg dialog = new CertificatesDlg())
+                using (Ui.Answer<CertificatesDlg>(form => true, form =>
+                {
+                    ListViewItem item = Ui.FindAll<ListView>(form).Single().Items.Cast<ListViewItem>().Single();
+                    item.Selected = true;
+                    item.Selected = false;
+                    Ui.Click(form, "OK");
+                }))
+                {
+                    Assert.Null(dialog.ShowDialog(provider, SecurityUtils.CreateStore(provider, folder, false, true), false, "Choose"));
+                }
+            }
+            finally
+            {
+                Directory.Delete(folder, true);
+            }
+        }
+
+        [Fact]
         public void CertificateStoresDlgFindsTheDirectoryStoreOfAPath()
         {
             InDataFolder((folder, provider) =>
