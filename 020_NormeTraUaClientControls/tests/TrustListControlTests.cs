@@ -78,6 +78,34 @@ namespace NormeTra.UaClient.Controls.Tests
             }
         }
 
+        [Fact]
+        public void TrustListControlImportsANewCertificateFileIntoTheTrustedStore()
+        {
+            ApplicationInstance application = new ApplicationInstance { TrustedStore = CreateStore("trusted"), IssuerStore = CreateStore("issuers") };
+            ICertificate peer = new DefaultSecurityProvider().CreateCertificateFactory().CreateCertificate(
+                Path.Combine(m_folder, "peer"), new CreateCertificateSettings { CommonName = "Peer", KeySize = 1024 });
+            string file = Path.Combine(m_folder, "peer.der");
+            File.WriteAllBytes(file, peer.GetRawData(false));
+
+            TrustListControl control = new TrustListControl();
+            control.Initialize(application);
+
+            // the file dialog (Mono's is a form) is given the file's path in its editable box.
+            using (Ui.Answer<Form>(form => form.Text == "Open", form =>
+            {
+                Ui.FindAll<ComboBox>(form).Single(box => box.DropDownStyle == ComboBoxStyle.DropDown).Text = file;
+                Ui.Click(form, "Open");
+            }))
+            {
+                MenuItem(control, "ImportMenuItem").PerformClick();
+            }
+
+            Assert.NotNull(application.TrustedStore.Find(peer.Thumbprint, false));
+            DataGridView grid = Ui.Find<DataGridView>(control, "CertificatesGridView");
+            Assert.Equal(Trusted, Convert.ToInt32(((DataView)grid.DataSource).Cast<DataRowView>().Single().Row["Status"]));
+            control.Dispose();
+        }
+
         private static ToolStripMenuItem MenuItem(TrustListControl control, string name)
         {
             return (ToolStripMenuItem)typeof(TrustListControl).GetField(name, BindingFlags.NonPublic | BindingFlags.Instance).GetValue(control);
