@@ -39,6 +39,27 @@ namespace NormeTra.UaClient.Controls.Tests
         }
 
         [Fact]
+        public void SetTypeDlgReturnsTheScalarAndTypeChosenOverTheOriginal()
+        {
+            // opened for an array of a structure type; the user picks a scalar Double.
+            using (SetTypeDlg dialog = new SetTypeDlg())
+            using (Ui.Answer<SetTypeDlg>(form => true, form =>
+            {
+                Ui.Find<ComboBox>(form, "DataTypeCB").SelectedItem = BuiltInType.Double;
+                Ui.Find<CheckBox>(form, "IsScalarCK").Checked = true;
+                Ui.Click(form, "OK");
+            }))
+            {
+                SetTypeDlg.SetTypeResult result = dialog.ShowDialog(new TypeInfo(BuiltInType.ExtensionObject, 1), new[] { 3 }, new NodeId(3001, 2), true);
+
+                Assert.Equal(BuiltInType.Double, result.TypeInfo.BuiltInType);
+                Assert.Equal(ValueRanks.Scalar, result.TypeInfo.ValueRank);
+                Assert.Empty(result.ArrayDimensions);
+                Assert.Null(result.DataTypeId);
+            }
+        }
+
+        [Fact]
         public void EventFilterDlgBuildsClausesFromDroppedNodes()
         {
             ReferenceDescription type = Reference(58, 0, "BaseObjectType", NodeClass.ObjectType);
@@ -129,6 +150,34 @@ namespace NormeTra.UaClient.Controls.Tests
                 {
                     ICertificate chosen = dialog.ShowDialog(provider, SecurityUtils.CreateStore(provider, folder, false, true), false, "Choose");
                     Assert.Equal(certificate.Thumbprint, chosen.Thumbprint);
+                }
+            }
+            finally
+            {
+                Directory.Delete(folder, true);
+            }
+        }
+
+        [Fact]
+        public void CertificatesDlgReturnsNoCertificateOnceTheSelectionIsCleared()
+        {
+            string folder = Path.Combine(Path.GetTempPath(), "certificates-" + Guid.NewGuid().ToString("N"));
+            DefaultSecurityProvider provider = new DefaultSecurityProvider();
+
+            try
+            {
+                provider.CreateCertificateFactory().CreateCertificate(folder, new CreateCertificateSettings { CommonName = "Dropped", KeySize = 1024 });
+
+                using (CertificatesDlg dialog = new CertificatesDlg())
+                using (Ui.Answer<CertificatesDlg>(form => true, form =>
+                {
+                    ListViewItem item = Ui.FindAll<ListView>(form).Single().Items.Cast<ListViewItem>().Single();
+                    item.Selected = true;
+                    item.Selected = false;
+                    Ui.Click(form, "OK");
+                }))
+                {
+                    Assert.Null(dialog.ShowDialog(provider, SecurityUtils.CreateStore(provider, folder, false, true), false, "Choose"));
                 }
             }
             finally
