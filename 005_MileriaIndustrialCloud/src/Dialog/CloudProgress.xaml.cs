@@ -140,9 +140,9 @@ namespace Mileria.IndustrialCloud.Dialog
         {
             // Window_Closing always cancels, so it is unhooked first; without this, Close would
             // have no effect.
-            Closing -= Window_Closing;
             base.Dispatcher.Invoke(delegate
             {
+                Closing -= Window_Closing;
                 base.Close();
             });
         }
