@@ -182,8 +182,8 @@ Public Class GenericOrders
             ' The key of an order node is the order ID as text.
             SelectAutoOrder(CInt(tvAutoOrders.SelectedNode.Name))
             disableDisplay()
-            bttEdit.Enabled = True
-            bttDelOrder.Enabled = True
+            bttEdit.Enabled = Main.ActualUserRights >= 2
+            bttDelOrder.Enabled = Main.ActualUserRights >= 2
         End If
 
 
