@@ -63,9 +63,9 @@ Public Class ShowBuffer
 
         genTreeview()
 
-        ' This runs after the rights check, so at this point the tree alone decides whether Load
-        ' and Save are enabled.
-        If tvBuffers.Nodes.Count > 0 Then
+        ' This runs after the rights check, so the rights are checked here again: Load and Save
+        ' need buffers in the tree and rights above 0.
+        If tvBuffers.Nodes.Count > 0 And Main.ActualUserRights > 0 Then
             bttLoad.Enabled = True
             bttSave.Enabled = True
         Else
@@ -233,8 +233,8 @@ Public Class ShowBuffer
                 End Try
             End If
 
-            bttLoad.Enabled = True
-            bttSave.Enabled = True
+            bttLoad.Enabled = Main.ActualUserRights > 0
+            bttSave.Enabled = Main.ActualUserRights > 0
         Else
             '---------- wenn eine Rscource ausgesucht ist  ------------
 
