@@ -328,8 +328,8 @@ Public Class ShowActualOrders
                     FinishStepToolStripMenuItem.Enabled = False
                     FinishStepWithErrorToolStripMenuItem.Enabled = False
                 Else
-                    ' Any other colour keeps Start available for positions but hides it for
-                    ' orders.
+                    ' With rights of at least 2, any other colour keeps Start available for
+                    ' positions but hides it for orders.
                     If tvOrder.SelectedNode.Parent Is Nothing And Main.ActualUserRights >= 2 Then
                         StartStepToolStripMenuItem.Enabled = False
                         StartStepToolStripMenuItem.Visible = False
@@ -464,11 +464,13 @@ Public Class ShowActualOrders
         Select Case Main.ActualUserRights
             Case 0 ' no rights
                 DisableComponents()
+                StartStepToolStripMenuItem.Enabled = False
                 ResetOrderToolStripMenuItem.Enabled = False
                 FinishStepToolStripMenuItem.Enabled = False
                 FinishStepWithErrorToolStripMenuItem.Enabled = False
             Case 1 ' restricted rights
                 EnableComponents()
+                StartStepToolStripMenuItem.Enabled = False
                 ResetOrderToolStripMenuItem.Enabled = False
                 FinishStepToolStripMenuItem.Enabled = False
                 FinishStepWithErrorToolStripMenuItem.Enabled = False
