@@ -87,6 +87,7 @@ Public Class ShowUtilities
 
     Private Sub DisableComponents()
         ClearToolStripMenuItem.Enabled = False
+        EditToolStripMenuItem1.Enabled = False
     End Sub
 
     Private Sub EnableComponents()
