@@ -32,7 +32,7 @@ Public Class EditPNoGroups
         If getData IsNot Nothing Then
             chkSelectedParts()
         End If
-        If getGroupId.ToString <> "" Then
+        If getGroupId <> 0 Then
             txtDescription.Text = getDescription
             txtGrpId.Text = getGroupId
             txtGrpId.Enabled = False
