@@ -365,11 +365,13 @@ Public Class Main
                 pic = Image.FromFile("Pictures/Default/Empty.png")
             End Try
             Dim picResized As Image = Tools.PicResizeByHeight(pic, 40)
-            ' Expects a row in dtMachineStates for each resource. Only the picture and name are
-            ' refreshed; the state images are kept.
+            ' Only the picture and name of a resource with a row in dtMachineStates are refreshed;
+            ' the state images are kept. A resource added after the start has no row and is skipped.
             Dim dtRows() As DataRow = dtMachineStates.Select("ID=" & dtRow.Item("ResourceID"))
-            dtRows(0).Item("Picture") = picResized
-            dtRows(0).Item("Name") = dtRow.Item("ResourceName")
+            If dtRows.Length > 0 Then
+                dtRows(0).Item("Picture") = picResized
+                dtRows(0).Item("Name") = dtRow.Item("ResourceName")
+            End If
         Next
 
     End Sub
