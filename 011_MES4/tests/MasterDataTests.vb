@@ -186,4 +186,22 @@ Public Class MasterDataTests
             Assert.Empty(W.Boxes)
         End Using
     End Sub
+
+    <Fact>
+    Public Sub GroupDialogTakesTheIdOfANewGroup()
+        Using W As New MainWindow
+            Dim Taken As Object() = W.Run(Function()
+                                              Using Dialog As New MES4.EditPNoGroups(Nothing, 0, "")
+                                                  Dialog.Show()
+                                                  Dim Open As Boolean = Dialog.txtGrpId.Enabled
+                                                  Dialog.txtGrpId.Text = "7"
+                                                  Dialog.txtDescription.Text = "Covers"
+                                                  Dialog.bttOk.PerformClick()
+                                                  Return New Object() {Open, Dialog.SendId, Dialog.SendDescription}
+                                              End Using
+                                          End Function)
+            Assert.Equal(New Object() {True, 7, "Covers"}, Taken)
+            Assert.Empty(W.Boxes)
+        End Using
+    End Sub
 End Class
