@@ -285,7 +285,7 @@ Public Class MeasuredCharts
         If valuediff >= ralfaktor Then
             iv = valuediff / ralfaktor
         ElseIf valuediff > 1 Then
-            iv = valuediff '1=2 ansonsten kommt 0 raus und das gibt fehler beim draus teilen
+            iv = 1 '1=2 ansonsten kommt 0 raus und das gibt fehler beim draus teilen
         Else
             iv = 2 'auf alle fälle 2 weil hoher churn zu range =2 nicht genug, unmöglich das valuepunkte auf einen punkt fallen
         End If
@@ -312,8 +312,8 @@ Public Class MeasuredCharts
             rangedata2 = rangedata2 + iv
             i = i + 1
         End While
-        '-iv/2 sorgt dafür dass der erste pos auch genommen wird
-        Dim xpos As Integer = rangedata1pos - iv / 2 'non reversed (Ideal 7500)
+        ' The first bin is centred half a width above the lower edge, so the bins reach allMax.
+        Dim xpos As Integer = rangedata1pos + iv / 2 'non reversed (Ideal 7500)
 
         ' Writes i + 1 bins spaced iv apart, starting at xpos. Middle, Low and High are repeated
         ' in every row, and GenChart2 reads them from row 0.
