@@ -204,6 +204,8 @@ Public Class NewCustomerPos
                     Dim ImageBig As Image
                     Try
                         ImageBig = newilmagelist.Images(Value.ToString)
+                        ' A tool number without a picture is no key of the list, which gives Nothing.
+                        If ImageBig Is Nothing Then ImageBig = Image.FromFile("Pictures/Default/empty.png")
                     Catch ex As Exception
                         ImageBig = Image.FromFile("Pictures/Default/empty.png")
                     End Try
