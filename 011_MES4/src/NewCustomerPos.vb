@@ -282,7 +282,7 @@ Public Class NewCustomerPos
 
         _ChangeableParameters = dtChangeableParameter
         _PNo = cbPart.SelectedValue
-        _Quantity = txtQuantity.Text
+        _Quantity = Val(txtQuantity.Text)
         Me.Close()
     End Sub
 

@@ -45,7 +45,7 @@ Public Class NewProdPos
 
     Private Sub bttOk_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles bttOk.Click
         _PNo = CInt(cbPart.SelectedValue)
-        _Quantity = CInt(txtQuantity.Text)
+        _Quantity = CInt(Val(txtQuantity.Text))
         Me.Close()
     End Sub
 
