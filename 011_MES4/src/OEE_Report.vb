@@ -177,8 +177,8 @@ Public Class OEE_Report
             Dim timeSpanAuto As TimeSpan = New System.TimeSpan(0, 0, 0, AutomaticSeconds)
             Dim availability As Decimal = Nothing
             ' Availability is the share of the whole range spent in automatic mode. Example: 3000
-            ' s of a 3600 s range gives 0.833. The range must be longer than zero seconds.
-            availability = timeSpanAuto.TotalSeconds / timeSpanAll.TotalSeconds
+            ' s of a 3600 s range gives 0.833. A range of zero seconds gives 0.
+            If timeSpanAll.TotalSeconds <> 0 Then availability = timeSpanAuto.TotalSeconds / timeSpanAll.TotalSeconds
 
             Dim prekresekSart As Integer = 0 ' --- pocet povych clanku z dane doby
             Dim prekresekEnd As Integer = 0 ' --- pocet uplne spatnych clanku z dane doby
