@@ -84,6 +84,8 @@ Public Class Options
         defaultBinPath = Application.StartupPath & "\InitData"
         ofdStartupWindows.InitialDirectory = defaultBinPath
         ofdStartupWindows.Filter = " (*.xml)|*.xml"
+        ' The dialog restores the current directory on closing: Ok writes Configuration\Config.xml relative to it.
+        ofdStartupWindows.RestoreDirectory = True
 
         If ofdStartupWindows.ShowDialog() <> DialogResult.OK Then
             Exit Sub
