@@ -5,13 +5,13 @@ Public Class PlanedResourcesGantt
     Private Sub PlanedResourcesGantt_Load(sender As Object, e As EventArgs) Handles Me.Load
 
         LoadData()
-        ' Index 0 then holds the earliest start and the latest end. If no step has ONo > 0, this
-        ' throws.
+        ' Index 0 then holds the earliest start and the latest end. If no step has ONo > 0, the
+        ' chart keeps its default dates.
         Dim rowsMin = dtSteps.Select("ONo > 0", "PlanedStart ASC")
         Dim rowsMax = dtSteps.Select("ONo > 0", "PlanedEnd DESC")
         With GanttChart1
-            .FromDate = CType(rowsMin(0)("PlanedStart"), Date)
-            .ToDate = CType(rowsMax(0)("PlanedEnd"), Date)
+            If rowsMin.Count > 0 Then .FromDate = CType(rowsMin(0)("PlanedStart"), Date)
+            If rowsMax.Count > 0 Then .ToDate = CType(rowsMax(0)("PlanedEnd"), Date)
 
             Dim ChartBarList As New List(Of BarInformation)
             Dim zS = 0
