@@ -99,6 +99,20 @@ Public Class ChartFormTests
     End Sub
 
     <Fact>
+    Public Sub OeeReportOfARangeWithoutLengthChartsNoFactor()
+        WithForm(Of MES4.OEE_Report)("OEE",
+            Sub(W, Form)
+                Form.dtStart.Value = HourStart
+                Form.dtEnd.Value = HourStart
+                Form.bttLoad.PerformClick()
+                SelectResource(Form.dgvOeeReport, 2)
+                For Each Factor As String In {"Availability", "Efficiency", "Quality", "OEE"}
+                    Assert.Equal(0, YValues(Form.chOEE, Factor).Single())
+                Next
+            End Sub)
+    End Sub
+
+    <Fact>
     Public Sub SpcChartsTheMeasuredDepthsAgainstTheLimitsOfTheChartDefinition()
         WithForm(Of MES4.MeasuredCharts)("SPC",
             Sub(W, Form)
@@ -110,12 +124,13 @@ Public Class ChartFormTests
                 Assert.Equal(New Double() {8, 8, 8, 8}, YValues(Form.chTime, "Lower Limit"))
                 Assert.Equal(New Double() {10, 10, 10, 10}, YValues(Form.chTime, "Default Value"))
                 Assert.Equal(HourStart.AddMinutes(5).ToOADate(), Form.chTime.Series("Values").Points.Min(Function(p) p.XValue), 9)
-                ' Bins 3 wide at 4, 7 and 10 (default 10): 9 counts at 7, 10, 10 and 12 at 10; each bin is drawn
-                ' from its left to its right edge. Limits and default stand 10 % above the highest bin.
-                Assert.Equal(New Double() {0, 0, 1, 1, 3, 3}, YValues(Form.chGauss, "Parts"))
-                Assert.Equal(New Double() {2, 6, 5, 9, 8, 12}, Form.chGauss.Series("Parts").Points.Select(Function(p) p.XValue))
+                ' The range of 3 is below the 5 bins that 4 steps aim at: bins 2 wide at 8, 10 and 12 (default 10),
+                ' 9 counts at 8, 10 and 10 at 10, 12 at 12; each bin is drawn from its left to its right edge. Limits
+                ' and default stand 10 % above the highest bin.
+                Assert.Equal(New Double() {1, 1, 2, 2, 1, 1}, YValues(Form.chGauss, "Parts"))
+                Assert.Equal(New Double() {7, 9, 9, 11, 11, 13}, Form.chGauss.Series("Parts").Points.Select(Function(p) p.XValue))
                 For Each Marker As String() In {New String() {"Default", "10"}, New String() {"Low Limit", "8"}, New String() {"Upper Limit", "13"}}
-                    Assert.Equal(New Double() {3.3}, YValues(Form.chGauss, Marker(0)))
+                    Assert.Equal(New Double() {2.2}, YValues(Form.chGauss, Marker(0)))
                     Assert.Equal(CDbl(Marker(1)), Form.chGauss.Series(Marker(0)).Points(0).XValue)
                 Next
             End Sub)
