@@ -2,8 +2,9 @@ Imports MES4.Tests.MainWindow
 
 ''' <summary>
 ''' Orders made through Main's windows and menus: new customer and production orders, planned,
-''' numbered, released and shown among the current orders; a parameter picked in the picker; planned
-''' orders deleted and exported; the disposition; the cyclic generic orders.
+''' numbered, released and shown among the current orders; a parameter or a tool picked in the picker;
+''' a position's quantity cleared; the planned resources' Gantt; planned orders deleted and exported;
+''' the disposition; the cyclic generic orders.
 ''' </summary>
 Public Class OrderTests
     ''' <summary>Deletes the orders that have positions of this work plan (made by the test that owns it).</summary>
@@ -98,6 +99,81 @@ Public Class OrderTests
         Finally
             Sql("UPDATE tblStepParameterDef SET QueryChooseParameter = NULL WHERE WPNo = 2")
         End Try
+    End Sub
+
+    <Fact>
+    Public Sub ToolWithoutPictureIsTakenFromThePicker()
+        ' The depth is offered as a tool (value type 3) picked from the operations: no part has the number 510,
+        ' so the tool has no picture.
+        Sql("UPDATE tblOperationParameter SET ValueType = 3 WHERE OpNo = 510 AND ParameterNo = 1")
+        Sql("UPDATE tblStepParameterDef SET QueryChooseParameter = 'SELECT OpNo AS ValueMember, Description AS DisplayMember FROM tblOperation WHERE OpNo = 510' WHERE WPNo = 2")
+        Try
+            Using W As New MainWindow
+                Dim Closed As Boolean
+                Dim ONo As Integer = PlanOrder(W, "CustomerOrder", 20,
+                    Sub(Dialog)
+                        Dim Parameters As DataGridView = CType(Dialog.Controls.Find("dgvParameter", True)(0), DataGridView)
+                        GetType(DataGridView).GetMethod("OnCellClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(Parameters, {New DataGridViewCellEventArgs(2, 0)})
+                        Dim Picker As MES4.getPart = Application.OpenForms.OfType(Of MES4.getPart)().Single()
+                        Picker.lvParts.Items(0).Selected = True
+                        Closed = Picker.IsDisposed
+                        If Not Closed Then Picker.Close()
+                    End Sub)
+                Assert.True(Closed, "the picker stays open")
+                Assert.Equal({510, 510}, Sql("SELECT Parameter FROM tblStepParameter WHERE ONo = " & ONo & " AND StepNo = 20").Rows.Cast(Of DataRow).Select(Function(r) CInt(r("Parameter"))))
+                Assert.Empty(W.Boxes)
+            End Using
+        Finally
+            Sql("UPDATE tblStepParameterDef SET QueryChooseParameter = NULL WHERE WPNo = 2")
+            Sql("UPDATE tblOperationParameter SET ValueType = 1 WHERE OpNo = 510 AND ParameterNo = 1")
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub PositionWithTheQuantityClearedAddsNothing()
+        ' Ok with the quantity box cleared adds no position, as Cancel does.
+        Using W As New MainWindow
+            For Each Node As String In {"ProdOrder", "CustomerOrder"}
+                Dim Thrown As Exception = Nothing
+                W.OpenNode(Node)
+                W.Dialog = Sub(Dialog)
+                               Try
+                                   Dialog.Controls.Find("txtQuantity", True)(0).Text = ""
+                                   CType(Dialog.Controls.Find("bttOk", True)(0), Button).PerformClick()
+                               Catch ex As Exception
+                                   Thrown = ex
+                                   Dialog.Close()
+                               End Try
+                           End Sub
+                Assert.Equal(0, W.Run(Function()
+                                          Dim OrderForm As Form = W.Form.ActiveMdiChild
+                                          CType(OrderForm.Controls.Find("bttAddPosition", True)(0), Button).PerformClick()
+                                          Return CType(OrderForm.Controls.Find("tvOrder", True)(0), TreeView).Nodes.Count
+                                      End Function))
+                Assert.Null(Thrown)
+                W.Run(Sub() W.Form.ActiveMdiChild.Close())
+            Next
+            Assert.Empty(W.Boxes)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub PlannedResourcesGanttShowsWithNoStepPlanned()
+        ' The orders other tests left open are deleted: no step is planned.
+        For Each Table As String In {"tblStepParameter", "tblStep", "tblOrderPos", "tblOrder"}
+            Sql("DELETE FROM " & Table & " WHERE ONo > 0")
+        Next
+        Using W As New MainWindow
+            ' Shown as planning's Gantt button (hidden in its window) shows it.
+            Assert.True(W.Run(Function()
+                                  Dim Gantt As MES4.PlanedResourcesGantt = MES4.My.MyProject.Forms.PlanedResourcesGantt
+                                  Gantt.Show()
+                                  Dim Shown As Boolean = Gantt.Visible
+                                  Gantt.Close()
+                                  Return Shown
+                              End Function))
+            Assert.Empty(W.Boxes)
+        End Using
     End Sub
 
     <Fact>
