@@ -43,4 +43,20 @@ Public Class MainLoadTests
             Assert.Empty(W.Boxes)
         End Using
     End Sub
+
+    <Fact>
+    Public Sub ReloadWithAResourceAddedAfterTheStartKeepsRunning()
+        Dim ID As Integer = CInt(Sql("SELECT Max(ResourceID) AS LastID FROM tblResource").Rows(0)("LastID")) + 1
+        Using W As New MainWindow
+            ' Added after the start, as the DB viewer or another station adds it.
+            Sql("INSERT INTO tblResource (ResourceID, ResourceName, Description, PlcType, IP, Picture) VALUES (" & ID & ", 'Press', 'Press station', 1, '127.0.0.1', '')")
+            Try
+                W.Run(Sub() W.Form.ReloadToolStripMenuItem.PerformClick())
+                W.Close()
+                Assert.Empty(W.Boxes)
+            Finally
+                Sql("DELETE FROM tblResource WHERE ResourceID = " & ID)
+            End Try
+        End Using
+    End Sub
 End Class
