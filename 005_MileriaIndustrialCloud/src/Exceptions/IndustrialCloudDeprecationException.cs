@@ -11,8 +11,11 @@ namespace Mileria.IndustrialCloud.Exceptions {
         /// </summary>
         private static bool shown = false;
         private readonly string expairedDate;
-        public IndustrialCloudDeprecationException(string expairedDate,  HttpStatusCode code = HttpStatusCode.Gone, bool showMessage = false) : base(code, showMessage) { 
+        public IndustrialCloudDeprecationException(string expairedDate,  HttpStatusCode code = HttpStatusCode.Gone, bool showMessage = false) : base(code) { 
             this.expairedDate = expairedDate;
+            if (showMessage) {
+                ShowMessageBox();
+            }
         }
         public override string GetErrorMessage() {
             return string.IsNullOrEmpty(expairedDate) ? Properties.Resources.DescriptionExpired : string.Format(Properties.Resources.DescriptionExpiredSoon, expairedDate);
