@@ -215,7 +215,7 @@ Partial Public Class Fifo
             Dim AWListe As Integer = drSqlParameter(0)("QueryParameterList")
             If AWListe > 0 Then
                 ' Records are stepped through the same way as in PCToSiemens, but over the
-                ' received data length. Only Type 1 and Type 2 rows copy bytes or advance p.
+                ' received data length.
                 For p As Integer = 0 To SiemensData.Data.Length - 1
                     Dim qParaAddr As Integer = p
                     Dim qPara() As DataRow = dtSQLParameter.Select("ParameterListId =" & AWListe)
@@ -236,9 +236,17 @@ Partial Public Class Fifo
                                 End If
                                 p += 1
                             Next
+                        ElseIf iType = 3 OrElse iType = 4 Then
+                            ' A string (StringLength + 2 bytes) or an Int8 (eight bytes) is copied in order with no swap.
+                            For k As Integer = 0 To If(iType = 3, pr("StringLength") + 1, 7)
+                                If InRange(PcData.Data, qParaAddr + Address + k) AndAlso InRange(SiemensData.Data, qParaAddr + k + Address) Then
+                                    PcData.Data(qParaAddr + Address + k) = SiemensData.Data(qParaAddr + k + Address)
+                                End If
+                                p += 1
+                            Next
                         End If
                     Next
-                    p -= 1
+                    If p > qParaAddr Then p -= 1
                 Next
             End If
         End If
