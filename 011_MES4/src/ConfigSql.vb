@@ -384,7 +384,7 @@ Public Class ConfigSql
             pc.SqlCommand("DELETE * FROM tblSqlQueryParameter WHERE ParameterListId=" & iParId)
 
             'Insert the new list
-            For Each dtRow As DataRow In dtParameters.Rows
+            For Each dtRow As DataRow In dtParameters.Select()
                 pc.SqlCommand("INSERT INTO tblSqlQueryParameter(" & _
                               "ParameterId, " & _
                               "ParameterListId, " & _
