@@ -9,6 +9,7 @@ Public Class EditSqlQuery
     Private Sub TblSqlQueryBindingNavigatorSaveItem_Click(sender As System.Object, e As System.EventArgs) Handles TblSqlQueryBindingNavigatorSaveItem.Click
         Me.Validate()
         Me.TblSqlQueryBindingSource.EndEdit()
+        Me.TableAdapterManager.UpdateAll(Me.ZalleviaMESDataSet)
     End Sub
 
     Private Sub dgvSqlQuery_CellClick(sender As Object, e As DataGridViewCellEventArgs) Handles dgvSqlQuery.CellClick
