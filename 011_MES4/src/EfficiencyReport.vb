@@ -127,14 +127,14 @@ Public Class EfficiencyReport
             'Calculate Duration Time of each States. drCurrentMachineReport() contains the list of entries
             If drCurrentMachineReport.Count > 0 Then 'if there is history report...
                 Dim timecnt As Integer = 0
-                Dim prevtime As Date = Nothing
+                Dim prevtime As Date = EndTime
                 ' Example: EndTime is 10:00, with an entry at 09:50 that has Busy set and an entry
                 ' at 09:20 that has Automatic set. The first pass adds 600 s to ae(2) and the
                 ' second adds 1800 s to ae(0). If one entry has several flags set, each of them
                 ' receives the full span.
                 For Each dr As DataRow In drCurrentMachineReport
                     'Is first run? If yes, the timespan from n-1 to now will be added to ae()
-                    If timecnt = 0 Then
+                    If timecnt = 0 And drCurrentMachineReport.Count > 1 Then
                         Dim time As Date = CDate(dr("TimeStamp"))
                         Dim result As TimeSpan = EndTime - time
                         'for each column of the datatable a column will be added to ae()
@@ -147,7 +147,7 @@ Public Class EfficiencyReport
                             End If
                         Next
                         'IF its the n-x time
-                    ElseIf timecnt > 0 And timecnt < drCurrentMachineReport.Count Then
+                    ElseIf timecnt > 0 And timecnt < drCurrentMachineReport.Count - 1 Then
                         Dim time As Date = CDate(dr("TimeStamp"))
                         Dim result As TimeSpan = prevtime - time
                         'for each column of the datatable a column will be added to ae()
@@ -157,7 +157,7 @@ Public Class EfficiencyReport
                                 ae(column - 2) += result.TotalSeconds
                             End If
                         Next
-                    ElseIf timecnt = drCurrentMachineReport.Count Then
+                    ElseIf timecnt = drCurrentMachineReport.Count - 1 Then
                         Dim time As Date = CDate(dr("TimeStamp"))
                         Dim result As TimeSpan = prevtime - time
                         'for each column of the datatable a column will be added to ae()
@@ -169,11 +169,11 @@ Public Class EfficiencyReport
                         Next
                         prevtime = CDate(dr("TimeStamp"))
                         result = prevtime - StartTime
-                        Dim dtAdditionalReportRecord As DataTable = dbcmd.SqlCommand("SELECT TOP 1 tblMachineReport.*, tblMachineReport.ResourceID FROM tblMachineReport WHERE (((tblMachineReport.TimeStamp)<=Now()) AND ((tblMachineReport.ResourceID)=" & dr("ID") & ")) ORDER BY tblMachineReport.TimeStamp DESC;")
+                        Dim dtAdditionalReportRecord As DataTable = dbcmd.SqlCommand("SELECT TOP 1 tblMachineReport.*, tblMachineReport.ResourceID FROM tblMachineReport WHERE (((tblMachineReport.TimeStamp)<#" & startTimeformatted & "#) AND ((tblMachineReport.ResourceID)=" & ResourceID & ")) ORDER BY tblMachineReport.TimeStamp DESC;")
                         'for each column of the datatable a column will be added to ae()
                         For column = 2 To dtMachineReport.Columns.Count - 1
                             'if true, the current active property will be added to ae() with the calculated timespan
-                            If dtAdditionalReportRecord(0)(column) Then
+                            If dtAdditionalReportRecord(0) IsNot Nothing AndAlso dtAdditionalReportRecord(0)(column) Then
                                 ae(column - 2) += result.TotalSeconds
                             End If
                         Next

@@ -125,26 +125,26 @@ Public Class OEE_Report
             If drMachines.Count > 0 Then ' --- pokud nyní existuje v tabulce tblMachineReport pro daný stroj stav
 
                 Dim counter As Integer = 0
-                Dim lastTimeStamp As Date = Nothing ' --- pokud je lastTimeStamp=Default, pak se jedná o poslední možný záznam v časovém období
+                Dim lastTimeStamp As Date = EndDTime ' --- nejnovější záznam v časovém období platí až do jeho konce
 
                 For Each rowReport As DataRow In drMachines
                     ' The newest record runs up to the end picker. Example: end 10:00, newest
                     ' record 09:40 in automatic mode, so 1200 s are added.
-                    If counter = 0 Then
+                    If counter = 0 And drMachines.Count > 1 Then
                         Dim forTimeStamp As Date = CDate(rowReport("TimeStamp"))
                         Dim timeDifference As TimeSpan = CDate(dtEnd.Text) - forTimeStamp
 
                         If CBool(rowReport("AutomaticMode")) Then
                             AutomaticSeconds += timeDifference.TotalSeconds
                         End If
-                    ElseIf 0 < counter And counter < drMachines.Count Then
+                    ElseIf 0 < counter And counter < drMachines.Count - 1 Then
                         Dim beforeTimeStamp As Date = CDate(rowReport("TimeStamp"))
                         Dim timeDifference As TimeSpan = lastTimeStamp - beforeTimeStamp
                         If CBool(rowReport("AutomaticMode")) Then
                             AutomaticSeconds += timeDifference.TotalSeconds
                         End If
 
-                    ElseIf counter = drMachines.Count Then
+                    ElseIf counter = drMachines.Count - 1 Then
 
                         Dim beforeTimeStamp As Date = CDate(rowReport("TimeStamp"))
                         Dim timeDifference As TimeSpan = lastTimeStamp - beforeTimeStamp
@@ -157,12 +157,12 @@ Public Class OEE_Report
                         Dim forTimeStamp As Date = CDate(dtStart.Text)
                         timeDifference = lastTimeStamp - forTimeStamp
 
-                        SqlCommand.SqlCommand("SELECT TOP 1 tblMachineReport.*, tblMachineReport.ResourceID " &
+                        Dim dtBefore As DataTable = SqlCommand.SqlCommand("SELECT TOP 1 tblMachineReport.*, tblMachineReport.ResourceID " &
                               "FROM tblMachineReport " &
-                              "WHERE (((tblMachineReport.TimeStamp)<=Now()) AND ((tblMachineReport.ResourceID)=" & rowReport("ID") & ")) " &
+                              "WHERE (((tblMachineReport.TimeStamp)<#" & StartDTSql & "#) AND ((tblMachineReport.ResourceID)=" & ResourceID & ")) " &
                               "ORDER BY tblMachineReport.TimeStamp DESC;")
 
-                        If CBool(rowReport("AutomaticMode")) Then
+                        If dtBefore(0) IsNot Nothing AndAlso CBool(dtBefore(0)("AutomaticMode")) Then
                             AutomaticSeconds += timeDifference.TotalSeconds
                         End If
                     End If
