@@ -1,5 +1,6 @@
 Imports System.Data.SqlClient
 Imports System.Data.Odbc
+Imports System.Text.RegularExpressions
 Public Class DbCommand
 
     Dim Con As OdbcConnection
@@ -229,10 +230,18 @@ Public Class DbCommand
 
     ''' <summary>
     ''' Runs any query and returns the result, or Nothing after logging the error, so callers must
-    ''' check for Nothing.
+    ''' check for Nothing. Each name of Values in the text, also one in quotes ('Name'), is sent as a ?
+    ''' parameter with its value.
     ''' </summary>
-    Public Function SqlCommand(ByVal SqlString As String) As DataTable
+    Public Function SqlCommand(ByVal SqlString As String, Optional ByVal Values As Dictionary(Of String, Object) = Nothing) As DataTable
         Dim da As OdbcDataAdapter = New OdbcDataAdapter(SqlString, Con)
+        If Values IsNot Nothing AndAlso Values.Count > 0 Then
+            da.SelectCommand.CommandText = Regex.Replace(SqlString, "(['""]?)(" & String.Join("|", Values.Keys.OrderByDescending(Function(Name) Name.Length).Select(Function(Name) Regex.Escape(Name))) & ")\1",
+                                                         Function(m As Match) As String
+                                                             da.SelectCommand.Parameters.AddWithValue(m.Groups(2).Value, Values(m.Groups(2).Value))
+                                                             Return "?"
+                                                         End Function)
+        End If
         Dim scb As OdbcCommandBuilder = New OdbcCommandBuilder(da)
         Dim dt As DataTable = New DataTable
         Try

@@ -76,6 +76,7 @@ Partial Public Class Fifo
                                 If (sstmt.ToLower().Contains("select") = True) Or (sstmt.ToLower().Contains("delete") = True) Or (sstmt.ToLower().Contains("insert") = True) Or (sstmt.ToLower().Contains("update") = True) Then
 
                                     Dim res2 As String = "0"
+                                    Dim StringValues As New Dictionary(Of String, Object)
                                     For Each row As DataRow In dtHeaderGet.Rows
                                         Select Case row("Type")
                                             Case 1
@@ -135,7 +136,8 @@ Partial Public Class Fifo
                                             End Select
                                             Try
                                                 Dim slen As Integer = res2.Length
-                                                sstmt = sstmt.Replace(parameterListRows(i)("ParameterName"), res2)
+                                                ' A string goes to the database as a parameter, not as SQL text.
+                                                If parameterListRows(i)("Type") = 3 Then StringValues(parameterListRows(i)("ParameterName")) = res2 Else sstmt = sstmt.Replace(parameterListRows(i)("ParameterName"), res2)
                                                 If Main.bLogfile = True Then
                                                     sLog = sLog & " | " & parameterListRows(i)("ParameterName") & ": " & res2
                                                 End If
@@ -147,7 +149,7 @@ Partial Public Class Fifo
                                     End If
 
                                     Try
-                                        dt = db.SqlCommand(sstmt)
+                                        dt = db.SqlCommand(sstmt, StringValues)
                                         If Main.bLogfile = True Then File.AppendAllText("LogMessage.csv", iReplyTo & " ; " & Now & " ; " & iClass & " ; " & iMNo & " ; " & rowsStmt(0)("Short") & " ; " & sLog & "" & vbNewLine)
                                     Catch ex As Exception
                                         MsgBox("Error beim Senden der SQL Abfrage hier muss noch ein ruecksendestring an PLC definiert werden")
