@@ -82,6 +82,31 @@ Public Class ChartFormTests
     End Sub
 
     <Fact>
+    Public Sub ReportsCountTheStatesInForceAtTheRangeStart()
+        ' The drilling station is automatic from 10:00 to 10:50: from a start at 10:05 that is 45 minutes, from 10:45 (one
+        ' entry in the range, 10:50) 5 minutes, as its entries of 10:00 and 10:40 set.
+        WithForm(Of MES4.EfficiencyReport)("Efficiency",
+            Sub(W, Form)
+                For Each Range As Integer() In {New Integer() {5, 45}, New Integer() {45, 5}}
+                    Form.dtStart.Value = HourStart.AddMinutes(Range(0))
+                    Form.dtEnd.Value = HourStart.AddHours(1)
+                    Form.bttLoad.PerformClick()
+                    Dim Row As DataGridViewRow = Form.dgvMachineReport.Rows.Cast(Of DataGridViewRow).Single(Function(r) CInt(r.Cells("ID").Value) = 2)
+                    Assert.Equal(TimeSpan.FromMinutes(Range(1)), Row.Cells("Automatic Mode").Value)
+                Next
+            End Sub)
+        ' Availability from 10:05: automatic 2700 of 3300 s.
+        WithForm(Of MES4.OEE_Report)("OEE",
+            Sub(W, Form)
+                Form.dtStart.Value = HourStart.AddMinutes(5)
+                Form.dtEnd.Value = HourStart.AddHours(1)
+                Form.bttLoad.PerformClick()
+                SelectResource(Form.dgvOeeReport, 2)
+                Assert.Equal(2700 / 3300, YValues(Form.chOEE, "Availability").Single(), 12)
+            End Sub)
+    End Sub
+
+    <Fact>
     Public Sub OeeReportChartsTheFactorsOfTheResource()
         WithForm(Of MES4.OEE_Report)("OEE",
             Sub(W, Form)
