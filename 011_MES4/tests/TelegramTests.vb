@@ -155,6 +155,33 @@ Public Class TelegramTests
         End Try
     End Sub
 
+    ''' <summary>Tools › Config SQL saves a parameter list without the parameter removed from its grid; the other stays.</summary>
+    <Fact>
+    Public Sub ConfigSqlSavesAParameterListWithoutTheRemovedParameter()
+        Sql("INSERT INTO tblSqlQueryParameterList (ParameterListId, ParameterListName) VALUES (90, 'Pallet')")
+        Sql("INSERT INTO tblSqlQueryParameter (ParameterId, ParameterListId, ParameterName, Type, StringLength, CoDeSysV3_Address, Step7_Address) VALUES (1, 90, 'PalletID', 1, 0, 0, 0), (2, 90, 'PalletType', 1, 0, 2, 2)")
+        Try
+            Using W As New MainWindow(3)
+                W.Run(Sub()
+                          W.Form.ConfigSQLToolStripMenuItem.PerformClick()
+                          Dim Config As MES4.ConfigSql = MES4.My.MyProject.Forms.ConfigSql
+                          Config.TabControl1.SelectedTab = Config.TabPage2
+                          Config.lvParameters.Items.Cast(Of ListViewItem).First(Function(i) i.Text = "90").Selected = True
+                          ' The second row selected, then the Delete key.
+                          Config.dgvParameters.Rows(1).Selected = True
+                          GetType(DataGridView).GetMethod("ProcessDeleteKey", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(Config.dgvParameters, {Keys.Delete})
+                          Config.bttSaveParameter.PerformClick()
+                          Config.Close()
+                      End Sub)
+                Assert.Empty(W.Boxes)
+            End Using
+            Assert.Equal({"PalletID"}, Sql("SELECT ParameterName FROM tblSqlQueryParameter WHERE ParameterListId = 90").Rows.Cast(Of DataRow).Select(Function(r) CStr(r("ParameterName"))))
+        Finally
+            Sql("DELETE FROM tblSqlQueryParameter WHERE ParameterListId = 90")
+            Sql("DELETE FROM tblSqlQueryParameterList WHERE ParameterListId = 90")
+        End Try
+    End Sub
+
     ''' <summary>
     ''' The telegrams Fifo handles itself, each answered from its definition without error: a resource's message and
     ''' state, the AGV's transports, an order created unreleased that is then put on the drilling station's fifo,
