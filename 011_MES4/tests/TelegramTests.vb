@@ -182,6 +182,25 @@ Public Class TelegramTests
         End Try
     End Sub
 
+    ''' <summary>A telegram definition whose SQL takes a text of the station (string list 4, quoted in the SQL): the text is written as it is.</summary>
+    <Fact>
+    Public Sub TextParameterOfATelegramIsWrittenAsItIs()
+        Sql("INSERT INTO tblSqlQuery (MClass, MNo, Short, Description, SqlString, AnswerParameterList, QueryParameterList, MaxRecords) VALUES (2, 10, 'ResourceText', 'Description of a resource', 'UPDATE tblResource SET Description = ''Text'' WHERE ResourceID = #ResourceID', 0, 4, 0)")
+        Dim Description As String = CStr(Sql("SELECT Description FROM tblResource WHERE ResourceID = 2").Rows(0)("Description"))
+        Try
+            Using W As New MainWindow, Client As TcpClient = Connect(W.Port1)
+                Dim Station(79) As Byte
+                Text.Encoding.UTF8.GetBytes("Operator's drilling station").CopyTo(Station, 0)
+                Send(Client, 2, 10, New Dictionary(Of Integer, Integer) From {{ResourceID, 2}}, Station)
+                Assert.Equal("Operator's drilling station", Sql("SELECT Description FROM tblResource WHERE ResourceID = 2").Rows(0)("Description"))
+                Assert.Empty(W.Boxes)
+            End Using
+        Finally
+            Sql("DELETE FROM tblSqlQuery WHERE MClass = 2 AND MNo = 10")
+            Sql("UPDATE tblResource SET Description = '" & Description & "' WHERE ResourceID = 2")
+        End Try
+    End Sub
+
     ''' <summary>
     ''' The telegrams Fifo handles itself, each answered from its definition without error: a resource's message and
     ''' state, the AGV's transports, an order created unreleased that is then put on the drilling station's fifo,
