@@ -182,21 +182,45 @@ Public Class TelegramTests
         End Try
     End Sub
 
-    ''' <summary>A telegram definition whose SQL takes a text of the station (string list 4, quoted in the SQL): the text is written as it is.</summary>
+    ''' <summary>
+    ''' A telegram definition whose SQL takes a text of the station (string list 4, quoted in the SQL): the text is
+    ''' written as the station sent it, from a station with a little-endian controller and from one with a Siemens
+    ''' controller (PLC type 2: header and data in S7 byte order, the text an S7 string of 80, its two length bytes first).
+    ''' </summary>
     <Fact>
     Public Sub TextParameterOfATelegramIsWrittenAsItIs()
         Sql("INSERT INTO tblSqlQuery (MClass, MNo, Short, Description, SqlString, AnswerParameterList, QueryParameterList, MaxRecords) VALUES (2, 10, 'ResourceText', 'Description of a resource', 'UPDATE tblResource SET Description = ''Text'' WHERE ResourceID = #ResourceID', 0, 4, 0)")
+        Sql("INSERT INTO tblResource (ResourceID, ResourceName, Description, PlcType, IP, Picture, ParallelProcessing, WebPage, DefaultBrowser, TopologyType) VALUES (90, 'Press', 'Press with a Siemens controller', 2, '127.0.0.2', 'Pictures/Default/Empty.png', 0, '', 0, 1)")
         Dim Description As String = CStr(Sql("SELECT Description FROM tblResource WHERE ResourceID = 2").Rows(0)("Description"))
         Try
-            Using W As New MainWindow, Client As TcpClient = Connect(W.Port1)
+            Using W As New MainWindow, Client As TcpClient = Connect(W.Port1), Siemens As New TcpClient(New Net.IPEndPoint(Net.IPAddress.Parse("127.0.0.2"), 0))
                 Dim Station(79) As Byte
                 Text.Encoding.UTF8.GetBytes("Operator's drilling station").CopyTo(Station, 0)
                 Send(Client, 2, 10, New Dictionary(Of Integer, Integer) From {{ResourceID, 2}}, Station)
                 Assert.Equal("Operator's drilling station", Sql("SELECT Description FROM tblResource WHERE ResourceID = 2").Rows(0)("Description"))
+
+                Siemens.Connect(Net.IPAddress.Loopback, W.Port1)
+                Dim Telegram(128 + 82 - 1) As Byte
+                Dim Header As Byte() = {51, 51, 51, 2, 0, 90, 0, 2, 0, 10, 0, 0, 0, 82, 0, 90}
+                Header.CopyTo(Telegram, 0)
+                Telegram(128) = 80 : Telegram(129) = 10
+                Text.Encoding.UTF8.GetBytes("Press worn").CopyTo(Telegram, 130)
+                Siemens.GetStream().Write(Telegram, 0, Telegram.Length)
+                Dim Answer(127) As Byte
+                Dim Count As Integer = 0
+                While Count < Answer.Length
+                    Dim Read As Task(Of Integer) = Siemens.GetStream().ReadAsync(Answer, Count, Answer.Length - Count)
+                    Assert.True(Read.Wait(30000) AndAlso Read.Result > 0, "no answer")
+                    Count += Read.Result
+                End While
+                ' Class 2, number 10, error state 0, no data.
+                Assert.Equal(New Byte() {0, 2, 0, 10, 0, 0, 0, 0}, Answer.Skip(6).Take(8).ToArray())
+                Assert.StartsWith("Press worn", CStr(Sql("SELECT Description FROM tblResource WHERE ResourceID = 90").Rows(0)("Description")))
                 Assert.Empty(W.Boxes)
             End Using
         Finally
             Sql("DELETE FROM tblSqlQuery WHERE MClass = 2 AND MNo = 10")
+            Sql("DELETE FROM tblResource WHERE ResourceID = 90")
             Sql("UPDATE tblResource SET Description = '" & Description & "' WHERE ResourceID = 2")
         End Try
     End Sub
