@@ -168,7 +168,7 @@ Partial Public Class Fifo
                             Next
                         End If
                     Next
-                    p -= 1
+                    If p > qParaAddr Then p -= 1
                 Next
             End If
         End If
