@@ -29,8 +29,7 @@ Public NotInheritable Class MainWindow
         Configuration.Tables("Config").Rows(0)("Port2") = Port2
         Configuration.Tables("Config").Rows(0)("User") = User
         ' Orders of earlier runs and other tests keep their numbers: this one numbers on from them.
-        Dim LastONo As Object = Sql("SELECT Max(ONo) AS LastONo FROM (SELECT ONo FROM tblOrder UNION SELECT ONo FROM tblFinOrder) AS Orders").Rows(0)("LastONo")
-        Configuration.Tables("ConfigONo").Rows(0)("nextONo") = Math.Max(CInt(Configuration.Tables("ConfigONo").Rows(0)("minONo")), If(IsDBNull(LastONo), 0, CInt(LastONo)) + 1)
+        Configuration.Tables("ConfigONo").Rows(0)("nextONo") = Math.Max(CInt(Configuration.Tables("ConfigONo").Rows(0)("minONo")), NextONo())
         Configuration.WriteXml("Configuration/Config.xml")
 
         AddHandler Application.ThreadException, AddressOf Failed
@@ -115,6 +114,12 @@ Public NotInheritable Class MainWindow
             Thread.Sleep(100)
         Loop
     End Sub
+
+    ''' <summary>The number after the highest order number, current or finished (1 with none).</summary>
+    Public Shared Function NextONo() As Integer
+        Dim LastONo As Object = Sql("SELECT Max(ONo) AS LastONo FROM (SELECT ONo FROM tblOrder UNION SELECT ONo FROM tblFinOrder) AS Orders").Rows(0)("LastONo")
+        Return If(IsDBNull(LastONo), 0, CInt(LastONo)) + 1
+    End Function
 
     ''' <summary>Presses the right mouse button on a control at X, Y, as the user does before its menu opens.</summary>
     Public Shared Sub RightClick(ByVal Target As Control, ByVal X As Integer, ByVal Y As Integer)

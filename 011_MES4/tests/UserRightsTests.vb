@@ -7,8 +7,7 @@ Public Class UserRightsTests
     <Fact>
     Public Sub ReadOnlyUserGetsNoEditingControls()
         ' A current order whose position 1 is planned (state 1), the state in which a step is started.
-        Dim LastONo As Object = Sql("SELECT Max(ONo) AS LastONo FROM (SELECT ONo FROM tblOrder UNION SELECT ONo FROM tblFinOrder) AS Orders").Rows(0)("LastONo")
-        Dim ONo As Integer = If(IsDBNull(LastONo), 1, CInt(LastONo) + 1)
+        Dim ONo As Integer = NextONo()
         Sql("INSERT INTO tblOrder (ONo, PlanedStart, CNo, State, Enabled) VALUES (" & ONo & ", Now(), 0, 1, True)")
         Sql("INSERT INTO tblOrderPos (ONo, OPos, WPNo, StepNo, State, PNo) VALUES (" & ONo & ", 1, 1, 10, 1, 10)")
         Try
