@@ -1,5 +1,7 @@
 using System;
 using System.IO;
+using System.Net;
+using System.Net.Sockets;
 using CloudApi;
 using Mileria.IndustrialCloud.Properties;
 using Mileria.IndustrialCloud.Services;
@@ -31,9 +33,9 @@ namespace Mileria.IndustrialCloud.Tests
                 + "\"projects\":[{\"projectId\":\"" + ProjectId + "\",\"projectName\":\"Line 1\"}]},"
                 + "{\"tenantId\":\"" + TenantB + "\",\"tenantName\":\"Plant B\",\"users\":[]}]}");
 
-            Cloud = new CloudApiServer(45080, Root);
+            Cloud = new CloudApiServer(FreePort(), Root);
             Cloud.Start();
-            SignIn = new SignInServer(45443, new SignInUser(UserName, UserId.ToString(), "Taro", "Yamada"));
+            SignIn = new SignInServer(FreePort(), new SignInUser(UserName, UserId.ToString(), "Taro", "Yamada"));
             SignIn.Start();
 
             // The program's settings point it at the stand-ins; the browser stand-in comes first on PATH.
@@ -71,6 +73,15 @@ namespace Mileria.IndustrialCloud.Tests
             Cloud.Dispose();
             SignIn.Dispose();
             Directory.Delete(Root, true);
+        }
+
+        private static int FreePort()
+        {
+            var listener = new TcpListener(IPAddress.Loopback, 0);
+            listener.Start();
+            var port = ((IPEndPoint)listener.LocalEndpoint).Port;
+            listener.Stop();
+            return port;
         }
 
         private static string FindBrowserFolder()
