@@ -8,8 +8,8 @@
 set -euo pipefail
 REPO=$(cd -P "$(dirname "$0")/../.." && pwd)
 RUN="$REPO/run/accessdb"
-DB_PORT=${ACCESSDB_DB_PORT:-33061}
-RELAY_PORT=${ACCESSDB_PORT:-33062}
+DB_PORT=${ACCESSDB_DB_PORT:-23061}
+RELAY_PORT=${ACCESSDB_PORT:-23062}
 SOCK="$RUN/mariadb.sock"
 DRIVER=$(ls /usr/lib/*/odbc/libmaodbc.so 2>/dev/null | head -1)
 mkdir -p "$RUN"
