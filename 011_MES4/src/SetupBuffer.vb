@@ -122,11 +122,12 @@ Public Class SetupBuffer
     ''' </summary>
     Private Sub bttOk_Click(sender As Object, e As EventArgs) Handles bttOk.Click
         WriteSendbackDT()
-        _BufferNo = txtBufferNo.Text
+        ' Empty text gives 0, which the callers take as no buffer (as Cancel).
+        _BufferNo = Val(txtBufferNo.Text)
         _BufferType = cbType.SelectedValue
         _Description = txtDescription.Text
         _BufPos = dsResource.Tables("dtBufferNew")
-        _BeltNo = txtBeltNo.Text
+        _BeltNo = Val(txtBeltNo.Text)
         Close()
     End Sub
 
