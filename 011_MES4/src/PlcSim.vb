@@ -442,6 +442,7 @@ Partial Public Class PlcSim
                 dgvSendData.Columns("Type").Visible = False
                 dgvSendData.Columns("StringLength").Visible = False
             Else
+                dtSendData = New DataTable
                 dgvSendData.DataSource = Nothing
             End If
             For Each column As DataGridViewColumn In dgvSendData.Columns

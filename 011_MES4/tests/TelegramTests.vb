@@ -132,6 +132,50 @@ Public Class TelegramTests
         End Using
     End Sub
 
+    ''' <summary>
+    ''' Tools › Com.-Simulator, a message with data selected (2/1, its error ID filled in), then one without (10/1): the
+    ''' telegram it sends carries no data (sent here to a station of the test's own).
+    ''' </summary>
+    <Fact>
+    Public Sub SimulatorSendsNoDataOfThePreviouslySelectedMessage()
+        Dim Station As New TcpListener(Net.IPAddress.Loopback, 0)
+        Station.Start()
+        Try
+            Using W As New MainWindow
+                MES4.Main.ServerPort = CType(Station.LocalEndpoint, Net.IPEndPoint).Port
+                Dim Simulator As MES4.PlcSim = W.Run(Function()
+                                                         W.Form.PLCSimToolStripMenuItem.PerformClick()
+                                                         Dim Form As MES4.PlcSim = MES4.My.MyProject.Forms.PlcSim
+                                                         Dim Item = Function(MClass As String, MNo As String) Form.lvMessages.Items.Cast(Of ListViewItem).First(Function(i) i.Text = MClass AndAlso i.SubItems(1).Text = MNo)
+                                                         Item("2", "1").Selected = True
+                                                         CType(Form.dgvSendData.DataSource, DataTable).Rows(0)("Parameter") = "1"
+                                                         Item("2", "1").Selected = False
+                                                         Item("10", "1").Selected = True
+                                                         Return Form
+                                                     End Function)
+                Using Connection As TcpClient = Station.AcceptTcpClient()
+                    ' The simulator waits for an answer, which closing the connection ends.
+                    Dim Sent As Task = Task.Run(Sub() W.Run(Sub() Simulator.bttSend.PerformClick()))
+                    Connection.ReceiveTimeout = 30000
+                    Dim Telegram(127) As Byte
+                    Dim Count As Integer = 0
+                    While Count < Telegram.Length
+                        Dim Read As Integer = Connection.GetStream().Read(Telegram, Count, Telegram.Length - Count)
+                        Assert.True(Read > 0, "no telegram")
+                        Count += Read
+                    End While
+                    Assert.Equal({10S, 1S, 0S}, {BitConverter.ToInt16(Telegram, 6), BitConverter.ToInt16(Telegram, 8), BitConverter.ToInt16(Telegram, 12)})
+                    Connection.Close()
+                    Assert.True(Sent.Wait(30000), "the simulator does not come back")
+                End Using
+                W.Run(Sub() Simulator.Close())
+                Assert.Empty(W.Boxes)
+            End Using
+        Finally
+            Station.Stop()
+        End Try
+    End Sub
+
     ''' <summary>Tools › Config SQL saves a telegram definition that has neither a query nor an answer parameter list.</summary>
     <Fact>
     Public Sub ConfigSqlSavesADefinitionWithoutParameterLists()
