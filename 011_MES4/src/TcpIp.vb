@@ -160,7 +160,12 @@ Public Class TcpIp
                             TcpIpData.Header = ByteArrHeader
                             TcpIpData.Header(0) = GetBuffer(0)
                             TcpIpData.Header(1) = GetBuffer(1)
-                            stream(bax).Read(GetBuffer, 0, 126)
+                            Dim Gelesen As Integer = 0
+                            While Gelesen < 126
+                                Dim Anzahl As Integer = stream(bax).Read(GetBuffer, Gelesen, 126 - Gelesen)
+                                If Anzahl = 0 Then Throw New IOException("Verbindung getrennt")
+                                Gelesen += Anzahl
+                            End While
 
                             'Header
                             For i = 0 To 125
@@ -186,7 +191,12 @@ Public Class TcpIp
                             'Datenteil einlesen
                             Dim BytArrData(Datalength - 1) As Byte
                             If Datalength > 0 Then
-                                stream(bax).Read(BytArrData, 0, Datalength)
+                                Gelesen = 0
+                                While Gelesen < Datalength
+                                    Dim Anzahl As Integer = stream(bax).Read(BytArrData, Gelesen, Datalength - Gelesen)
+                                    If Anzahl = 0 Then Throw New IOException("Verbindung getrennt")
+                                    Gelesen += Anzahl
+                                End While
                             End If
                             TcpIpData.Data = BytArrData
                             'Data Recieved Event verschicken-----------------------------------------------------------------------------------

@@ -313,6 +313,35 @@ Public Class TelegramTests
         End Using
     End Sub
 
+    ''' <summary>A station's telegram that arrives in three pieces (the header split, then the text) is read whole.</summary>
+    <Fact>
+    Public Sub TelegramInPiecesIsReadWhole()
+        Using W As New MainWindow, Client As TcpClient = Connect(W.Port1)
+            Dim Message As Byte() = Text.Encoding.UTF8.GetBytes("Coolant low")
+            Dim Telegram(128 + Message.Length - 1) As Byte
+            Telegram(0) = 51 : Telegram(1) = 51 : Telegram(2) = 51 : Telegram(3) = 1
+            Telegram(6) = 10 : Telegram(8) = 10 : Telegram(12) = CByte(Message.Length) : Telegram(ResourceID) = 2
+            Message.CopyTo(Telegram, 128)
+            Dim Stream As NetworkStream = Client.GetStream()
+            Stream.Write(Telegram, 0, 64)
+            Threading.Thread.Sleep(300)
+            Stream.Write(Telegram, 64, 71)
+            Threading.Thread.Sleep(300)
+            Stream.Write(Telegram, 135, Telegram.Length - 135)
+            Dim Answer(127) As Byte
+            Dim Count As Integer = 0
+            While Count < Answer.Length
+                Dim Read As Integer = Stream.Read(Answer, Count, Answer.Length - Count)
+                Assert.True(Read > 0, "no answer")
+                Count += Read
+            End While
+            Assert.Equal(0S, BitConverter.ToInt16(Answer, 12))
+            Assert.NotEmpty(MES4.Main.dtMessages.Select("Text = 'Coolant low'"))
+            ' The next telegram is read as one.
+            Assert.Equal(10, Send(Client, 11, 1, New Dictionary(Of Integer, Integer) From {{ResourceID, 2}}).Length - 128)
+        End Using
+    End Sub
+
     <Fact>
     Public Sub MachineStatePacketWritesTheMachineReport()
         Using W As New MainWindow, Client As TcpClient = Connect(W.Port2)
