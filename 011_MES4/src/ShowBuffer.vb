@@ -471,6 +471,14 @@ Public Class ShowBuffer
                 For Each row As DataRow In dblResult.Rows
                     DbCmd.SqlCommand("UPDATE tblBufferPos SET Bufpos = " & (row.Item("BufPos") - 1) & " WHERE ResourceId = " & arrBufferPossitions(i).ResourceID & " AND BufNo = " & arrBufferPossitions(i).BufNo & " AND BufPos = " & row.Item("BufPos"))
                 Next
+                ' The positions still to be cleared behind this one moved up as well.
+                For j As Integer = i + 1 To arrBufferPossitions.Count - 1
+                    Dim laterPos As BufferPositions = arrBufferPossitions(j)
+                    If laterPos.ResourceID = arrBufferPossitions(i).ResourceID And laterPos.BufNo = arrBufferPossitions(i).BufNo And laterPos.BufPos > arrBufferPossitions(i).BufPos Then
+                        laterPos.BufPos -= 1
+                        arrBufferPossitions(j) = laterPos
+                    End If
+                Next
             Else
                 DbCmd.SqlCommand("UPDATE tblBufferPos SET PNo = 0, ONo = 0, OPos = 0, [TimeStamp] = NOW(), PalletID = 0, BoxID = 0, Booked = False WHERE ResourceId = " & arrBufferPossitions(i).ResourceID & " AND BufNo = " & arrBufferPossitions(i).BufNo & " AND BufPos = " & arrBufferPossitions(i).BufPos)
             End If

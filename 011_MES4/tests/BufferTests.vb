@@ -35,4 +35,30 @@ Public Class BufferTests
             Assert.Empty(W.Boxes)
         End Using
     End Sub
+    <Fact>
+    Public Sub ClearingTwoFifoPositionsRemovesJustThose()
+        ' The drilling station's fifo (resource 2, buffer 1, type 2) gets three parts after its position 1.
+        For Each Position As Integer() In {New Integer() {2, 1}, New Integer() {3, 10}, New Integer() {4, 11}}
+            Sql("INSERT INTO tblBufferPos (ResourceId, BufNo, BufPos, PNo, ONo, OPos, PalletID, BoxID, Type, Zone, PNoGroup, Booked) VALUES (2, 1, " & Position(0) & ", " & Position(1) & ", 0, 0, 0, 0, 0, 0, 0, False)")
+        Next
+        Try
+            Using W As New MainWindow
+                W.OpenNode("Buffers")
+                W.Run(Sub()
+                          Dim Buffers As MES4.ShowBuffer = MES4.My.MyProject.Forms.ShowBuffer
+                          Buffers.tvBuffers.SelectedNode = Buffers.tvBuffers.Nodes("2").Nodes("1")
+                          ' Positions 3 and then 2 selected, both cleared in one action.
+                          Buffers.dgvBuffer.Rows(2).Selected = True
+                          Buffers.dgvBuffer.Rows(1).Selected = True
+                          RightClickRow(Buffers.dgvBuffer, Function(r) CInt(r.Cells("BufPos").Value) = 2)
+                          Buffers.ClearToolStripMenuItem.PerformClick()
+                      End Sub)
+                Assert.Empty(W.Boxes)
+            End Using
+            ' The fifo moved up: the part of position 4 is now at position 2.
+            Assert.Equal("1:0 2:11", String.Join(" ", Sql("SELECT BufPos, PNo FROM tblBufferPos WHERE ResourceId = 2 AND BufNo = 1 ORDER BY BufPos").Rows.Cast(Of DataRow).Select(Function(r) r("BufPos") & ":" & r("PNo"))))
+        Finally
+            Sql("DELETE FROM tblBufferPos WHERE ResourceId = 2 AND BufNo = 1 AND BufPos > 1")
+        End Try
+    End Sub
 End Class
