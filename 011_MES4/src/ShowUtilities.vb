@@ -665,11 +665,12 @@ Public Class ShowUtilities
 
                 Dim selectedColumn As Integer = dgvUtility.SelectedCells(0).ColumnIndex
                 Dim selectedRow As Integer = dgvUtility.SelectedCells(0).RowIndex
-                Dim selectedPosRow As Integer = dgvPositions.SelectedCells(0).RowIndex
+                ' A box that shows no positions has no position row to select again (-1).
+                Dim selectedPosRow As Integer = If(dgvPositions.SelectedCells.Count > 0, dgvPositions.SelectedCells(0).RowIndex, -1)
                 LoadData(tvUtilitys.SelectedNode.Name, tvUtilitys.SelectedNode.Parent.Name) 're-read data
                 'select last selected row
                 dgvUtility.Rows(selectedRow).Selected = True
-                dgvPositions.Rows(selectedPosRow).Selected = True
+                If selectedPosRow >= 0 Then dgvPositions.Rows(selectedPosRow).Selected = True
             Case 10 'carrier
 
             Case 11 'pallet

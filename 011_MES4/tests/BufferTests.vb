@@ -61,4 +61,24 @@ Public Class BufferTests
             Sql("DELETE FROM tblBufferPos WHERE ResourceId = 2 AND BufNo = 1 AND BufPos > 1")
         End Try
     End Sub
+    <Fact>
+    Public Sub FillWorksOnABoxThatShowsNoPositions()
+        ' Box 2 of box type 91 has no positions, so its positions grid stays empty.
+        Sql("INSERT INTO tblBox (BoxPNo, BoxID, ONo, OPos) VALUES (91, 2, 0, 0)")
+        Try
+            Using W As New MainWindow
+                W.OpenNode("UtilitiesShow")
+                W.Dialog = Sub(Dialog) CType(Dialog, MES4.EditUtilityAllPos).bttCancel.PerformClick()
+                W.Run(Sub()
+                          Dim Utilities As MES4.ShowUtilities = MES4.My.MyProject.Forms.ShowUtilities
+                          Utilities.tvUtilitys.SelectedNode = Utilities.tvUtilitys.Nodes("9").Nodes("91")
+                          RightClickRow(Utilities.dgvUtility, Function(r) CInt(r.Cells("BoxID").Value) = 2)
+                          Utilities.FillToolStripMenuItem.PerformClick()
+                      End Sub)
+                Assert.Empty(W.Boxes)
+            End Using
+        Finally
+            Sql("DELETE FROM tblBox WHERE BoxPNo = 91 AND BoxID = 2")
+        End Try
+    End Sub
 End Class
