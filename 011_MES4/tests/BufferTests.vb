@@ -81,4 +81,37 @@ Public Class BufferTests
             Sql("DELETE FROM tblBox WHERE BoxPNo = 91 AND BoxID = 2")
         End Try
     End Sub
+    ''' <summary>
+    ''' A part whose picture file is lost, in the store shelf (resource 1, buffer 1): the buffer view and
+    ''' its watch window show the position.
+    ''' </summary>
+    <Fact>
+    Public Sub BufferWatchWindowShowsAPositionWithALostPicture()
+        Dim PNo As Integer = CInt(Sql("SELECT Max(PNo) AS LastPNo FROM tblParts").Rows(0)("LastPNo")) + 1
+        Dim BufPos As Integer = CInt(Sql("SELECT Max(BufPos) AS LastPos FROM tblBufferPos WHERE ResourceId = 1 AND BufNo = 1").Rows(0)("LastPos")) + 1
+        Sql("INSERT INTO tblParts (PNo, Type, Description, Picture, WPNo, BasePallet, MrpType, SafetyStock, LotSize) VALUES (" & PNo & ", 0, 'Blank, picture lost', 'Pictures/Lost.png', 0, 0, 0, 0, 1)")
+        Sql("INSERT INTO tblBufferPos (ResourceId, BufNo, BufPos, PNo, ONo, OPos, PalletID, BoxID, Type, Zone, PNoGroup, Booked) VALUES (1, 1, " & BufPos & ", " & PNo & ", 0, 0, 0, 0, 0, 0, 0, False)")
+        Try
+            Using W As New MainWindow
+                W.OpenNode("Buffers")
+                Dim Buffers As MES4.ShowBuffer = W.Run(Function() MES4.My.MyProject.Forms.ShowBuffer)
+                Dim Watch As MES4.BufferWatchWindow = W.Run(Function()
+                                                                ' The buffer's node right-clicked (which shows the buffer), then its watch window.
+                                                                Dim Node As TreeNode = Buffers.tvBuffers.Nodes("1").Nodes("1")
+                                                                Node.Parent.Expand()
+                                                                RightClick(Buffers.tvBuffers, Node.Bounds.X + 2, Node.Bounds.Y + 2)
+                                                                Buffers.cmsTreeView.Close()
+                                                                Buffers.ToWatchWindowToolStripMenuItem.PerformClick()
+                                                                Return W.Form.MdiChildren.OfType(Of MES4.BufferWatchWindow)().Single()
+                                                            End Function)
+                Dim Pictures = Function(Grid As DataGridView) W.Run(Function() If(Grid.Enabled AndAlso Grid.Columns.Contains("MyImageColumn"), Grid.Rows.Cast(Of DataGridViewRow).Select(Function(r) CType(r.Cells("MyImageColumn").Value, Drawing.Image)).ToArray(), New Drawing.Image() {}))
+                Assert.Equal(BufPos, Pictures(Buffers.dgvBuffer).Length)
+                WaitFor(Function() Pictures(Watch.dgvBuffer).Length = BufPos, "the watch window does not show the buffer")
+                Assert.Empty(W.Boxes)
+            End Using
+        Finally
+            Sql("DELETE FROM tblBufferPos WHERE ResourceId = 1 AND BufNo = 1 AND BufPos = " & BufPos)
+            Sql("DELETE FROM tblParts WHERE PNo = " & PNo)
+        End Try
+    End Sub
 End Class
