@@ -24,6 +24,10 @@ Public Class BufferWatchWindow
         ' The grid is disabled while it is rebuilt so the user cannot click into it halfway
         ' through.
         dgvBuffer.Enabled = False
+        ' The pictures of the last load are released, as the rebuilt grid gets new ones.
+        For Each row As DataGridViewRow In dgvBuffer.Rows
+            row.Cells("MyImageColumn").Value.Dispose()
+        Next
 
         ' A BufNo of 0 or less shows every buffer of the resource, with BufNo as an extra column.
         If getBufNo > 0 Then

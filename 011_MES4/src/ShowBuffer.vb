@@ -167,6 +167,10 @@ Public Class ShowBuffer
     Private Sub LoadData()
 
         dgvBuffer.Enabled = False
+        ' The pictures of the last load are released, as the rebuilt grid gets new ones.
+        For Each row As DataGridViewRow In dgvBuffer.Rows
+            row.Cells("MyImageColumn").Value.Dispose()
+        Next
         If Not tvBuffers.SelectedNode.Parent Is Nothing Then
             '---------- wenn ein Buffer ausgesucht ist ----------------
             Dim firstViewRow As Integer = 0

@@ -83,10 +83,10 @@ Public Class BufferTests
     End Sub
     ''' <summary>
     ''' A part whose picture file is lost, in the store shelf (resource 1, buffer 1): the buffer view and
-    ''' its watch window show the position.
+    ''' its watch window show the position, and release the pictures of a load when they reload.
     ''' </summary>
     <Fact>
-    Public Sub BufferWatchWindowShowsAPositionWithALostPicture()
+    Public Sub BufferViewsShowALostPictureAndReleaseOldOnes()
         Dim PNo As Integer = CInt(Sql("SELECT Max(PNo) AS LastPNo FROM tblParts").Rows(0)("LastPNo")) + 1
         Dim BufPos As Integer = CInt(Sql("SELECT Max(BufPos) AS LastPos FROM tblBufferPos WHERE ResourceId = 1 AND BufNo = 1").Rows(0)("LastPos")) + 1
         Sql("INSERT INTO tblParts (PNo, Type, Description, Picture, WPNo, BasePallet, MrpType, SafetyStock, LotSize) VALUES (" & PNo & ", 0, 'Blank, picture lost', 'Pictures/Lost.png', 0, 0, 0, 0, 1)")
@@ -107,6 +107,19 @@ Public Class BufferTests
                 Dim Pictures = Function(Grid As DataGridView) W.Run(Function() If(Grid.Enabled AndAlso Grid.Columns.Contains("MyImageColumn"), Grid.Rows.Cast(Of DataGridViewRow).Select(Function(r) CType(r.Cells("MyImageColumn").Value, Drawing.Image)).ToArray(), New Drawing.Image() {}))
                 Assert.Equal(BufPos, Pictures(Buffers.dgvBuffer).Length)
                 WaitFor(Function() Pictures(Watch.dgvBuffer).Length = BufPos, "the watch window does not show the buffer")
+
+                ' A change in the database reloads both: the pictures they showed are released.
+                Dim Shown As Drawing.Image() = Pictures(Buffers.dgvBuffer).Concat(Pictures(Watch.dgvBuffer)).ToArray()
+                MES4.Main.bDBChanges = True
+                WaitFor(Function() Not Pictures(Buffers.dgvBuffer).Concat(Pictures(Watch.dgvBuffer)).Intersect(Shown).Any(), "the views do not reload")
+                Dim Released As Boolean() = W.Run(Function() Shown.Select(Function(Picture)
+                                                                               Try
+                                                                                   Return Picture.Width < 0
+                                                                               Catch ex As ArgumentException
+                                                                                   Return True
+                                                                               End Try
+                                                                           End Function).ToArray())
+                Assert.All(Released, Sub(Picture) Assert.True(Picture))
                 Assert.Empty(W.Boxes)
             End Using
         Finally
