@@ -232,8 +232,8 @@ Public Class SetupParameter
         _ValueType = cbValueType.SelectedValue
 
         'ist der wert von SQL? ja dann aus box nehmen
-        'if sql string is nothing then value is from inputbox
-        If getSqlParameterString = "" Then
+        'if the input box is shown (no sql string, or type 4) then value is from inputbox
+        If txtValue.Visible Then
             _Value = txtValue.Text
 
         Else

@@ -1,0 +1,48 @@
+Imports MES4.Tests.MainWindow
+
+''' <summary>
+''' Operations, the operations of a resource and work plans through Main: editing a parameter,
+''' saving an operation, adding operations to a resource and saving a work plan.
+''' </summary>
+Public Class WorkplanTests
+    <Fact>
+    Public Sub OperationParameterKeepsTypedValue()
+        ' Operation 9034 with one parameter.
+        Sql("INSERT INTO tblParameterTypes (Type, Description) VALUES (4, 'Typed list')")
+        Sql("INSERT INTO tblOperation (OpNo, Description, Type, Short) VALUES (9034, 'Test operation', 1, 'Test')")
+        Sql("INSERT INTO tblOperationParameter (OpNo, ParameterNo, Description, DataType, LowLimit, HighLimit, ParameterType, Parameter, QuerryChooseParameter, ValueType, StringLength) VALUES (9034, 1, 'Speed', 2, 1, 50, 2, 10, NULL, 1, 0)")
+        Try
+            Using W As New MainWindow
+                ' Parameter 1 becomes type 4 with a value list; the value is typed in the text box type 4 shows.
+                W.Dialog = Sub(F)
+                               If TypeOf F Is MES4.SetupParameter Then
+                                   Dim Parameter As MES4.SetupParameter = CType(F, MES4.SetupParameter)
+                                   Parameter.cbType.SelectedValue = 4
+                                   Parameter.chkValueList.Checked = True
+                                   Parameter.bttEditSelection.PerformClick()
+                                   Parameter.txtValue.Text = "25"
+                                   Parameter.bttOk.PerformClick()
+                               Else
+                                   F.Controls.OfType(Of TextBox)().First().Text = "SELECT 20 AS ValueMember, 'twenty' AS DisplayMember"
+                                   CType(F.AcceptButton, Button).PerformClick()
+                               End If
+                           End Sub
+                W.OpenNode("Operations")
+                Dim Operations As MES4.ShowOperations = W.Run(Function() MES4.My.MyProject.Forms.ShowOperations)
+                Dim Value As String() = W.Run(Function()
+                                                  Operations.tvOperations.SelectedNode = Operations.tvOperations.Nodes("1").Nodes("9034")
+                                                  Operations.bttEdit.PerformClick()
+                                                  Operations.bttEditParameter.PerformClick()
+                                                  Return {Operations.lvParameter.Items(0).SubItems(5).Text, Operations.lvParameter.Items(0).SubItems(6).Text}
+                                              End Function)
+                Assert.Equal({"25", "SELECT 20 AS ValueMember, 'twenty' AS DisplayMember"}, Value)
+                Assert.Empty(W.Boxes)
+            End Using
+        Finally
+            Sql("DELETE FROM tblOperationParameter WHERE OpNo = 9034")
+            Sql("DELETE FROM tblResourceOperation WHERE OpNo = 9034")
+            Sql("DELETE FROM tblOperation WHERE OpNo = 9034")
+            Sql("DELETE FROM tblParameterTypes WHERE Type = 4")
+        End Try
+    End Sub
+End Class
