@@ -94,6 +94,11 @@ Public Class SetupResOp
     End Sub
 
     Private Sub bttOk_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles bttOk.Click
+        ' No operation selected (none left to assign): the dialog ends without one, OpNo stays 0.
+        If cbOperation.SelectedValue Is Nothing Then
+            Close()
+            Exit Sub
+        End If
         Dim dbcmd = New DbCommand
         dbcmd.Open()
         Dim dt As DataTable = dbcmd.SqlCommand("SELECT Description FROM tblOperation WHERE OpNo =" & cbOperation.SelectedValue)

@@ -45,4 +45,24 @@ Public Class WorkplanTests
             Sql("DELETE FROM tblParameterTypes WHERE Type = 4")
         End Try
     End Sub
+
+    <Fact>
+    Public Sub ResourceOperationDialogEndsWhenNoOperationIsLeft()
+        Using W As New MainWindow
+            W.Dialog = Sub(F) CType(F, MES4.SetupResOp).bttOk.PerformClick()
+            W.OpenNode("Resources")
+            Dim Listed As String() = W.Run(Function()
+                                               Dim Resources As MES4.ShowResources = MES4.My.MyProject.Forms.ShowResources
+                                               Resources.tvRescource.SelectedNode = Resources.tvRescource.Nodes("1")
+                                               Resources.bttEdit.PerformClick()
+                                               ' The store has 210 and 211: the first Ok adds 510, the last one left, the second finds none.
+                                               Resources.bttAddOperation.PerformClick()
+                                               Resources.bttAddOperation.PerformClick()
+                                               Return Resources.lvOperations.Items.Cast(Of ListViewItem).Select(Function(i) i.Text).ToArray()
+                                           End Function)
+            Assert.Equal({"210", "211", "510"}, Listed)
+            Assert.Empty(W.Errors)
+            Assert.Empty(W.Boxes)
+        End Using
+    End Sub
 End Class
