@@ -244,9 +244,14 @@ Public Class ShowOperations
         Return text.Trim()
     End Function
     Private Sub bttSave_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles bttSave.Click
-        ' This is validated before the connection opens, so a non-numeric OpNo aborts before
-        ' anything is written.
+        ' This is validated before the connection opens, so a non-numeric OpNo or parameter field
+        ' aborts before anything is written or deleted.
         Dim opNoText As String = NumericLiteral(txtOpNo.Text)
+        For Each item As ListViewItem In lvParameter.Items
+            For Each i As Integer In {0, 2, 3, 5, 7}
+                NumericLiteral(item.SubItems(i).Text)
+            Next
+        Next
         Dim db As New DbCommand
         db.Open()
         'Operation eintragen in Datenbank

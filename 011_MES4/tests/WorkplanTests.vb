@@ -6,11 +6,11 @@ Imports MES4.Tests.MainWindow
 ''' </summary>
 Public Class WorkplanTests
     <Fact>
-    Public Sub OperationParameterKeepsTypedValue()
-        ' Operation 9034 with one parameter.
+    Public Sub OperationKeepsTypedValueAndParametersOnAFailedSave()
+        ' Operation 9034 with two parameters; the second one's value type is empty (NULL).
         Sql("INSERT INTO tblParameterTypes (Type, Description) VALUES (4, 'Typed list')")
         Sql("INSERT INTO tblOperation (OpNo, Description, Type, Short) VALUES (9034, 'Test operation', 1, 'Test')")
-        Sql("INSERT INTO tblOperationParameter (OpNo, ParameterNo, Description, DataType, LowLimit, HighLimit, ParameterType, Parameter, QuerryChooseParameter, ValueType, StringLength) VALUES (9034, 1, 'Speed', 2, 1, 50, 2, 10, NULL, 1, 0)")
+        Sql("INSERT INTO tblOperationParameter (OpNo, ParameterNo, Description, DataType, LowLimit, HighLimit, ParameterType, Parameter, QuerryChooseParameter, ValueType, StringLength) VALUES (9034, 1, 'Speed', 2, 1, 50, 2, 10, NULL, 1, 0), (9034, 2, 'Feed', 2, 1, 50, 2, 5, NULL, NULL, 0)")
         Try
             Using W As New MainWindow
                 ' Parameter 1 becomes type 4 with a value list; the value is typed in the text box type 4 shows.
@@ -36,8 +36,13 @@ Public Class WorkplanTests
                                                   Return {Operations.lvParameter.Items(0).SubItems(5).Text, Operations.lvParameter.Items(0).SubItems(6).Text}
                                               End Function)
                 Assert.Equal({"25", "SELECT 20 AS ValueMember, 'twenty' AS DisplayMember"}, Value)
+
+                ' Saving meets the empty value type of parameter 2: nothing is written or deleted.
+                Assert.IsType(Of FormatException)(Assert.Throws(Of Reflection.TargetInvocationException)(Sub() W.Run(Sub() Operations.bttSave.PerformClick())).InnerException)
                 Assert.Empty(W.Boxes)
             End Using
+            Dim Parameters As DataTable = Sql("SELECT ParameterNo, Parameter FROM tblOperationParameter WHERE OpNo = 9034 ORDER BY ParameterNo")
+            Assert.Equal("1/10 2/5", String.Join(" ", Parameters.Rows.Cast(Of DataRow).Select(Function(r) r("ParameterNo") & "/" & r("Parameter"))))
         Finally
             Sql("DELETE FROM tblOperationParameter WHERE OpNo = 9034")
             Sql("DELETE FROM tblResourceOperation WHERE OpNo = 9034")
