@@ -508,6 +508,12 @@ Public Class ShowWorkplans
             Exit Sub
         End If
 
+        'ohne Typ schlägt das Einfügen des Arbeitsplans fehl, nachdem der alte gelöscht ist
+        If cbWpType.SelectedValue Is Nothing Then
+            MessageBox.Show("Please choose a work plan type.", "Error", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
+            Exit Sub
+        End If
+
 
         'Test ob auch nur ein Starterezpt vorhanden
         Dim queryFirstStep As DataRow() = dtActWpSteps.Select("FirstStep = True")

@@ -70,4 +70,31 @@ Public Class WorkplanTests
             Assert.Empty(W.Boxes)
         End Using
     End Sub
+
+    <Fact>
+    Public Sub WorkplanWithoutTypeIsNotSaved()
+        Sql("INSERT INTO tblWorkPlanDef (WPNo, Description, Type, Short, PictureNo, PNo) VALUES (9039, 'Test plan', 1, 'Test', 0, 0)")
+        Sql("INSERT INTO tblStepDef (WPNo, StepNo, Description, OpNo, NextStepNo, FirstStep, ErrorStepNo, NewPNo, OpNoType, ResourceID, TransportTime, ErrorStep) VALUES (9039, 10, 'Drill', 510, 0, True, 0, 0, 1, 2, 0, False)")
+        Sql("INSERT INTO tblStepParameterDef (WPNo, StepNo, ParameterNo, Parameter, ParameterType) VALUES (9039, 10, 1, 10, 2)")
+        Try
+            Using W As New MainWindow
+                W.OpenNode("WorkPlans")
+                W.Run(Sub()
+                          Dim Plans As MES4.ShowWorkplans = MES4.My.MyProject.Forms.ShowWorkplans
+                          Plans.lvWorkplan.Items.Cast(Of ListViewItem).First(Function(i) i.Text = "9039").Selected = True
+                          Plans.bttEdit.PerformClick()
+                          Plans.cbWpType.SelectedIndex = -1
+                          Plans.bttSave.PerformClick()
+                      End Sub)
+                Assert.Equal({"Please choose a work plan type."}, W.Boxes)
+            End Using
+            Assert.Equal("Test plan", Sql("SELECT Description FROM tblWorkPlanDef WHERE WPNo = 9039").Rows(0)("Description"))
+            Assert.Equal(1, Sql("SELECT StepNo FROM tblStepDef WHERE WPNo = 9039").Rows.Count)
+            Assert.Equal(1, Sql("SELECT ParameterNo FROM tblStepParameterDef WHERE WPNo = 9039").Rows.Count)
+        Finally
+            Sql("DELETE FROM tblStepParameterDef WHERE WPNo = 9039")
+            Sql("DELETE FROM tblStepDef WHERE WPNo = 9039")
+            Sql("DELETE FROM tblWorkPlanDef WHERE WPNo = 9039")
+        End Try
+    End Sub
 End Class
