@@ -46,41 +46,53 @@ Public Class ShowWpDiagram
         Dim bInspectionBorderColor As Pen = New Pen(Color.FromArgb(0, 145, 220), 2)
 
         Dim FontString = New Font("Arial", 8)
-        Dim Lt As Integer = 50
-        Dim Tp As Integer = 50
-        Dim width As Integer = 150
-        Dim height As Integer = 50
+        Try
+            Dim Lt As Integer = 50
+            Dim Tp As Integer = 50
+            Dim width As Integer = 150
+            Dim height As Integer = 50
 
-        Dim drs As DataRow() = dtWP.Select("FirstStep = True")
-        If drs.Length = 0 Then Exit Sub
-
-
-        g.DrawRectangle(BorderColor, Lt, Tp, width, height)
-        g.DrawString(drs(0).Item("StepNo") & vbCrLf & drs(0).Item("Description") & vbCrLf & drs(0).Item("ResourceName"), FontString, Brushes.Black, New Point(Lt + 2, Tp + 2))
-
-        Dim nextStep As Integer = drs(0).Item("NextStepNo")
+            Dim drs As DataRow() = dtWP.Select("FirstStep = True")
+            If drs.Length = 0 Then Exit Sub
 
 
+            g.DrawRectangle(BorderColor, Lt, Tp, width, height)
+            g.DrawString(drs(0).Item("StepNo") & vbCrLf & drs(0).Item("Description") & vbCrLf & drs(0).Item("ResourceName"), FontString, Brushes.Black, New Point(Lt + 2, Tp + 2))
 
-        For Each row As DataRow In dtWP.Rows
+            Dim nextStep As Integer = drs(0).Item("NextStepNo")
 
-            Try
-                Dim ndr() As DataRow = dtWP.Select("StepNo= " & nextStep)
 
-                If ndr.Count = 0 Then Exit Sub
-                Tp = Tp + (2 * height)
-                Dim a As Integer = Lt + (width / 2)
 
-                g.DrawLine(arrow, a, Tp - height, a, Tp)
-                g.DrawRectangle(BorderColor, Lt, Tp, width, height)
+            For Each row As DataRow In dtWP.Rows
 
-                nextStep = ndr(0).Item("NextStepNo")
-                g.DrawString(ndr(0).Item("StepNo") & vbCrLf & ndr(0).Item("Description") & vbCrLf & ndr(0).Item("ResourceName"), FontString, Brushes.Black, New Point(Lt + 2, Tp + 2))
-            Catch ex As Exception
+                Try
+                    Dim ndr() As DataRow = dtWP.Select("StepNo= " & nextStep)
 
-            End Try
+                    If ndr.Count = 0 Then Exit Sub
+                    Tp = Tp + (2 * height)
+                    Dim a As Integer = Lt + (width / 2)
 
-        Next
+                    g.DrawLine(arrow, a, Tp - height, a, Tp)
+                    g.DrawRectangle(BorderColor, Lt, Tp, width, height)
+
+                    nextStep = ndr(0).Item("NextStepNo")
+                    g.DrawString(ndr(0).Item("StepNo") & vbCrLf & ndr(0).Item("Description") & vbCrLf & ndr(0).Item("ResourceName"), FontString, Brushes.Black, New Point(Lt + 2, Tp + 2))
+                Catch ex As Exception
+
+                End Try
+
+            Next
+        Finally
+            g.Dispose()
+            arrowCap.Dispose()
+            arrow.Dispose()
+            arrowMain.Dispose()
+            arrowInspection.Dispose()
+            BorderColor.Dispose()
+            bMainBorderColor.Dispose()
+            bInspectionBorderColor.Dispose()
+            FontString.Dispose()
+        End Try
 
     End Sub
 
