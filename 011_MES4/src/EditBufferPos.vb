@@ -76,7 +76,8 @@ Public Class EditBufferPos
 
             Dim dtRow() As DataRow
             dtRow = dtProducts.Select("PNo =" & GetArrayList(0).PNo)
-            pbPart.ImageLocation = dtRow(0).Item("Picture")
+            ' A part without picture, or not in the list, must not stop the fields below.
+            If dtRow.Length > 0 Then pbPart.ImageLocation = dtRow(0).Item("Picture").ToString
 
             If GetArrayList.Count = 1 Then
                 txtBufPos.Text = GetArrayList(0).BufPos

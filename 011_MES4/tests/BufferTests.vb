@@ -127,4 +127,29 @@ Public Class BufferTests
             Sql("DELETE FROM tblParts WHERE PNo = " & PNo)
         End Try
     End Sub
+    <Fact>
+    Public Sub EditingAPositionWhosePartHasNoPictureKeepsPalletAndBox()
+        Dim PNo As Integer = CInt(Sql("SELECT Max(PNo) AS LastPNo FROM tblParts").Rows(0)("LastPNo")) + 1
+        Dim BufPos As Integer = CInt(Sql("SELECT Max(BufPos) AS LastPos FROM tblBufferPos WHERE ResourceId = 1 AND BufNo = 1").Rows(0)("LastPos")) + 1
+        Sql("INSERT INTO tblParts (PNo, Type, Description, Picture, WPNo, BasePallet, MrpType, SafetyStock, LotSize) VALUES (" & PNo & ", 0, 'Blank, no picture', NULL, 0, 0, 0, 0, 1)")
+        Sql("INSERT INTO tblBufferPos (ResourceId, BufNo, BufPos, PNo, ONo, OPos, PalletID, BoxID, Type, Zone, PNoGroup, Booked) VALUES (1, 1, " & BufPos & ", " & PNo & ", 0, 0, 7, 5, 0, 0, 0, False)")
+        Try
+            Using W As New MainWindow
+                W.OpenNode("Buffers")
+                W.Dialog = Sub(Dialog) CType(Dialog, MES4.EditBufferPos).bttOk.PerformClick()
+                W.Run(Sub()
+                          Dim Buffers As MES4.ShowBuffer = MES4.My.MyProject.Forms.ShowBuffer
+                          Buffers.tvBuffers.SelectedNode = Buffers.tvBuffers.Nodes("1").Nodes("1")
+                          RightClickRow(Buffers.dgvBuffer, Function(r) CInt(r.Cells("BufPos").Value) = BufPos)
+                          Buffers.EditToolStripMenuItem.PerformClick()
+                      End Sub)
+                Assert.Empty(W.Boxes)
+            End Using
+            Dim Position As DataRow = Sql("SELECT PNo, PalletID, BoxID FROM tblBufferPos WHERE ResourceId = 1 AND BufNo = 1 AND BufPos = " & BufPos).Rows(0)
+            Assert.Equal({PNo, 7, 5}, {CInt(Position("PNo")), CInt(Position("PalletID")), CInt(Position("BoxID"))})
+        Finally
+            Sql("DELETE FROM tblBufferPos WHERE ResourceId = 1 AND BufNo = 1 AND BufPos = " & BufPos)
+            Sql("DELETE FROM tblParts WHERE PNo = " & PNo)
+        End Try
+    End Sub
 End Class
