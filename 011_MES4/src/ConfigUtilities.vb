@@ -242,7 +242,7 @@ Public Class ConfigUtilities
     ''' Values are clamped to 0..100. Example: "250" becomes "100" with the caret at the end. Empty
     ''' text becomes a selected "0" so the next digit replaces it. Setting Text re-raises this event
     ''' once with an in-range value. Text that is not a number throws on the comparison, and the
-    ''' Catch leaves it unchanged.
+    ''' Catch sets it to 0.
     ''' </summary>
     Private Sub txtCount_TextChanged(sender As Object, e As EventArgs) Handles txtCount.TextChanged
         Try
@@ -264,6 +264,7 @@ Public Class ConfigUtilities
                 txtCount.Select(txtCount.Text.Length, 0)
             End If
         Catch ex As Exception
+            txtCount.Text = 0
         End Try
     End Sub
 
@@ -287,6 +288,7 @@ Public Class ConfigUtilities
                 txtPositions.Select(txtPositions.Text.Length, 0)
             End If
         Catch ex As Exception
+            txtPositions.Text = 0
         End Try
     End Sub
 End Class

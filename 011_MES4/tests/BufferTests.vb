@@ -35,6 +35,7 @@ Public Class BufferTests
             Assert.Empty(W.Boxes)
         End Using
     End Sub
+
     <Fact>
     Public Sub ClearingTwoFifoPositionsRemovesJustThose()
         ' The drilling station's fifo (resource 2, buffer 1, type 2) gets three parts after its position 1.
@@ -61,6 +62,7 @@ Public Class BufferTests
             Sql("DELETE FROM tblBufferPos WHERE ResourceId = 2 AND BufNo = 1 AND BufPos > 1")
         End Try
     End Sub
+
     <Fact>
     Public Sub FillWorksOnABoxThatShowsNoPositions()
         ' Box 2 of box type 91 has no positions, so its positions grid stays empty.
@@ -81,6 +83,7 @@ Public Class BufferTests
             Sql("DELETE FROM tblBox WHERE BoxPNo = 91 AND BoxID = 2")
         End Try
     End Sub
+
     ''' <summary>
     ''' A part whose picture file is lost, in the store shelf (resource 1, buffer 1): the buffer view and
     ''' its watch window show the position, and release the pictures of a load when they reload.
@@ -105,8 +108,9 @@ Public Class BufferTests
                                                                 Return W.Form.MdiChildren.OfType(Of MES4.BufferWatchWindow)().Single()
                                                             End Function)
                 Dim Pictures = Function(Grid As DataGridView) W.Run(Function() If(Grid.Enabled AndAlso Grid.Columns.Contains("MyImageColumn"), Grid.Rows.Cast(Of DataGridViewRow).Select(Function(r) CType(r.Cells("MyImageColumn").Value, Drawing.Image)).ToArray(), New Drawing.Image() {}))
-                Assert.Equal(BufPos, Pictures(Buffers.dgvBuffer).Length)
-                WaitFor(Function() Pictures(Watch.dgvBuffer).Length = BufPos, "the watch window does not show the buffer")
+                Dim Positions As Integer = Sql("SELECT BufPos FROM tblBufferPos WHERE ResourceId = 1 AND BufNo = 1").Rows.Count
+                Assert.Equal(Positions, Pictures(Buffers.dgvBuffer).Length)
+                WaitFor(Function() Pictures(Watch.dgvBuffer).Length = Positions, "the watch window does not show the buffer")
 
                 ' A change in the database reloads both: the pictures they showed are released.
                 Dim Shown As Drawing.Image() = Pictures(Buffers.dgvBuffer).Concat(Pictures(Watch.dgvBuffer)).ToArray()
@@ -127,6 +131,7 @@ Public Class BufferTests
             Sql("DELETE FROM tblParts WHERE PNo = " & PNo)
         End Try
     End Sub
+
     <Fact>
     Public Sub EditingAPositionWhosePartHasNoPictureKeepsPalletAndBox()
         Dim PNo As Integer = CInt(Sql("SELECT Max(PNo) AS LastPNo FROM tblParts").Rows(0)("LastPNo")) + 1
@@ -149,6 +154,37 @@ Public Class BufferTests
             Assert.Equal({PNo, 7, 5}, {CInt(Position("PNo")), CInt(Position("PalletID")), CInt(Position("BoxID"))})
         Finally
             Sql("DELETE FROM tblBufferPos WHERE ResourceId = 1 AND BufNo = 1 AND BufPos = " & BufPos)
+            Sql("DELETE FROM tblParts WHERE PNo = " & PNo)
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub UtilityConfigurationSavesCountsThatAreNoNumberAsZero()
+        ' A box type of its own, with one box of two positions.
+        Dim PNo As Integer = CInt(Sql("SELECT Max(PNo) AS LastPNo FROM tblParts").Rows(0)("LastPNo")) + 1
+        Sql("INSERT INTO tblParts (PNo, Type, Description, Picture, WPNo, BasePallet, MrpType, SafetyStock, LotSize) VALUES (" & PNo & ", 9, 'Small box', '', 0, 0, 0, 0, 1)")
+        Sql("INSERT INTO tblBoxDef (BoxPNo, Count, PosCount) VALUES (" & PNo & ", 1, 2)")
+        Try
+            Using W As New MainWindow
+                W.OpenNode("UtilitiesConfig")
+                Dim Shown As String() = W.Run(Function()
+                                                  Dim Config As MES4.ConfigUtilities = MES4.My.MyProject.Forms.ConfigUtilities
+                                                  Config.tvUtilitys.SelectedNode = Config.tvUtilitys.Nodes("9").Nodes(CStr(PNo))
+                                                  Config.bttEdit.PerformClick()
+                                                  Config.txtCount.Text = "."
+                                                  Config.txtPositions.Text = "."
+                                                  Config.bttSave.PerformClick()
+                                                  Return {Config.txtCount.Text, Config.txtPositions.Text}
+                                              End Function)
+                Assert.Equal({"0", "0"}, Shown)
+                Assert.Empty(W.Boxes)
+            End Using
+            Dim Definition As DataRow = Sql("SELECT Count, PosCount FROM tblBoxDef WHERE BoxPNo = " & PNo).Rows(0)
+            Assert.Equal({0, 0}, {CInt(Definition("Count")), CInt(Definition("PosCount"))})
+        Finally
+            Sql("DELETE FROM tblBoxPos WHERE BoxPNo = " & PNo)
+            Sql("DELETE FROM tblBox WHERE BoxPNo = " & PNo)
+            Sql("DELETE FROM tblBoxDef WHERE BoxPNo = " & PNo)
             Sql("DELETE FROM tblParts WHERE PNo = " & PNo)
         End Try
     End Sub
