@@ -167,7 +167,7 @@ Public Class ShowCustomer
         Dim dtCust As DataTable = ConData.SqlCommand("SELECT * FROM tblCustomer ORDER BY CNo DESC")
         ConData.Close()
 
-        CNoTextBox.Text = dtCust.Rows(0).Item("CNo") + 1
+        CNoTextBox.Text = If(dtCust.Rows.Count > 0, dtCust.Rows(0).Item("CNo") + 1, 1)
         CNoTextBox.Enabled = True
         FirstNameTextBox.Text = ""
         LastNameTextBox.Text = ""

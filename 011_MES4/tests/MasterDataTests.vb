@@ -49,6 +49,34 @@ Public Class MasterDataTests
     End Sub
 
     <Fact>
+    Public Sub NewCustomerStartsTheFirstOfAnEmptyTable()
+        Dim Customers As DataTable = Sql("SELECT * FROM tblCustomer")
+        Sql("DELETE FROM tblCustomer")
+        Try
+            Using W As New MainWindow
+                W.OpenNode("Customers")
+                Dim Proposed As String = W.Run(Function()
+                                                   Dim Form As MES4.ShowCustomer = MES4.My.MyProject.Forms.ShowCustomer
+                                                   Form.bttNewCustomer.PerformClick()
+                                                   Dim CNo As String = Form.CNoTextBox.Text
+                                                   Form.CompanyTextBox.Text = "First Drives"
+                                                   Form.bttOk.PerformClick()
+                                                   Return CNo
+                                               End Function)
+                Assert.Equal("1", Proposed)
+                Assert.Empty(W.Boxes)
+            End Using
+            Assert.Equal("First Drives", Sql("SELECT Company FROM tblCustomer WHERE CNo = 1").Rows(0)("Company"))
+        Finally
+            Sql("DELETE FROM tblCustomer")
+            For Each Row As DataRow In Customers.Rows
+                Sql("INSERT INTO tblCustomer (CNo, FirstName, LastName, Address, Phone, [E-Mail], Company) VALUES (" & Row("CNo") & ", '" &
+                    String.Join("', '", {"FirstName", "LastName", "Address", "Phone", "E-Mail", "Company"}.Select(Function(c) Replace(Row(c).ToString, "'", "''"))) & "')")
+            Next
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub DbViewerSavesAnEditedCell()
         Dim Phone As String = CStr(Sql("SELECT Phone FROM tblCustomer WHERE CNo = 2").Rows(0)("Phone"))
         Try
