@@ -48,6 +48,8 @@ Public Class ShowPNoGroups
                     bttEdit.Enabled = True
                     bttDelPart.Enabled = True
             End Select
+            ' Save writes the grid to the group last edited or added, so it closes when another group is shown.
+            bttSave.Enabled = False
 
             Dim IdOfGroup As Integer
             ' SelectedIndexChanged also fires when the selection is cleared; SelectedItems(0) then
@@ -92,6 +94,7 @@ Public Class ShowPNoGroups
     Private Sub bttEdit_Click(sender As Object, e As EventArgs) Handles bttEdit.Click
         NewPNoGroupId = 0
         NewPNoGroupDesc = ""
+        bttSave.Enabled = False
 
         Dim EditPNoGroups As New EditPNoGroups(drPNoGroup, lvGroups.SelectedItems(0).Text, lvGroups.SelectedItems(0).SubItems(1).Text)
         EditPNoGroups.ShowDialog()
@@ -111,6 +114,7 @@ Public Class ShowPNoGroups
     Private Sub bttAddPart_Click(sender As Object, e As EventArgs) Handles bttAddPart.Click
         NewPNoGroupId = 0
         NewPNoGroupDesc = ""
+        bttSave.Enabled = False
 
         dgvGroupDetails.Rows.Clear()
 

@@ -216,6 +216,63 @@ Public Class MasterDataTests
     End Sub
 
     <Fact>
+    Public Sub PartGroupSaveWritesOnlyTheEditedGroup()
+        Sql("INSERT INTO tblPNoGroupDef (Id, Description) VALUES (2, 'Covers')")
+        Sql("INSERT INTO tblPNoGroup (Id, PNo) VALUES (2, 11)")
+        Try
+            Using W As New MainWindow
+                ' Groups lies below Parts, inside Master Data.
+                W.Run(Sub() W.Form.tvMainMenu.Nodes.Find("Parts", True)(0).Parent.Expand())
+                W.OpenNode("PNoGroups")
+                Dim Ok As Boolean
+                W.Dialog = Sub(Dialog)
+                               Dim Edit As MES4.EditPNoGroups = CType(Dialog, MES4.EditPNoGroups)
+                               Edit.txtDescription.Text = Edit.txtDescription.Text.ToUpper()
+                               If Ok Then Edit.bttOk.PerformClick() Else Edit.bttCancel.PerformClick()
+                           End Sub
+                Dim Groups As MES4.ShowPNoGroups = W.Run(Function() MES4.My.MyProject.Forms.ShowPNoGroups)
+                ' Group 1 edited, then Add or Edit cancelled, then Save.
+                For Each Cancelled As Button In {Groups.bttAddPart, Groups.bttEdit}
+                    W.Run(Sub()
+                              Groups.lvGroups.SelectedItems.Clear()
+                              Groups.lvGroups.Items(0).Selected = True
+                              Ok = True
+                              Groups.bttEdit.PerformClick()
+                              Ok = False
+                              Cancelled.PerformClick()
+                              Groups.bttSave.PerformClick()
+                          End Sub)
+                Next
+                ' Group 1 edited, then group 2 shown, then Save.
+                W.Run(Sub()
+                          Groups.lvGroups.SelectedItems.Clear()
+                          Groups.lvGroups.Items(0).Selected = True
+                          Ok = True
+                          Groups.bttEdit.PerformClick()
+                          Groups.lvGroups.SelectedItems.Clear()
+                          Groups.lvGroups.Items(1).Selected = True
+                          Groups.bttSave.PerformClick()
+                      End Sub)
+                ' Group 2 edited and saved.
+                W.Run(Sub()
+                          Groups.bttEdit.PerformClick()
+                          Groups.bttSave.PerformClick()
+                      End Sub)
+                Assert.Empty(W.Boxes)
+            End Using
+            Dim Members As DataTable = Sql("SELECT Id, PNo FROM tblPNoGroup ORDER BY Id, PNo")
+            Assert.Equal("1/1 1/10 2/11", String.Join(" ", Members.Rows.Cast(Of DataRow).Select(Function(r) r("Id") & "/" & r("PNo"))))
+            Dim Names As DataTable = Sql("SELECT Id, Description FROM tblPNoGroupDef ORDER BY Id")
+            Assert.Equal("1/Housings 2/COVERS", String.Join(" ", Names.Rows.Cast(Of DataRow).Select(Function(r) r("Id") & "/" & r("Description"))))
+        Finally
+            Sql("DELETE FROM tblPNoGroupDef WHERE Id <> 1")
+            Sql("UPDATE tblPNoGroupDef SET Description = 'Housings' WHERE Id = 1")
+            Sql("DELETE FROM tblPNoGroup")
+            Sql("INSERT INTO tblPNoGroup (Id, PNo) VALUES (1, 1), (1, 10)")
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub GroupDialogTakesTheIdOfANewGroup()
         Using W As New MainWindow
             Dim Taken As Object() = W.Run(Function()
