@@ -103,6 +103,8 @@ Public Class ShowParts
             txtPNo.Text = dr(0).Item("PNo")
             cbType.SelectedValue = dr(0).Item("Type")
             cbWorkPlan.SelectedValue = dr(0).Item("WPNo")
+            ' The work plan the box already shows raises no SelectedIndexChanged, so its list is refilled here.
+            getBillOfMaterials()
             cbBasePallet.SelectedValue = dr(0).Item("BasePallet")
             cbDispositionType.SelectedValue = dr(0).Item("MrpType")
             txtMinLotSize.Text = dr(0).Item("LotSize")

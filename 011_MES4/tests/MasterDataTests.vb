@@ -49,6 +49,34 @@ Public Class MasterDataTests
     End Sub
 
     <Fact>
+    Public Sub PartsShowTheBillOfMaterialsOfTheirWorkPlan()
+        Dim PNo As Integer = CInt(Sql("SELECT Max(PNo) AS LastPNo FROM tblParts").Rows(0)("LastPNo")) + 1
+        ' Work plan 1 takes a housing blank (part 1) at its drilling step; a second part is made by it.
+        Sql("INSERT INTO tblOperationParameter (OpNo, ParameterNo, Description, DataType, LowLimit, HighLimit, ParameterType, Parameter, ValueType, StringLength) VALUES (510, 2, 'Blank', 2, 0, 100, 2, 0, 3, 0)")
+        Sql("INSERT INTO tblStepParameterDef (WPNo, StepNo, ParameterNo, Parameter, ParameterType) VALUES (1, 20, 2, 1, 2)")
+        Sql("INSERT INTO tblParts (PNo, Type, Description, Picture, WPNo, BasePallet, MrpType, SafetyStock, LotSize) VALUES (" & PNo & ", 3, 'Housing drilled again', '', 1, 0, 0, 0, 1)")
+        Try
+            Using W As New MainWindow
+                W.OpenNode("Parts")
+                Dim Shown As Integer() = W.Run(Function()
+                                                   Dim Parts As MES4.ShowParts = MES4.My.MyProject.Forms.ShowParts
+                                                   ' Part 11 (work plan 4), part 10 (work plan 1), then the second part of work plan 1.
+                                                   Return {"11", "10", CStr(PNo)}.Select(Function(Part)
+                                                                                             Parts.tvParts.SelectedNode = Parts.tvParts.Nodes("3").Nodes(Part)
+                                                                                             Return Parts.lvBillOfMaterials.Items.Count
+                                                                                         End Function).ToArray()
+                                               End Function)
+                Assert.Equal({0, 1, 1}, Shown)
+                Assert.Empty(W.Boxes)
+            End Using
+        Finally
+            Sql("DELETE FROM tblParts WHERE PNo = " & PNo)
+            Sql("DELETE FROM tblStepParameterDef WHERE WPNo = 1 AND ParameterNo = 2")
+            Sql("DELETE FROM tblOperationParameter WHERE OpNo = 510 AND ParameterNo = 2")
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub NewCustomerStartsTheFirstOfAnEmptyTable()
         Dim Customers As DataTable = Sql("SELECT * FROM tblCustomer")
         Sql("DELETE FROM tblCustomer")
