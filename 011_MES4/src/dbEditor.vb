@@ -32,6 +32,6 @@ Public Class DbEditor
     End Sub
 
     Private Sub bttWriteDB_Click(sender As Object, e As EventArgs) Handles bttWriteDB.Click
-        Db.WriteChanges(dtSourceDgv, "SELECT * FROM " & lsTables.SelectedItem.ToString)
+        If lsTables.SelectedItem IsNot Nothing Then Db.WriteChanges(dtSourceDgv, "SELECT * FROM " & lsTables.SelectedItem.ToString)
     End Sub
 End Class

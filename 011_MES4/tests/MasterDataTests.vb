@@ -125,6 +125,17 @@ Public Class MasterDataTests
     End Sub
 
     <Fact>
+    Public Sub DbViewerWritesNothingWithNoTableChosen()
+        Using W As New MainWindow(3)
+            W.Run(Sub()
+                      W.Form.DBEditorToolStripMenuItem.PerformClick()
+                      MES4.My.MyProject.Forms.DbEditor.bttWriteDB.PerformClick()
+                  End Sub)
+            Assert.Empty(W.Boxes)
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub OptionsSaveConfigXml()
         Using W As New MainWindow
             Dim Shown As Object = W.Run(Function()
