@@ -31,6 +31,8 @@ Public Class ShowPNoGroups
         PNoGroup.Close()
 
         If Not lvGroups.Items Is Nothing Then lvGroups.Items.Clear()
+        ' The reloaded list has no group selected, which Edit needs.
+        bttEdit.Enabled = False
         Dim i = 0
 
         For Each dr As DataRow In dtPNoGroupType.Rows

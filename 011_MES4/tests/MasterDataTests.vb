@@ -292,11 +292,14 @@ Public Class MasterDataTests
                           Groups.lvGroups.Items(1).Selected = True
                           Groups.bttSave.PerformClick()
                       End Sub)
-                ' Group 2 edited and saved.
-                W.Run(Sub()
-                          Groups.bttEdit.PerformClick()
-                          Groups.bttSave.PerformClick()
-                      End Sub)
+                ' Group 2 edited and saved; the saved list has no group selected to edit.
+                Dim Editable As Boolean = W.Run(Function()
+                                                    Groups.bttEdit.PerformClick()
+                                                    Groups.bttSave.PerformClick()
+                                                    Groups.bttEdit.PerformClick()
+                                                    Return Groups.bttEdit.Enabled
+                                                End Function)
+                Assert.False(Editable)
                 Assert.Empty(W.Boxes)
             End Using
             Dim Members As DataTable = Sql("SELECT Id, PNo FROM tblPNoGroup ORDER BY Id, PNo")
