@@ -251,7 +251,7 @@ Public Class SetNewCustomerOrder
         Dim dsConfigONo As New DataSet
         dsConfigONo.Clear()
         dsConfigONo.ReadXml("Configuration\Config.xml")
-        dsConfigONo.Tables("ConfigONo").Rows(0)("nextONo") = currConfigNo
+        dsConfigONo.Tables("ConfigONo").Rows(0)("nextONo") = dtConfigONo.Rows(0)("NextONo")
         dsConfigONo.WriteXml("Configuration\Config.xml")
 
         ' The True flag is the only difference from the Plan Order path, which passes False.
@@ -276,7 +276,7 @@ Public Class SetNewCustomerOrder
         Dim dsConfigONo As New DataSet
         dsConfigONo.Clear()
         dsConfigONo.ReadXml("Configuration\Config.xml")
-        dsConfigONo.Tables("ConfigONo").Rows(0)("nextONo") = currConfigNo
+        dsConfigONo.Tables("ConfigONo").Rows(0)("nextONo") = dtConfigONo.Rows(0)("NextONo")
         dsConfigONo.WriteXml("Configuration\Config.xml")
 
         myOrderManagement.WriteOrders(dsOrder, False, currConfigNo, CDate(dtPlanedStart.Text), CDate(dtPlanedStart.Text), cbCNo.SelectedValue)

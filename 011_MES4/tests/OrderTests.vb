@@ -76,6 +76,42 @@ Public Class OrderTests
     End Sub
 
     <Fact>
+    Public Sub StartedAndPlannedOrdersLeaveTheNextNumberInTheConfiguration()
+        ' Config.xml keeps the number the next order gets, for the next start of the program.
+        Dim Orders As New List(Of Integer)
+        Try
+            Using W As New MainWindow
+                For Each Save As String In {"bttCreateActiveOrder", "bttCreateOrder"}
+                    W.OpenNode("CustomerOrder")
+                    W.Dialog = Sub(Dialog)
+                                   CType(Dialog.Controls.Find("cbPart", True)(0), ComboBox).SelectedValue = 20
+                                   CType(Dialog.Controls.Find("bttOk", True)(0), Button).PerformClick()
+                               End Sub
+                    Orders.Add(W.Run(Function()
+                                         Dim OrderForm As Form = W.Form.ActiveMdiChild
+                                         Dim ONo As Integer = CInt(MES4.Main.dtConfigONo.Rows(0)("nextONo"))
+                                         CType(OrderForm.Controls.Find("bttAddPosition", True)(0), Button).PerformClick()
+                                         CType(OrderForm.Controls.Find(Save, True)(0), Button).PerformClick()
+                                         OrderForm.Close()
+                                         Return ONo
+                                     End Function))
+                    Dim Saved As New MES4.dsConfig
+                    Saved.ReadXml("Configuration/Config.xml")
+                    Assert.Equal(Orders.Last() + 1, CInt(Saved.Tables("ConfigONo").Rows(0)("nextONo")))
+                Next
+                Assert.Equal(2, Sql("SELECT ONo FROM tblOrder WHERE ONo = " & Orders(0) & " OR ONo = " & Orders(1)).Rows.Count)
+                Assert.Empty(W.Boxes)
+            End Using
+        Finally
+            For Each ONo As Integer In Orders
+                For Each Table As String In {"tblStepParameter", "tblStep", "tblOrderPos", "tblOrder"}
+                    Sql("DELETE FROM " & Table & " WHERE ONo = " & ONo)
+                Next
+            Next
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub DepthPickedInThePickerIsThePositionsParameter()
         ' The customer's drilling depth is picked from the depths drilled before.
         Sql("UPDATE tblStepParameterDef SET QueryChooseParameter = 'SELECT DISTINCT Parameter AS ValueMember, Parameter AS DisplayMember FROM tblFinStepParameter WHERE ParameterNo = 1 ORDER BY Parameter' WHERE WPNo = 2")
