@@ -1099,9 +1099,10 @@ Public Class SetNewOrder
 
             tvOrder.Nodes.Clear()
 
-            For Each row In dtSetOrderPos.Rows
+            ' The tree shows the main positions, a position without a part as "nothing".
+            For Each row In dtSetOrderPos.Select("MainOPos = 0")
                 Dim dr5() As DataRow = dtParts.Select("PNo = " & row.Item("PNo"))
-                tvOrder.Nodes.Add(row.Item("OPos"), row.Item("OPos") & " | " & dr5(0).Item("Description"))
+                tvOrder.Nodes.Add(row.Item("OPos"), row.Item("OPos") & " | " & If(dr5.Length > 0, dr5(0).Item("Description"), "nothing"))
             Next
         End If
 

@@ -112,6 +112,57 @@ Public Class OrderTests
     End Sub
 
     <Fact>
+    Public Sub DeletedPositionLeavesTheOtherPositionsNumbered()
+        ' Part 19's work plan 9 has a sub order (operation 1010): position 1 of work plan 3 (delivery), as
+        ' sub position n * 100 + 1 of its position n.
+        Sql("INSERT INTO tblWorkPlanDef (WPNo, Description, Type, Short, PictureNo, PNo) VALUES (9, 'Housing with its blank delivered', 1, 'Sub', 0, 19)")
+        Sql("INSERT INTO tblParts (PNo, Type, Description, Picture, WPNo, BasePallet, MrpType, SafetyStock, LotSize) VALUES (19, 3, 'Housing delivered', '', 9, 0, 0, 0, 1)")
+        Sql("INSERT INTO tblStepDef (WPNo, StepNo, Description, OpNo, NextStepNo, FirstStep, ErrorStepNo, NewPNo, OpNoType, ResourceID, TransportTime, ErrorStep) VALUES (9, 10, 'Deliver blank', 1010, 0, 1, 0, 0, 5, 0, 0, 0)")
+        Sql("INSERT INTO tblOperationParameter (OpNo, ParameterNo, Description, DataType, LowLimit, HighLimit, ParameterType, Parameter, ValueType, StringLength) VALUES (1010, 1, 'Work plan', 1, 0, 999, 1, 0, 1, 0), (1010, 2, 'Part', 1, 0, 999, 1, 0, 1, 0), (1010, 3, 'Position', 1, 0, 99, 1, 0, 1, 0)")
+        Sql("INSERT INTO tblStepParameterDef (WPNo, StepNo, ParameterNo, Parameter, ParameterType) VALUES (9, 10, 1, 3, 1), (9, 10, 2, 0, 1), (9, 10, 3, 1, 1)")
+        Try
+            Using W As New MainWindow
+                W.Run(Sub() W.Form.ShowFormByName("SetNewOrder", 600, 800, 0, 0))
+                Dim Order As MES4.SetNewOrder = W.Run(Function() MES4.My.MyProject.Forms.SetNewOrder)
+                ' Position 1 housings drilled, position 2 no part yet; position 1 deleted.
+                Dim Positions As String() = W.Run(Function()
+                                                       Order.cbPart.SelectedValue = 10
+                                                       Order.bttAddPosition.PerformClick()
+                                                       Order.tvOrder.SelectedNode = Order.tvOrder.Nodes(0)
+                                                       Order.bttDelPos.PerformClick()
+                                                       Return Order.tvOrder.Nodes.Cast(Of TreeNode).Select(Function(n) n.Text).ToArray()
+                                                   End Function)
+                Assert.Equal({"1 | nothing"}, Positions)
+
+                ' Positions 1 and 3 part 19 with their sub positions 101 and 301, position 2 housings drilled;
+                ' position 1 deleted.
+                Positions = W.Run(Function()
+                                      Order.Close()
+                                      Order = MES4.My.MyProject.Forms.SetNewOrder
+                                      W.Form.ShowFormByName("SetNewOrder", 600, 800, 0, 0)
+                                      For Each OPos As Integer In {1, 2, 3}
+                                          If OPos > 1 Then Order.bttAddPosition.PerformClick()
+                                          Order.cbPart.SelectedValue = If(OPos = 2, 10, 19)
+                                          ' Leaving the box writes the part to the position.
+                                          Order.cbPart.DataBindings("SelectedValue").WriteValue()
+                                      Next
+                                      Order.tvOrder.SelectedNode = Order.tvOrder.Nodes(0)
+                                      Order.bttDelPos.PerformClick()
+                                      Return Order.tvOrder.Nodes.Cast(Of TreeNode).Select(Function(n) n.Text).ToArray()
+                                  End Function)
+                Assert.Equal({"1 | Housing drilled", "2 | Housing delivered"}, Positions)
+                Assert.Empty(W.Boxes)
+            End Using
+        Finally
+            Sql("DELETE FROM tblStepParameterDef WHERE WPNo = 9")
+            Sql("DELETE FROM tblOperationParameter WHERE OpNo = 1010")
+            Sql("DELETE FROM tblStepDef WHERE WPNo = 9")
+            Sql("DELETE FROM tblParts WHERE PNo = 19")
+            Sql("DELETE FROM tblWorkPlanDef WHERE WPNo = 9")
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub DepthPickedInThePickerIsThePositionsParameter()
         ' The customer's drilling depth is picked from the depths drilled before.
         Sql("UPDATE tblStepParameterDef SET QueryChooseParameter = 'SELECT DISTINCT Parameter AS ValueMember, Parameter AS DisplayMember FROM tblFinStepParameter WHERE ParameterNo = 1 ORDER BY Parameter' WHERE WPNo = 2")
