@@ -1060,39 +1060,44 @@ Public Class SetNewOrder
 
     Private Sub bttDelPos_Click(sender As Object, e As EventArgs) Handles bttDelPos.Click
         Dim selectedOPos As Integer = txtPos.Text
+        ' Sub positions are numbered position * 100 + n: those of the deleted position go with it, and those of
+        ' the higher positions move down by 100 with their position (201 of position 2 becomes 101 of 1).
+        Dim SubPositions As String = " OR (OPos>=" & selectedOPos * 100 & " AND OPos<" & selectedOPos * 100 + 100 & ")"
+        Dim Higher As String = "OPos>" & selectedOPos & " AND (OPos<100 OR OPos>=" & selectedOPos * 100 + 100 & ")"
 
         ' The last remaining position cannot be deleted.
         If tvOrder.Nodes.Count > 1 Then
-            For Each row In dtSetStepsParameters.Select("OPos=" & selectedOPos)
+            For Each row In dtSetStepsParameters.Select("OPos=" & selectedOPos & SubPositions)
                 dtSetStepsParameters.Rows.Remove(row)
             Next
-            For Each row In dtSetSteps.Select("OPos=" & selectedOPos)
+            For Each row In dtSetSteps.Select("OPos=" & selectedOPos & SubPositions)
                 dtSetSteps.Rows.Remove(row)
             Next
 
-            Dim dr1 = dtSetOrderPos.Select("OPos=" & selectedOPos)(0)
-
-            dr1.Delete()
+            For Each dr1 In dtSetOrderPos.Select("OPos=" & selectedOPos & SubPositions)
+                dr1.Delete()
+            Next
 
             ' Higher positions move down by one so the numbers stay contiguous with the tree.
-            Dim dr2() As DataRow = dtSetOrderPos.Select("OPos>" & selectedOPos)
+            Dim dr2() As DataRow = dtSetOrderPos.Select(Higher)
             For Each rowT In dr2
                 rowT.BeginEdit()
-                Dim tmpInt As Integer = rowT.Item("OPos") - 1
+                Dim tmpInt As Integer = rowT.Item("OPos") - If(rowT.Item("OPos") < 100, 1, 100)
                 rowT.Item("OPos") = tmpInt
+                If rowT.Item("MainOPos") > 0 Then rowT.Item("MainOPos") -= 1
                 rowT.EndEdit()
             Next
-            Dim dr3() As DataRow = dtSetSteps.Select("OPos>" & selectedOPos)
+            Dim dr3() As DataRow = dtSetSteps.Select(Higher)
             For Each rowT In dr3
                 rowT.BeginEdit()
-                Dim tmpInt As Integer = rowT.Item("OPos") - 1
+                Dim tmpInt As Integer = rowT.Item("OPos") - If(rowT.Item("OPos") < 100, 1, 100)
                 rowT.Item("OPos") = tmpInt
                 rowT.EndEdit()
             Next
-            Dim dr4() As DataRow = dtSetStepsParameters.Select("OPos>" & selectedOPos)
+            Dim dr4() As DataRow = dtSetStepsParameters.Select(Higher)
             For Each rowT In dr4
                 rowT.BeginEdit()
-                Dim tmpInt As Integer = rowT.Item("OPos") - 1
+                Dim tmpInt As Integer = rowT.Item("OPos") - If(rowT.Item("OPos") < 100, 1, 100)
                 rowT.Item("OPos") = tmpInt
                 rowT.EndEdit()
             Next

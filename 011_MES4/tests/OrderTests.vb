@@ -113,13 +113,15 @@ Public Class OrderTests
 
     <Fact>
     Public Sub DeletedPositionLeavesTheOtherPositionsNumbered()
-        ' Part 19's work plan 9 has a sub order (operation 1010): position 1 of work plan 3 (delivery), as
-        ' sub position n * 100 + 1 of its position n.
+        ' Part 19's work plan 9 has a sub order (operation 1010, run by no resource): position 1 of work plan 3
+        ' (delivery), as sub position n * 100 + 1 of its position n.
         Sql("INSERT INTO tblWorkPlanDef (WPNo, Description, Type, Short, PictureNo, PNo) VALUES (9, 'Housing with its blank delivered', 1, 'Sub', 0, 19)")
         Sql("INSERT INTO tblParts (PNo, Type, Description, Picture, WPNo, BasePallet, MrpType, SafetyStock, LotSize) VALUES (19, 3, 'Housing delivered', '', 9, 0, 0, 0, 1)")
         Sql("INSERT INTO tblStepDef (WPNo, StepNo, Description, OpNo, NextStepNo, FirstStep, ErrorStepNo, NewPNo, OpNoType, ResourceID, TransportTime, ErrorStep) VALUES (9, 10, 'Deliver blank', 1010, 0, 1, 0, 0, 5, 0, 0, 0)")
         Sql("INSERT INTO tblOperationParameter (OpNo, ParameterNo, Description, DataType, LowLimit, HighLimit, ParameterType, Parameter, ValueType, StringLength) VALUES (1010, 1, 'Work plan', 1, 0, 999, 1, 0, 1, 0), (1010, 2, 'Part', 1, 0, 999, 1, 0, 1, 0), (1010, 3, 'Position', 1, 0, 99, 1, 0, 1, 0)")
         Sql("INSERT INTO tblStepParameterDef (WPNo, StepNo, ParameterNo, Parameter, ParameterType) VALUES (9, 10, 1, 3, 1), (9, 10, 2, 0, 1), (9, 10, 3, 1, 1)")
+        Sql("INSERT INTO tblResourceOperation (ResourceID, OpNo, WorkingTime, OffsetTime, ElectricEnergy, CompressedAir) VALUES (0, 1010, 0, 0, 0, 0)")
+        Dim ONo As Integer
         Try
             Using W As New MainWindow
                 W.Run(Sub() W.Form.ShowFormByName("SetNewOrder", 600, 800, 0, 0))
@@ -151,9 +153,20 @@ Public Class OrderTests
                                       Return Order.tvOrder.Nodes.Cast(Of TreeNode).Select(Function(n) n.Text).ToArray()
                                   End Function)
                 Assert.Equal({"1 | Housing drilled", "2 | Housing delivered"}, Positions)
+                ' Saved, position 2 has its sub position 201 and no other.
+                ONo = W.Run(Function()
+                                Dim Saved As Integer = CInt(MES4.Main.dtConfigONo.Rows(0)("nextONo"))
+                                Order.bttCreateOrder.PerformClick()
+                                Return Saved
+                            End Function)
+                Assert.Equal("1/0 2/0 201/2", String.Join(" ", Sql("SELECT OPos, MainOPos FROM tblOrderPos WHERE ONo = " & ONo & " ORDER BY OPos").Rows.Cast(Of DataRow).Select(Function(r) r("OPos") & "/" & r("MainOPos"))))
                 Assert.Empty(W.Boxes)
             End Using
         Finally
+            For Each Table As String In {"tblStepParameter", "tblStep", "tblOrderPos", "tblOrder"}
+                If ONo > 0 Then Sql("DELETE FROM " & Table & " WHERE ONo = " & ONo)
+            Next
+            Sql("DELETE FROM tblResourceOperation WHERE OpNo = 1010")
             Sql("DELETE FROM tblStepParameterDef WHERE WPNo = 9")
             Sql("DELETE FROM tblOperationParameter WHERE OpNo = 1010")
             Sql("DELETE FROM tblStepDef WHERE WPNo = 9")
