@@ -113,7 +113,7 @@ Public Class TaskHandling
                             Catch ex As Exception
                                 ' A failure here only shows a message. The position is still
                                 ' unblocked and advanced below.
-                                MsgBox(ex)
+                                MsgBox(ex.Message)
                             End Try
                         End If
                     End If
