@@ -365,7 +365,8 @@ Public Class ShowOrderDetails
                 End If
 
                 ' An empty Picture field falls back to the default image, loaded by a path
-                ' relative to the working directory.
+                ' relative to the working directory. The picture shown before is released with its file.
+                Dim picBefore As Image = pbPart.Image
                 If dRow(0)("Picture").ToString = "" Then
                     Dim picdefault As Image = Image.FromFile("Pictures/Default/empty.png")
                     pbPart.Image = picdefault
@@ -374,6 +375,7 @@ Public Class ShowOrderDetails
                     Dim picdefault As Image = Image.FromFile(dRow(0)("Picture"))
                     pbPart.Image = picdefault
                 End If
+                If picBefore IsNot Nothing Then picBefore.Dispose()
 
                 ' dtStep holds all steps of the order. The filter narrows it to the selected
                 ' position.

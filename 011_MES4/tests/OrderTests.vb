@@ -324,6 +324,43 @@ Public Class OrderTests
     End Sub
 
     <Fact>
+    Public Sub OrderDetailsReleaseThePictureOfThePositionShownBefore()
+        Using W As New MainWindow
+            Dim ONo As Integer = PlanOrder(W, "ProdOrder", 10)
+            Try
+                W.OpenNode("PlanedOrders")
+                ' The details open on position 1; position 2 selected, then position 1 again.
+                Dim Released As Boolean() = W.Run(Function()
+                                                      Dim Planned As MES4.ShowPlanedOrders = MES4.My.MyProject.Forms.ShowPlanedOrders
+                                                      Dim Node As TreeNode = Planned.tvOrder.Nodes(CStr(ONo))
+                                                      RightClick(Planned.tvOrder, Node.Bounds.X + 2, Node.Bounds.Y + 2)
+                                                      Planned.ShowDetailsToolStripMenuItem.PerformClick()
+                                                      Dim Details As MES4.ShowOrderDetails = W.Form.MdiChildren.OfType(Of MES4.ShowOrderDetails)().Single()
+                                                      Dim Pictures As New List(Of Drawing.Image) From {Details.pbPart.Image}
+                                                      For Each OPos As String In {"2", "1"}
+                                                          Details.tvPos.SelectedNode = Details.tvPos.Nodes(CStr(ONo)).Nodes(OPos)
+                                                          Pictures.Add(Details.pbPart.Image)
+                                                      Next
+                                                      ' A released picture has no size any more.
+                                                      Return Pictures.Select(Function(Picture)
+                                                                                 Try
+                                                                                     Return Picture.Width = 0
+                                                                                 Catch ex As ArgumentException
+                                                                                     Return True
+                                                                                 End Try
+                                                                             End Function).ToArray()
+                                                  End Function)
+                Assert.Equal({True, True, False}, Released)
+                Assert.Empty(W.Boxes)
+            Finally
+                For Each Table As String In {"tblStepParameter", "tblStep", "tblOrderPos", "tblOrder"}
+                    Sql("DELETE FROM " & Table & " WHERE ONo = " & ONo)
+                Next
+            End Try
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub DeleteAllPlannedOrdersLeavesNoPosition()
         Using W As New MainWindow
             Dim ONo As Integer = PlanOrder(W, "ProdOrder", 10)
