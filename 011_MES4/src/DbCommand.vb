@@ -11,7 +11,7 @@ Public Class DbCommand
     ''' <summary>
     ''' Sends row 0 of dtOrder, then every row of dtOrderPos and dtStep, over one connection.
     ''' dtStepParameter is not read. No transaction wraps the inserts, so rows written before an
-    ''' error stay in the cloud tables.
+    ''' error stay in the cloud tables; the error is passed on to the caller.
     ''' </summary>
     Public Sub WriteFinOrdersInCloudDB(ByVal dtOrder As DataTable, ByVal dtOrderPos As DataTable, ByVal dtStep As DataTable, ByVal dtStepParameter As DataTable)
         'This method is right now only used to transfer finished orders to the cloud database
@@ -164,6 +164,7 @@ Public Class DbCommand
                 Next
 
             Catch ex As Exception
+                Throw
             End Try
         End Using
 
