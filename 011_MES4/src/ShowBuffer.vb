@@ -167,6 +167,10 @@ Public Class ShowBuffer
     Private Sub LoadData()
 
         dgvBuffer.Enabled = False
+        ' The pictures of the last load are released, as the rebuilt grid gets new ones.
+        For Each row As DataGridViewRow In dgvBuffer.Rows
+            row.Cells("MyImageColumn").Value.Dispose()
+        Next
         If Not tvBuffers.SelectedNode.Parent Is Nothing Then
             '---------- wenn ein Buffer ausgesucht ist ----------------
             Dim firstViewRow As Integer = 0
@@ -215,7 +219,13 @@ Public Class ShowBuffer
                 ' Positions without a part picture show the default image. Its path is relative to
                 ' the working directory.
                 If DataRow.Item("Picture").ToString <> "" Then
-                    Dim icon As Image = Image.FromFile(DataRow.Item("Picture"))
+                    Dim icon As Image
+                    ' A lost or unreadable picture file shows the default image as well.
+                    Try
+                        icon = Image.FromFile(DataRow.Item("Picture"))
+                    Catch ex As Exception
+                        icon = Image.FromFile("Pictures/Default/empty.png")
+                    End Try
                     dgvBuffer.Rows(i).Cells(11).Value = icon
                 Else
                     Dim icon As Image = Image.FromFile("Pictures/Default/empty.png")
@@ -277,7 +287,13 @@ Public Class ShowBuffer
 
             For Each DataRow As DataRow In dtResBuffer.Rows
                 If DataRow.Item("Picture").ToString <> "" Then
-                    Dim icon As Image = Image.FromFile(DataRow.Item("Picture"))
+                    Dim icon As Image
+                    ' A lost or unreadable picture file shows the default image as well.
+                    Try
+                        icon = Image.FromFile(DataRow.Item("Picture"))
+                    Catch ex As Exception
+                        icon = Image.FromFile("Pictures/Default/empty.png")
+                    End Try
                     dgvBuffer.Rows(i).Cells(12).Value = icon
                 Else
                     Dim icon As Image = Image.FromFile("Pictures/Default/empty.png")
@@ -470,6 +486,14 @@ Public Class ShowBuffer
 
                 For Each row As DataRow In dblResult.Rows
                     DbCmd.SqlCommand("UPDATE tblBufferPos SET Bufpos = " & (row.Item("BufPos") - 1) & " WHERE ResourceId = " & arrBufferPossitions(i).ResourceID & " AND BufNo = " & arrBufferPossitions(i).BufNo & " AND BufPos = " & row.Item("BufPos"))
+                Next
+                ' The positions still to be cleared behind this one moved up as well.
+                For j As Integer = i + 1 To arrBufferPossitions.Count - 1
+                    Dim laterPos As BufferPositions = arrBufferPossitions(j)
+                    If laterPos.ResourceID = arrBufferPossitions(i).ResourceID And laterPos.BufNo = arrBufferPossitions(i).BufNo And laterPos.BufPos > arrBufferPossitions(i).BufPos Then
+                        laterPos.BufPos -= 1
+                        arrBufferPossitions(j) = laterPos
+                    End If
                 Next
             Else
                 DbCmd.SqlCommand("UPDATE tblBufferPos SET PNo = 0, ONo = 0, OPos = 0, [TimeStamp] = NOW(), PalletID = 0, BoxID = 0, Booked = False WHERE ResourceId = " & arrBufferPossitions(i).ResourceID & " AND BufNo = " & arrBufferPossitions(i).BufNo & " AND BufPos = " & arrBufferPossitions(i).BufPos)

@@ -49,6 +49,62 @@ Public Class MasterDataTests
     End Sub
 
     <Fact>
+    Public Sub PartsShowTheBillOfMaterialsOfTheirWorkPlan()
+        Dim PNo As Integer = CInt(Sql("SELECT Max(PNo) AS LastPNo FROM tblParts").Rows(0)("LastPNo")) + 1
+        ' Work plan 1 takes a housing blank (part 1) at its drilling step; a second part is made by it.
+        Sql("INSERT INTO tblOperationParameter (OpNo, ParameterNo, Description, DataType, LowLimit, HighLimit, ParameterType, Parameter, ValueType, StringLength) VALUES (510, 2, 'Blank', 2, 0, 100, 2, 0, 3, 0)")
+        Sql("INSERT INTO tblStepParameterDef (WPNo, StepNo, ParameterNo, Parameter, ParameterType) VALUES (1, 20, 2, 1, 2)")
+        Sql("INSERT INTO tblParts (PNo, Type, Description, Picture, WPNo, BasePallet, MrpType, SafetyStock, LotSize) VALUES (" & PNo & ", 3, 'Housing drilled again', '', 1, 0, 0, 0, 1)")
+        Try
+            Using W As New MainWindow
+                W.OpenNode("Parts")
+                Dim Shown As Integer() = W.Run(Function()
+                                                   Dim Parts As MES4.ShowParts = MES4.My.MyProject.Forms.ShowParts
+                                                   ' Part 11 (work plan 4), part 10 (work plan 1), then the second part of work plan 1.
+                                                   Return {"11", "10", CStr(PNo)}.Select(Function(Part)
+                                                                                             Parts.tvParts.SelectedNode = Parts.tvParts.Nodes("3").Nodes(Part)
+                                                                                             Return Parts.lvBillOfMaterials.Items.Count
+                                                                                         End Function).ToArray()
+                                               End Function)
+                Assert.Equal({0, 1, 1}, Shown)
+                Assert.Empty(W.Boxes)
+            End Using
+        Finally
+            Sql("DELETE FROM tblParts WHERE PNo = " & PNo)
+            Sql("DELETE FROM tblStepParameterDef WHERE WPNo = 1 AND ParameterNo = 2")
+            Sql("DELETE FROM tblOperationParameter WHERE OpNo = 510 AND ParameterNo = 2")
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub NewCustomerStartsTheFirstOfAnEmptyTable()
+        Dim Customers As DataTable = Sql("SELECT * FROM tblCustomer")
+        Sql("DELETE FROM tblCustomer")
+        Try
+            Using W As New MainWindow
+                W.OpenNode("Customers")
+                Dim Proposed As String = W.Run(Function()
+                                                   Dim Form As MES4.ShowCustomer = MES4.My.MyProject.Forms.ShowCustomer
+                                                   Form.bttNewCustomer.PerformClick()
+                                                   Dim CNo As String = Form.CNoTextBox.Text
+                                                   Form.CompanyTextBox.Text = "First Drives"
+                                                   Form.bttOk.PerformClick()
+                                                   Return CNo
+                                               End Function)
+                Assert.Equal("1", Proposed)
+                Assert.Empty(W.Boxes)
+            End Using
+            Assert.Equal("First Drives", Sql("SELECT Company FROM tblCustomer WHERE CNo = 1").Rows(0)("Company"))
+        Finally
+            Sql("DELETE FROM tblCustomer")
+            For Each Row As DataRow In Customers.Rows
+                Sql("INSERT INTO tblCustomer (CNo, FirstName, LastName, Address, Phone, [E-Mail], Company) VALUES (" & Row("CNo") & ", '" &
+                    String.Join("', '", {"FirstName", "LastName", "Address", "Phone", "E-Mail", "Company"}.Select(Function(c) Replace(Row(c).ToString, "'", "''"))) & "')")
+            Next
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub DbViewerSavesAnEditedCell()
         Dim Phone As String = CStr(Sql("SELECT Phone FROM tblCustomer WHERE CNo = 2").Rows(0)("Phone"))
         Try
@@ -66,6 +122,17 @@ Public Class MasterDataTests
         Finally
             Sql("UPDATE tblCustomer SET Phone = '" & Phone & "' WHERE CNo = 2")
         End Try
+    End Sub
+
+    <Fact>
+    Public Sub DbViewerWritesNothingWithNoTableChosen()
+        Using W As New MainWindow(3)
+            W.Run(Sub()
+                      W.Form.DBEditorToolStripMenuItem.PerformClick()
+                      MES4.My.MyProject.Forms.DbEditor.bttWriteDB.PerformClick()
+                  End Sub)
+            Assert.Empty(W.Boxes)
+        End Using
     End Sub
 
     <Fact>
@@ -185,6 +252,66 @@ Public Class MasterDataTests
             Assert.Equal({"ShowCustomer", "ShowParts"}, W.Run(Function() W.Form.MdiChildren.Select(Function(f) f.Name).OrderBy(Function(n) n).ToArray()))
             Assert.Empty(W.Boxes)
         End Using
+    End Sub
+
+    <Fact>
+    Public Sub PartGroupSaveWritesOnlyTheEditedGroup()
+        Sql("INSERT INTO tblPNoGroupDef (Id, Description) VALUES (2, 'Covers')")
+        Sql("INSERT INTO tblPNoGroup (Id, PNo) VALUES (2, 11)")
+        Try
+            Using W As New MainWindow
+                ' Groups lies below Parts, inside Master Data.
+                W.Run(Sub() W.Form.tvMainMenu.Nodes.Find("Parts", True)(0).Parent.Expand())
+                W.OpenNode("PNoGroups")
+                Dim Ok As Boolean
+                W.Dialog = Sub(Dialog)
+                               Dim Edit As MES4.EditPNoGroups = CType(Dialog, MES4.EditPNoGroups)
+                               Edit.txtDescription.Text = Edit.txtDescription.Text.ToUpper()
+                               If Ok Then Edit.bttOk.PerformClick() Else Edit.bttCancel.PerformClick()
+                           End Sub
+                Dim Groups As MES4.ShowPNoGroups = W.Run(Function() MES4.My.MyProject.Forms.ShowPNoGroups)
+                ' Group 1 edited, then Add or Edit cancelled, then Save.
+                For Each Cancelled As Button In {Groups.bttAddPart, Groups.bttEdit}
+                    W.Run(Sub()
+                              Groups.lvGroups.SelectedItems.Clear()
+                              Groups.lvGroups.Items(0).Selected = True
+                              Ok = True
+                              Groups.bttEdit.PerformClick()
+                              Ok = False
+                              Cancelled.PerformClick()
+                              Groups.bttSave.PerformClick()
+                          End Sub)
+                Next
+                ' Group 1 edited, then group 2 shown, then Save.
+                W.Run(Sub()
+                          Groups.lvGroups.SelectedItems.Clear()
+                          Groups.lvGroups.Items(0).Selected = True
+                          Ok = True
+                          Groups.bttEdit.PerformClick()
+                          Groups.lvGroups.SelectedItems.Clear()
+                          Groups.lvGroups.Items(1).Selected = True
+                          Groups.bttSave.PerformClick()
+                      End Sub)
+                ' Group 2 edited and saved; the saved list has no group selected to edit.
+                Dim Editable As Boolean = W.Run(Function()
+                                                    Groups.bttEdit.PerformClick()
+                                                    Groups.bttSave.PerformClick()
+                                                    Groups.bttEdit.PerformClick()
+                                                    Return Groups.bttEdit.Enabled
+                                                End Function)
+                Assert.False(Editable)
+                Assert.Empty(W.Boxes)
+            End Using
+            Dim Members As DataTable = Sql("SELECT Id, PNo FROM tblPNoGroup ORDER BY Id, PNo")
+            Assert.Equal("1/1 1/10 2/11", String.Join(" ", Members.Rows.Cast(Of DataRow).Select(Function(r) r("Id") & "/" & r("PNo"))))
+            Dim Names As DataTable = Sql("SELECT Id, Description FROM tblPNoGroupDef ORDER BY Id")
+            Assert.Equal("1/Housings 2/COVERS", String.Join(" ", Names.Rows.Cast(Of DataRow).Select(Function(r) r("Id") & "/" & r("Description"))))
+        Finally
+            Sql("DELETE FROM tblPNoGroupDef WHERE Id <> 1")
+            Sql("UPDATE tblPNoGroupDef SET Description = 'Housings' WHERE Id = 1")
+            Sql("DELETE FROM tblPNoGroup")
+            Sql("INSERT INTO tblPNoGroup (Id, PNo) VALUES (1, 1), (1, 10)")
+        End Try
     End Sub
 
     <Fact>

@@ -76,6 +76,106 @@ Public Class OrderTests
     End Sub
 
     <Fact>
+    Public Sub StartedAndPlannedOrdersLeaveTheNextNumberInTheConfiguration()
+        ' Config.xml keeps the number the next order gets, for the next start of the program.
+        Dim Orders As New List(Of Integer)
+        Try
+            Using W As New MainWindow
+                For Each Save As String In {"bttCreateActiveOrder", "bttCreateOrder"}
+                    W.OpenNode("CustomerOrder")
+                    W.Dialog = Sub(Dialog)
+                                   CType(Dialog.Controls.Find("cbPart", True)(0), ComboBox).SelectedValue = 20
+                                   CType(Dialog.Controls.Find("bttOk", True)(0), Button).PerformClick()
+                               End Sub
+                    Orders.Add(W.Run(Function()
+                                         Dim OrderForm As Form = W.Form.ActiveMdiChild
+                                         Dim ONo As Integer = CInt(MES4.Main.dtConfigONo.Rows(0)("nextONo"))
+                                         CType(OrderForm.Controls.Find("bttAddPosition", True)(0), Button).PerformClick()
+                                         CType(OrderForm.Controls.Find(Save, True)(0), Button).PerformClick()
+                                         OrderForm.Close()
+                                         Return ONo
+                                     End Function))
+                    Dim Saved As New MES4.dsConfig
+                    Saved.ReadXml("Configuration/Config.xml")
+                    Assert.Equal(Orders.Last() + 1, CInt(Saved.Tables("ConfigONo").Rows(0)("nextONo")))
+                Next
+                Assert.Equal(2, Sql("SELECT ONo FROM tblOrder WHERE ONo = " & Orders(0) & " OR ONo = " & Orders(1)).Rows.Count)
+                Assert.Empty(W.Boxes)
+            End Using
+        Finally
+            For Each ONo As Integer In Orders
+                For Each Table As String In {"tblStepParameter", "tblStep", "tblOrderPos", "tblOrder"}
+                    Sql("DELETE FROM " & Table & " WHERE ONo = " & ONo)
+                Next
+            Next
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub DeletedPositionLeavesTheOtherPositionsNumbered()
+        ' Part 19's work plan 9 has a sub order (operation 1010, run by no resource): position 1 of work plan 3
+        ' (delivery), as sub position n * 100 + 1 of its position n.
+        Sql("INSERT INTO tblWorkPlanDef (WPNo, Description, Type, Short, PictureNo, PNo) VALUES (9, 'Housing with its blank delivered', 1, 'Sub', 0, 19)")
+        Sql("INSERT INTO tblParts (PNo, Type, Description, Picture, WPNo, BasePallet, MrpType, SafetyStock, LotSize) VALUES (19, 3, 'Housing delivered', '', 9, 0, 0, 0, 1)")
+        Sql("INSERT INTO tblStepDef (WPNo, StepNo, Description, OpNo, NextStepNo, FirstStep, ErrorStepNo, NewPNo, OpNoType, ResourceID, TransportTime, ErrorStep) VALUES (9, 10, 'Deliver blank', 1010, 0, 1, 0, 0, 5, 0, 0, 0)")
+        Sql("INSERT INTO tblOperationParameter (OpNo, ParameterNo, Description, DataType, LowLimit, HighLimit, ParameterType, Parameter, ValueType, StringLength) VALUES (1010, 1, 'Work plan', 1, 0, 999, 1, 0, 1, 0), (1010, 2, 'Part', 1, 0, 999, 1, 0, 1, 0), (1010, 3, 'Position', 1, 0, 99, 1, 0, 1, 0)")
+        Sql("INSERT INTO tblStepParameterDef (WPNo, StepNo, ParameterNo, Parameter, ParameterType) VALUES (9, 10, 1, 3, 1), (9, 10, 2, 0, 1), (9, 10, 3, 1, 1)")
+        Sql("INSERT INTO tblResourceOperation (ResourceID, OpNo, WorkingTime, OffsetTime, ElectricEnergy, CompressedAir) VALUES (0, 1010, 0, 0, 0, 0)")
+        Dim ONo As Integer
+        Try
+            Using W As New MainWindow
+                W.Run(Sub() W.Form.ShowFormByName("SetNewOrder", 600, 800, 0, 0))
+                Dim Order As MES4.SetNewOrder = W.Run(Function() MES4.My.MyProject.Forms.SetNewOrder)
+                ' Position 1 housings drilled, position 2 no part yet; position 1 deleted.
+                Dim Positions As String() = W.Run(Function()
+                                                       Order.cbPart.SelectedValue = 10
+                                                       Order.bttAddPosition.PerformClick()
+                                                       Order.tvOrder.SelectedNode = Order.tvOrder.Nodes(0)
+                                                       Order.bttDelPos.PerformClick()
+                                                       Return Order.tvOrder.Nodes.Cast(Of TreeNode).Select(Function(n) n.Text).ToArray()
+                                                   End Function)
+                Assert.Equal({"1 | nothing"}, Positions)
+
+                ' Positions 1 and 3 part 19 with their sub positions 101 and 301, position 2 housings drilled;
+                ' position 1 deleted.
+                Positions = W.Run(Function()
+                                      Order.Close()
+                                      Order = MES4.My.MyProject.Forms.SetNewOrder
+                                      W.Form.ShowFormByName("SetNewOrder", 600, 800, 0, 0)
+                                      For Each OPos As Integer In {1, 2, 3}
+                                          If OPos > 1 Then Order.bttAddPosition.PerformClick()
+                                          Order.cbPart.SelectedValue = If(OPos = 2, 10, 19)
+                                          ' Leaving the box writes the part to the position.
+                                          Order.cbPart.DataBindings("SelectedValue").WriteValue()
+                                      Next
+                                      Order.tvOrder.SelectedNode = Order.tvOrder.Nodes(0)
+                                      Order.bttDelPos.PerformClick()
+                                      Return Order.tvOrder.Nodes.Cast(Of TreeNode).Select(Function(n) n.Text).ToArray()
+                                  End Function)
+                Assert.Equal({"1 | Housing drilled", "2 | Housing delivered"}, Positions)
+                ' Saved, position 2 has its sub position 201 and no other.
+                ONo = W.Run(Function()
+                                Dim Saved As Integer = CInt(MES4.Main.dtConfigONo.Rows(0)("nextONo"))
+                                Order.bttCreateOrder.PerformClick()
+                                Return Saved
+                            End Function)
+                Assert.Equal("1/0 2/0 201/2", String.Join(" ", Sql("SELECT OPos, MainOPos FROM tblOrderPos WHERE ONo = " & ONo & " ORDER BY OPos").Rows.Cast(Of DataRow).Select(Function(r) r("OPos") & "/" & r("MainOPos"))))
+                Assert.Empty(W.Boxes)
+            End Using
+        Finally
+            For Each Table As String In {"tblStepParameter", "tblStep", "tblOrderPos", "tblOrder"}
+                If ONo > 0 Then Sql("DELETE FROM " & Table & " WHERE ONo = " & ONo)
+            Next
+            Sql("DELETE FROM tblResourceOperation WHERE OpNo = 1010")
+            Sql("DELETE FROM tblStepParameterDef WHERE WPNo = 9")
+            Sql("DELETE FROM tblOperationParameter WHERE OpNo = 1010")
+            Sql("DELETE FROM tblStepDef WHERE WPNo = 9")
+            Sql("DELETE FROM tblParts WHERE PNo = 19")
+            Sql("DELETE FROM tblWorkPlanDef WHERE WPNo = 9")
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub DepthPickedInThePickerIsThePositionsParameter()
         ' The customer's drilling depth is picked from the depths drilled before.
         Sql("UPDATE tblStepParameterDef SET QueryChooseParameter = 'SELECT DISTINCT Parameter AS ValueMember, Parameter AS DisplayMember FROM tblFinStepParameter WHERE ParameterNo = 1 ORDER BY Parameter' WHERE WPNo = 2")
@@ -219,6 +319,43 @@ Public Class OrderTests
                 Assert.Empty(W.Boxes)
             Finally
                 Sql("UPDATE tblBoxPos SET ONo = 0, OPos = 0 WHERE BoxPNo = 91 AND BoxId = 1")
+            End Try
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub OrderDetailsReleaseThePictureOfThePositionShownBefore()
+        Using W As New MainWindow
+            Dim ONo As Integer = PlanOrder(W, "ProdOrder", 10)
+            Try
+                W.OpenNode("PlanedOrders")
+                ' The details open on position 1; position 2 selected, then position 1 again.
+                Dim Released As Boolean() = W.Run(Function()
+                                                      Dim Planned As MES4.ShowPlanedOrders = MES4.My.MyProject.Forms.ShowPlanedOrders
+                                                      Dim Node As TreeNode = Planned.tvOrder.Nodes(CStr(ONo))
+                                                      RightClick(Planned.tvOrder, Node.Bounds.X + 2, Node.Bounds.Y + 2)
+                                                      Planned.ShowDetailsToolStripMenuItem.PerformClick()
+                                                      Dim Details As MES4.ShowOrderDetails = W.Form.MdiChildren.OfType(Of MES4.ShowOrderDetails)().Single()
+                                                      Dim Pictures As New List(Of Drawing.Image) From {Details.pbPart.Image}
+                                                      For Each OPos As String In {"2", "1"}
+                                                          Details.tvPos.SelectedNode = Details.tvPos.Nodes(CStr(ONo)).Nodes(OPos)
+                                                          Pictures.Add(Details.pbPart.Image)
+                                                      Next
+                                                      ' A released picture has no size any more.
+                                                      Return Pictures.Select(Function(Picture)
+                                                                                 Try
+                                                                                     Return Picture.Width = 0
+                                                                                 Catch ex As ArgumentException
+                                                                                     Return True
+                                                                                 End Try
+                                                                             End Function).ToArray()
+                                                  End Function)
+                Assert.Equal({True, True, False}, Released)
+                Assert.Empty(W.Boxes)
+            Finally
+                For Each Table As String In {"tblStepParameter", "tblStep", "tblOrderPos", "tblOrder"}
+                    Sql("DELETE FROM " & Table & " WHERE ONo = " & ONo)
+                Next
             End Try
         End Using
     End Sub

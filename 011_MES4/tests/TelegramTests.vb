@@ -132,6 +132,50 @@ Public Class TelegramTests
         End Using
     End Sub
 
+    ''' <summary>
+    ''' Tools › Com.-Simulator, a message with data selected (2/1, its error ID filled in), then one without (10/1): the
+    ''' telegram it sends carries no data (sent here to a station of the test's own).
+    ''' </summary>
+    <Fact>
+    Public Sub SimulatorSendsNoDataOfThePreviouslySelectedMessage()
+        Dim Station As New TcpListener(Net.IPAddress.Loopback, 0)
+        Station.Start()
+        Try
+            Using W As New MainWindow
+                MES4.Main.ServerPort = CType(Station.LocalEndpoint, Net.IPEndPoint).Port
+                Dim Simulator As MES4.PlcSim = W.Run(Function()
+                                                         W.Form.PLCSimToolStripMenuItem.PerformClick()
+                                                         Dim Form As MES4.PlcSim = MES4.My.MyProject.Forms.PlcSim
+                                                         Dim Item = Function(MClass As String, MNo As String) Form.lvMessages.Items.Cast(Of ListViewItem).First(Function(i) i.Text = MClass AndAlso i.SubItems(1).Text = MNo)
+                                                         Item("2", "1").Selected = True
+                                                         CType(Form.dgvSendData.DataSource, DataTable).Rows(0)("Parameter") = "1"
+                                                         Item("2", "1").Selected = False
+                                                         Item("10", "1").Selected = True
+                                                         Return Form
+                                                     End Function)
+                Using Connection As TcpClient = Station.AcceptTcpClient()
+                    ' The simulator waits for an answer, which closing the connection ends.
+                    Dim Sent As Task = Task.Run(Sub() W.Run(Sub() Simulator.bttSend.PerformClick()))
+                    Connection.ReceiveTimeout = 30000
+                    Dim Telegram(127) As Byte
+                    Dim Count As Integer = 0
+                    While Count < Telegram.Length
+                        Dim Read As Integer = Connection.GetStream().Read(Telegram, Count, Telegram.Length - Count)
+                        Assert.True(Read > 0, "no telegram")
+                        Count += Read
+                    End While
+                    Assert.Equal({10S, 1S, 0S}, {BitConverter.ToInt16(Telegram, 6), BitConverter.ToInt16(Telegram, 8), BitConverter.ToInt16(Telegram, 12)})
+                    Connection.Close()
+                    Assert.True(Sent.Wait(30000), "the simulator does not come back")
+                End Using
+                W.Run(Sub() Simulator.Close())
+                Assert.Empty(W.Boxes)
+            End Using
+        Finally
+            Station.Stop()
+        End Try
+    End Sub
+
     ''' <summary>Tools › Config SQL saves a telegram definition that has neither a query nor an answer parameter list.</summary>
     <Fact>
     Public Sub ConfigSqlSavesADefinitionWithoutParameterLists()
@@ -266,6 +310,35 @@ Public Class TelegramTests
             Assert.Equal({Fifo, Store}, {Buffer(2), Buffer(1)})
             Answered(101, 21, Position, Nothing)
             Assert.Empty(W.Boxes)
+        End Using
+    End Sub
+
+    ''' <summary>A station's telegram that arrives in three pieces (the header split, then the text) is read whole.</summary>
+    <Fact>
+    Public Sub TelegramInPiecesIsReadWhole()
+        Using W As New MainWindow, Client As TcpClient = Connect(W.Port1)
+            Dim Message As Byte() = Text.Encoding.UTF8.GetBytes("Coolant low")
+            Dim Telegram(128 + Message.Length - 1) As Byte
+            Telegram(0) = 51 : Telegram(1) = 51 : Telegram(2) = 51 : Telegram(3) = 1
+            Telegram(6) = 10 : Telegram(8) = 10 : Telegram(12) = CByte(Message.Length) : Telegram(ResourceID) = 2
+            Message.CopyTo(Telegram, 128)
+            Dim Stream As NetworkStream = Client.GetStream()
+            Stream.Write(Telegram, 0, 64)
+            Threading.Thread.Sleep(300)
+            Stream.Write(Telegram, 64, 71)
+            Threading.Thread.Sleep(300)
+            Stream.Write(Telegram, 135, Telegram.Length - 135)
+            Dim Answer(127) As Byte
+            Dim Count As Integer = 0
+            While Count < Answer.Length
+                Dim Read As Integer = Stream.Read(Answer, Count, Answer.Length - Count)
+                Assert.True(Read > 0, "no answer")
+                Count += Read
+            End While
+            Assert.Equal(0S, BitConverter.ToInt16(Answer, 12))
+            Assert.NotEmpty(MES4.Main.dtMessages.Select("Text = 'Coolant low'"))
+            ' The next telegram is read as one.
+            Assert.Equal(10, Send(Client, 11, 1, New Dictionary(Of Integer, Integer) From {{ResourceID, 2}}).Length - 128)
         End Using
     End Sub
 

@@ -1,0 +1,100 @@
+Imports MES4.Tests.MainWindow
+
+''' <summary>
+''' Operations, the operations of a resource and work plans through Main: editing a parameter,
+''' saving an operation, adding operations to a resource and saving a work plan.
+''' </summary>
+Public Class WorkplanTests
+    <Fact>
+    Public Sub OperationKeepsTypedValueAndParametersOnAFailedSave()
+        ' Operation 9034 with two parameters; the second one's value type is empty (NULL).
+        Sql("INSERT INTO tblParameterTypes (Type, Description) VALUES (4, 'Typed list')")
+        Sql("INSERT INTO tblOperation (OpNo, Description, Type, Short) VALUES (9034, 'Test operation', 1, 'Test')")
+        Sql("INSERT INTO tblOperationParameter (OpNo, ParameterNo, Description, DataType, LowLimit, HighLimit, ParameterType, Parameter, QuerryChooseParameter, ValueType, StringLength) VALUES (9034, 1, 'Speed', 2, 1, 50, 2, 10, NULL, 1, 0), (9034, 2, 'Feed', 2, 1, 50, 2, 5, NULL, NULL, 0)")
+        Try
+            Using W As New MainWindow
+                ' Parameter 1 becomes type 4 with a value list; the value is typed in the text box type 4 shows.
+                W.Dialog = Sub(F)
+                               If TypeOf F Is MES4.SetupParameter Then
+                                   Dim Parameter As MES4.SetupParameter = CType(F, MES4.SetupParameter)
+                                   Parameter.cbType.SelectedValue = 4
+                                   Parameter.chkValueList.Checked = True
+                                   Parameter.bttEditSelection.PerformClick()
+                                   Parameter.txtValue.Text = "25"
+                                   Parameter.bttOk.PerformClick()
+                               Else
+                                   F.Controls.OfType(Of TextBox)().First().Text = "SELECT 20 AS ValueMember, 'twenty' AS DisplayMember"
+                                   CType(F.AcceptButton, Button).PerformClick()
+                               End If
+                           End Sub
+                W.OpenNode("Operations")
+                Dim Operations As MES4.ShowOperations = W.Run(Function() MES4.My.MyProject.Forms.ShowOperations)
+                Dim Value As String() = W.Run(Function()
+                                                  Operations.tvOperations.SelectedNode = Operations.tvOperations.Nodes("1").Nodes("9034")
+                                                  Operations.bttEdit.PerformClick()
+                                                  Operations.bttEditParameter.PerformClick()
+                                                  Return {Operations.lvParameter.Items(0).SubItems(5).Text, Operations.lvParameter.Items(0).SubItems(6).Text}
+                                              End Function)
+                Assert.Equal({"25", "SELECT 20 AS ValueMember, 'twenty' AS DisplayMember"}, Value)
+
+                ' Saving meets the empty value type of parameter 2: nothing is written or deleted.
+                Assert.IsType(Of FormatException)(Assert.Throws(Of Reflection.TargetInvocationException)(Sub() W.Run(Sub() Operations.bttSave.PerformClick())).InnerException)
+                Assert.Empty(W.Boxes)
+            End Using
+            Dim Parameters As DataTable = Sql("SELECT ParameterNo, Parameter FROM tblOperationParameter WHERE OpNo = 9034 ORDER BY ParameterNo")
+            Assert.Equal("1/10 2/5", String.Join(" ", Parameters.Rows.Cast(Of DataRow).Select(Function(r) r("ParameterNo") & "/" & r("Parameter"))))
+        Finally
+            Sql("DELETE FROM tblOperationParameter WHERE OpNo = 9034")
+            Sql("DELETE FROM tblResourceOperation WHERE OpNo = 9034")
+            Sql("DELETE FROM tblOperation WHERE OpNo = 9034")
+            Sql("DELETE FROM tblParameterTypes WHERE Type = 4")
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub ResourceOperationDialogEndsWhenNoOperationIsLeft()
+        Using W As New MainWindow
+            W.Dialog = Sub(F) CType(F, MES4.SetupResOp).bttOk.PerformClick()
+            W.OpenNode("Resources")
+            Dim Listed As String() = W.Run(Function()
+                                               Dim Resources As MES4.ShowResources = MES4.My.MyProject.Forms.ShowResources
+                                               Resources.tvRescource.SelectedNode = Resources.tvRescource.Nodes("1")
+                                               Resources.bttEdit.PerformClick()
+                                               ' The store has 210 and 211: the first Ok adds 510, the last one left, the second finds none.
+                                               Resources.bttAddOperation.PerformClick()
+                                               Resources.bttAddOperation.PerformClick()
+                                               Return Resources.lvOperations.Items.Cast(Of ListViewItem).Select(Function(i) i.Text).ToArray()
+                                           End Function)
+            Assert.Equal({"210", "211", "510"}, Listed)
+            Assert.Empty(W.Errors)
+            Assert.Empty(W.Boxes)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub WorkplanWithoutTypeIsNotSaved()
+        Sql("INSERT INTO tblWorkPlanDef (WPNo, Description, Type, Short, PictureNo, PNo) VALUES (9039, 'Test plan', 1, 'Test', 0, 0)")
+        Sql("INSERT INTO tblStepDef (WPNo, StepNo, Description, OpNo, NextStepNo, FirstStep, ErrorStepNo, NewPNo, OpNoType, ResourceID, TransportTime, ErrorStep) VALUES (9039, 10, 'Drill', 510, 0, True, 0, 0, 1, 2, 0, False)")
+        Sql("INSERT INTO tblStepParameterDef (WPNo, StepNo, ParameterNo, Parameter, ParameterType) VALUES (9039, 10, 1, 10, 2)")
+        Try
+            Using W As New MainWindow
+                W.OpenNode("WorkPlans")
+                W.Run(Sub()
+                          Dim Plans As MES4.ShowWorkplans = MES4.My.MyProject.Forms.ShowWorkplans
+                          Plans.lvWorkplan.Items.Cast(Of ListViewItem).First(Function(i) i.Text = "9039").Selected = True
+                          Plans.bttEdit.PerformClick()
+                          Plans.cbWpType.SelectedIndex = -1
+                          Plans.bttSave.PerformClick()
+                      End Sub)
+                Assert.Equal({"Please choose a work plan type."}, W.Boxes)
+            End Using
+            Assert.Equal("Test plan", Sql("SELECT Description FROM tblWorkPlanDef WHERE WPNo = 9039").Rows(0)("Description"))
+            Assert.Equal(1, Sql("SELECT StepNo FROM tblStepDef WHERE WPNo = 9039").Rows.Count)
+            Assert.Equal(1, Sql("SELECT ParameterNo FROM tblStepParameterDef WHERE WPNo = 9039").Rows.Count)
+        Finally
+            Sql("DELETE FROM tblStepParameterDef WHERE WPNo = 9039")
+            Sql("DELETE FROM tblStepDef WHERE WPNo = 9039")
+            Sql("DELETE FROM tblWorkPlanDef WHERE WPNo = 9039")
+        End Try
+    End Sub
+End Class
