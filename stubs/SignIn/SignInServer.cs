@@ -84,12 +84,13 @@ namespace SignIn
             var folder = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData), ".mono", "httplistener");
             var certificate = Path.Combine(folder, port + ".cer");
             var pem = Path.Combine(folder, port + ".pem");
-            if (!File.Exists(certificate))
+            var pvk = Path.Combine(folder, port + ".pvk");
+            while (!File.Exists(certificate) || !MonoCanServe(pvk))
             {
                 Directory.CreateDirectory(folder);
                 var key = Path.Combine(folder, port + ".key");
                 Run("openssl", $"req -x509 -newkey rsa:2048 -nodes -days 3650 -subj /CN=localhost -addext subjectAltName=DNS:localhost -keyout \"{key}\" -out \"{pem}\"");
-                Run("openssl", $"rsa -in \"{key}\" -outform PVK -pvk-none -out \"{Path.Combine(folder, port + ".pvk")}\"");
+                Run("openssl", $"rsa -in \"{key}\" -outform PVK -pvk-none -out \"{pvk}\"");
                 Run("openssl", $"x509 -in \"{pem}\" -outform DER -out \"{certificate}\"");
             }
 
@@ -108,6 +109,21 @@ namespace SignIn
             }
 
             File.Copy(pem, Path.Combine(trust, hash + "." + index));
+        }
+
+        /// <summary>
+        /// Mono's TLS server fails every handshake with a key one of whose private values (D, DP, DQ,
+        /// InverseQ), at the full length of its field, starts with a zero byte followed by one below
+        /// 0x80: about one key in ten. Such a key is made again. The PVK file holds the values
+        /// little-endian after 44 header bytes: modulus, P, Q, DP, DQ, InverseQ, D.
+        /// </summary>
+        private static bool MonoCanServe(string pvk)
+        {
+            var blob = File.ReadAllBytes(pvk);
+            var size = BitConverter.ToInt32(blob, 36) / 8;
+            var half = size / 2;
+            return new[] { 44 + 2 * size + half, 44 + 3 * size, 44 + 3 * size + half, 44 + 4 * size + half }
+                .All(end => blob[end - 1] != 0 || blob[end - 2] >= 0x80);
         }
 
         private static string Run(string program, string arguments)
