@@ -483,7 +483,7 @@ Partial Public Class Fifo
                         ConfigDS.ReadXml("Configuration\Config.xml")
 
 
-                        ConfigDS.Tables("ConfigONo").Rows(0).Item("nextONo") = NextONo
+                        ConfigDS.Tables("ConfigONo").Rows(0).Item("nextONo") = MES4.Main.dtConfigONo.Rows(0).Item("NextONo")
 
                         ConfigDS.WriteXml("Configuration\Config.xml")
 
@@ -592,7 +592,7 @@ Partial Public Class Fifo
 
                         ConfigDS.Clear()
                         ConfigDS.ReadXml("Configuration\Config.xml")
-                        ConfigDS.Tables("ConfigONo").Rows(0).Item("nextONo") = NextONo
+                        ConfigDS.Tables("ConfigONo").Rows(0).Item("nextONo") = MES4.Main.dtConfigONo.Rows(0).Item("NextONo")
                         ConfigDS.WriteXml("Configuration\Config.xml")
 
                         Dim MaxDate As Date = CDate(Orders.Tables("OrderPos").Select("PlanedEnd > '" & Now & "'", "PlanedEnd DESC")(0).Item("PlanedEnd"))
@@ -682,7 +682,7 @@ Partial Public Class Fifo
                         ConfigDS.ReadXml("Configuration\Config.xml")
 
 
-                        ConfigDS.Tables("ConfigONo").Rows(0).Item("nextONo") = NextONo
+                        ConfigDS.Tables("ConfigONo").Rows(0).Item("nextONo") = MES4.Main.dtConfigONo.Rows(0).Item("NextONo")
 
                         ConfigDS.WriteXml("Configuration\Config.xml")
 

@@ -69,6 +69,10 @@ Public Class TelegramTests
             ' A production order (customer 0) for one drilled housing (work plan 1: steps 10, 20, 30); the answer names its first step.
             Dim Answer As Byte() = Send(Client, 101, 2, New Dictionary(Of Integer, Integer) From {{Pno, 10}, {WPNo, 1}, {CNo, 0}, {Quantity, 1}})
             Dim Order As Integer = BitConverter.ToInt32(Answer, ONo)
+            ' Config.xml keeps the number after it, for the next start of the program.
+            Dim Saved As New MES4.dsConfig
+            Saved.ReadXml("Configuration/Config.xml")
+            Assert.Equal(Order + 1, CInt(Saved.Tables("ConfigONo").Rows(0)("nextONo")))
             Assert.Equal(1, BitConverter.ToInt16(Answer, OPos))
             Assert.Equal(10, BitConverter.ToInt16(Answer, StepNo))
             Dim Position As New Dictionary(Of Integer, Integer) From {{ONo, Order}, {OPos, 1}}
