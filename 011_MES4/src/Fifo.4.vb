@@ -880,7 +880,7 @@ Partial Public Class Fifo
                                                         End If
                                                     Next
                                                 Catch ex As Exception
-                                                    MsgBox(ex)
+                                                    MsgBox(ex.Message)
                                                 End Try
 
                                             End If
