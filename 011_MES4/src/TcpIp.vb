@@ -160,12 +160,7 @@ Public Class TcpIp
                             TcpIpData.Header = ByteArrHeader
                             TcpIpData.Header(0) = GetBuffer(0)
                             TcpIpData.Header(1) = GetBuffer(1)
-                            Dim Gelesen As Integer = 0
-                            While Gelesen < 126
-                                Dim Anzahl As Integer = stream(bax).Read(GetBuffer, Gelesen, 126 - Gelesen)
-                                If Anzahl = 0 Then Throw New IOException("Verbindung getrennt")
-                                Gelesen += Anzahl
-                            End While
+                            ReadAll(stream(bax), GetBuffer, 126)
 
                             'Header
                             For i = 0 To 125
@@ -191,12 +186,7 @@ Public Class TcpIp
                             'Datenteil einlesen
                             Dim BytArrData(Datalength - 1) As Byte
                             If Datalength > 0 Then
-                                Gelesen = 0
-                                While Gelesen < Datalength
-                                    Dim Anzahl As Integer = stream(bax).Read(BytArrData, Gelesen, Datalength - Gelesen)
-                                    If Anzahl = 0 Then Throw New IOException("Verbindung getrennt")
-                                    Gelesen += Anzahl
-                                End While
+                                ReadAll(stream(bax), BytArrData, Datalength)
                             End If
                             TcpIpData.Data = BytArrData
                             'Data Recieved Event verschicken-----------------------------------------------------------------------------------
@@ -265,6 +255,16 @@ Public Class TcpIp
     End Sub
 #End Region
 
+
+    'Liest Count Bytes ganz, auch wenn sie in mehreren Segmenten ankommen; eine getrennte Verbindung wirft
+    Private Shared Sub ReadAll(ByVal Source As NetworkStream, ByVal Buffer() As Byte, ByVal Count As Integer)
+        Dim Gelesen As Integer = 0
+        While Gelesen < Count
+            Dim Anzahl As Integer = Source.Read(Buffer, Gelesen, Count - Gelesen)
+            If Anzahl = 0 Then Throw New IOException("Verbindung getrennt")
+            Gelesen += Anzahl
+        End While
+    End Sub
 
     Public Sub SendStream(ByVal SendArr() As Byte, ByVal Address As String)
 
