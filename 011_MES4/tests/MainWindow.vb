@@ -121,6 +121,13 @@ Public NotInheritable Class MainWindow
         Return If(IsDBNull(LastONo), 0, CInt(LastONo)) + 1
     End Function
 
+    ''' <summary>Deletes an order with its positions, steps and step parameters.</summary>
+    Public Shared Sub DeleteOrder(ByVal ONo As Integer)
+        For Each Table As String In {"tblStepParameter", "tblStep", "tblOrderPos", "tblOrder"}
+            Sql("DELETE FROM " & Table & " WHERE ONo = " & ONo)
+        Next
+    End Sub
+
     ''' <summary>Presses the right mouse button on a control at X, Y, as the user does before its menu opens.</summary>
     Public Shared Sub RightClick(ByVal Target As Control, ByVal X As Integer, ByVal Y As Integer)
         GetType(Control).GetMethod("OnMouseDown", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(Target, {New MouseEventArgs(MouseButtons.Right, 1, X, Y, 0)})

@@ -10,9 +10,7 @@ Public Class OrderTests
     ''' <summary>Deletes the orders that have positions of this work plan (made by the test that owns it).</summary>
     Private Shared Sub DeleteOrdersOf(ByVal WPNo As Integer)
         For Each Order As DataRow In Sql("SELECT DISTINCT ONo FROM tblOrderPos WHERE WPNo = " & WPNo).Rows
-            For Each Table As String In {"tblStepParameter", "tblStep", "tblOrderPos", "tblOrder"}
-                Sql("DELETE FROM " & Table & " WHERE ONo = " & CInt(Order("ONo")))
-            Next
+            DeleteOrder(CInt(Order("ONo")))
         Next
     End Sub
 
@@ -104,9 +102,7 @@ Public Class OrderTests
             End Using
         Finally
             For Each ONo As Integer In Orders
-                For Each Table As String In {"tblStepParameter", "tblStep", "tblOrderPos", "tblOrder"}
-                    Sql("DELETE FROM " & Table & " WHERE ONo = " & ONo)
-                Next
+                DeleteOrder(ONo)
             Next
         End Try
     End Sub
@@ -163,9 +159,7 @@ Public Class OrderTests
                 Assert.Empty(W.Boxes)
             End Using
         Finally
-            For Each Table As String In {"tblStepParameter", "tblStep", "tblOrderPos", "tblOrder"}
-                If ONo > 0 Then Sql("DELETE FROM " & Table & " WHERE ONo = " & ONo)
-            Next
+            If ONo > 0 Then DeleteOrder(ONo)
             Sql("DELETE FROM tblResourceOperation WHERE OpNo = 1010")
             Sql("DELETE FROM tblStepParameterDef WHERE WPNo = 9")
             Sql("DELETE FROM tblOperationParameter WHERE OpNo = 1010")
@@ -353,9 +347,7 @@ Public Class OrderTests
                 Assert.Equal({True, True, False}, Released)
                 Assert.Empty(W.Boxes)
             Finally
-                For Each Table As String In {"tblStepParameter", "tblStep", "tblOrderPos", "tblOrder"}
-                    Sql("DELETE FROM " & Table & " WHERE ONo = " & ONo)
-                Next
+                DeleteOrder(ONo)
             End Try
         End Using
     End Sub

@@ -11,25 +11,26 @@ Public Class TelegramTests
     ' customer at 56), the next order to a free position (100/101) the buffer of the target positions.
     Private Const Pno As Integer = 36, ResourceID As Integer = 14, ONo As Integer = 16, OPos As Integer = 20, WPNo As Integer = 22, BufNo As Integer = 26, BufPos As Integer = 28, StepNo As Integer = 44, MaxRecords As Integer = 46, CNo As Integer = 56, Quantity As Integer = 68, TargetBufNo As Integer = 68
 
-    ''' <summary>Sends one telegram to the event server and returns the answer.</summary>
-    Private Shared Function Send(ByVal Client As TcpClient, ByVal MClass As Short, ByVal MNo As Short, ByVal Fields As Dictionary(Of Integer, Integer), Optional ByVal Data As Byte() = Nothing) As Byte()
-        Data = If(Data, New Byte() {})
-        Dim Telegram(128 + Data.Length - 1) As Byte
-        Telegram(0) = 51 : Telegram(1) = 51 : Telegram(2) = 51 : Telegram(3) = 1
-        BitConverter.GetBytes(MClass).CopyTo(Telegram, 6)
-        BitConverter.GetBytes(MNo).CopyTo(Telegram, 8)
-        BitConverter.GetBytes(CShort(Data.Length)).CopyTo(Telegram, 12)
+    ''' <summary>A telegram of a station: the header with these fields, then the data.</summary>
+    Private Shared Function NewTelegram(ByVal MClass As Short, ByVal MNo As Short, ByVal Fields As Dictionary(Of Integer, Integer), ByVal Data As Byte()) As Byte()
+        Dim Bytes(128 + Data.Length - 1) As Byte
+        Bytes(0) = 51 : Bytes(1) = 51 : Bytes(2) = 51 : Bytes(3) = 1
+        BitConverter.GetBytes(MClass).CopyTo(Bytes, 6)
+        BitConverter.GetBytes(MNo).CopyTo(Bytes, 8)
+        BitConverter.GetBytes(CShort(Data.Length)).CopyTo(Bytes, 12)
         For Each Field In Fields
             If Field.Key = ONo OrElse Field.Key = Pno Then
-                BitConverter.GetBytes(Field.Value).CopyTo(Telegram, Field.Key)
+                BitConverter.GetBytes(Field.Value).CopyTo(Bytes, Field.Key)
             Else
-                BitConverter.GetBytes(CShort(Field.Value)).CopyTo(Telegram, Field.Key)
+                BitConverter.GetBytes(CShort(Field.Value)).CopyTo(Bytes, Field.Key)
             End If
         Next
-        Data.CopyTo(Telegram, 128)
-        Dim Stream As NetworkStream = Client.GetStream()
-        Stream.Write(Telegram, 0, Telegram.Length)
-        ' The header, then the data whose length it gives.
+        Data.CopyTo(Bytes, 128)
+        Return Bytes
+    End Function
+
+    ''' <summary>Reads the server's answer to a telegram of MClass/MNo: the header, then the data whose length it gives.</summary>
+    Private Shared Function ReadAnswer(ByVal Stream As NetworkStream, ByVal MClass As Short, ByVal MNo As Short) As Byte()
         Dim Answer(127) As Byte
         Dim Count As Integer = 0
         While Count < Answer.Length
@@ -42,6 +43,13 @@ Public Class TelegramTests
         Assert.Equal(MClass, BitConverter.ToInt16(Answer, 6))
         Assert.Equal(MNo, BitConverter.ToInt16(Answer, 8))
         Return Answer
+    End Function
+
+    ''' <summary>Sends one telegram to the event server and returns the answer.</summary>
+    Private Shared Function Send(ByVal Client As TcpClient, ByVal MClass As Short, ByVal MNo As Short, ByVal Fields As Dictionary(Of Integer, Integer), Optional ByVal Data As Byte() = Nothing) As Byte()
+        Dim Bytes As Byte() = NewTelegram(MClass, MNo, Fields, If(Data, New Byte() {}))
+        Client.GetStream().Write(Bytes, 0, Bytes.Length)
+        Return ReadAnswer(Client.GetStream(), MClass, MNo)
     End Function
 
     Private Shared Function Connect(ByVal Port As Integer) As TcpClient
@@ -129,9 +137,7 @@ Public Class TelegramTests
                 Assert.Equal("1 2", String.Join(" ", Sql("SELECT OPos FROM tblOrderPos WHERE PNo = 10 AND ONo = " & Order & " ORDER BY OPos").Rows.Cast(Of DataRow).Select(Function(r) r("OPos"))))
                 Assert.Empty(W.Boxes)
             Finally
-                For Each Table As String In {"tblStepParameter", "tblStep", "tblOrderPos", "tblOrder"}
-                    Sql("DELETE FROM " & Table & " WHERE ONo = " & Order)
-                Next
+                DeleteOrder(Order)
             End Try
         End Using
     End Sub
@@ -321,25 +327,14 @@ Public Class TelegramTests
     <Fact>
     Public Sub TelegramInPiecesIsReadWhole()
         Using W As New MainWindow, Client As TcpClient = Connect(W.Port1)
-            Dim Message As Byte() = Text.Encoding.UTF8.GetBytes("Coolant low")
-            Dim Telegram(128 + Message.Length - 1) As Byte
-            Telegram(0) = 51 : Telegram(1) = 51 : Telegram(2) = 51 : Telegram(3) = 1
-            Telegram(6) = 10 : Telegram(8) = 10 : Telegram(12) = CByte(Message.Length) : Telegram(ResourceID) = 2
-            Message.CopyTo(Telegram, 128)
+            Dim Message As Byte() = NewTelegram(10, 10, New Dictionary(Of Integer, Integer) From {{ResourceID, 2}}, Text.Encoding.UTF8.GetBytes("Coolant low"))
             Dim Stream As NetworkStream = Client.GetStream()
-            Stream.Write(Telegram, 0, 64)
+            Stream.Write(Message, 0, 64)
             Threading.Thread.Sleep(300)
-            Stream.Write(Telegram, 64, 71)
+            Stream.Write(Message, 64, 71)
             Threading.Thread.Sleep(300)
-            Stream.Write(Telegram, 135, Telegram.Length - 135)
-            Dim Answer(127) As Byte
-            Dim Count As Integer = 0
-            While Count < Answer.Length
-                Dim Read As Integer = Stream.Read(Answer, Count, Answer.Length - Count)
-                Assert.True(Read > 0, "no answer")
-                Count += Read
-            End While
-            Assert.Equal(0S, BitConverter.ToInt16(Answer, 12))
+            Stream.Write(Message, 135, Message.Length - 135)
+            Assert.Equal(0S, BitConverter.ToInt16(ReadAnswer(Stream, 10, 10), 12))
             Assert.NotEmpty(MES4.Main.dtMessages.Select("Text = 'Coolant low'"))
             ' The next telegram is read as one.
             Assert.Equal(10, Send(Client, 11, 1, New Dictionary(Of Integer, Integer) From {{ResourceID, 2}}).Length - 128)
