@@ -11,6 +11,24 @@ Public Class BufferTests
         RightClick(Grid, Cell.X + 2, Cell.Y + 2)
     End Sub
 
+    ''' <summary>
+    ''' Puts a new part (Picture: its picture as SQL, a quoted path or NULL) on a new last position of the store
+    ''' shelf (resource 1, buffer 1) with this pallet and box; returns the part's number and the position.
+    ''' </summary>
+    Private Shared Function StorePart(ByVal Description As String, ByVal Picture As String, ByVal PalletID As Integer, ByVal BoxID As Integer) As Integer()
+        Dim PNo As Integer = CInt(Sql("SELECT Max(PNo) AS LastPNo FROM tblParts").Rows(0)("LastPNo")) + 1
+        Dim BufPos As Integer = CInt(Sql("SELECT Max(BufPos) AS LastPos FROM tblBufferPos WHERE ResourceId = 1 AND BufNo = 1").Rows(0)("LastPos")) + 1
+        Sql("INSERT INTO tblParts (PNo, Type, Description, Picture, WPNo, BasePallet, MrpType, SafetyStock, LotSize) VALUES (" & PNo & ", 0, '" & Description & "', " & Picture & ", 0, 0, 0, 0, 1)")
+        Sql("INSERT INTO tblBufferPos (ResourceId, BufNo, BufPos, PNo, ONo, OPos, PalletID, BoxID, Type, Zone, PNoGroup, Booked) VALUES (1, 1, " & BufPos & ", " & PNo & ", 0, 0, " & PalletID & ", " & BoxID & ", 0, 0, 0, False)")
+        Return {PNo, BufPos}
+    End Function
+
+    ''' <summary>Removes the position and the part that StorePart made.</summary>
+    Private Shared Sub RemoveStoredPart(ByVal PNo As Integer, ByVal BufPos As Integer)
+        Sql("DELETE FROM tblBufferPos WHERE ResourceId = 1 AND BufNo = 1 AND BufPos = " & BufPos)
+        Sql("DELETE FROM tblParts WHERE PNo = " & PNo)
+    End Sub
+
     <Fact>
     Public Sub SetupBufferOkWithEmptyNumbersGivesZero()
         Using W As New MainWindow
@@ -90,10 +108,8 @@ Public Class BufferTests
     ''' </summary>
     <Fact>
     Public Sub BufferViewsShowALostPictureAndReleaseOldOnes()
-        Dim PNo As Integer = CInt(Sql("SELECT Max(PNo) AS LastPNo FROM tblParts").Rows(0)("LastPNo")) + 1
-        Dim BufPos As Integer = CInt(Sql("SELECT Max(BufPos) AS LastPos FROM tblBufferPos WHERE ResourceId = 1 AND BufNo = 1").Rows(0)("LastPos")) + 1
-        Sql("INSERT INTO tblParts (PNo, Type, Description, Picture, WPNo, BasePallet, MrpType, SafetyStock, LotSize) VALUES (" & PNo & ", 0, 'Blank, picture lost', 'Pictures/Lost.png', 0, 0, 0, 0, 1)")
-        Sql("INSERT INTO tblBufferPos (ResourceId, BufNo, BufPos, PNo, ONo, OPos, PalletID, BoxID, Type, Zone, PNoGroup, Booked) VALUES (1, 1, " & BufPos & ", " & PNo & ", 0, 0, 0, 0, 0, 0, 0, False)")
+        Dim Stored As Integer() = StorePart("Blank, picture lost", "'Pictures/Lost.png'", 0, 0)
+        Dim PNo As Integer = Stored(0), BufPos As Integer = Stored(1)
         Try
             Using W As New MainWindow
                 W.OpenNode("Buffers")
@@ -127,17 +143,14 @@ Public Class BufferTests
                 Assert.Empty(W.Boxes)
             End Using
         Finally
-            Sql("DELETE FROM tblBufferPos WHERE ResourceId = 1 AND BufNo = 1 AND BufPos = " & BufPos)
-            Sql("DELETE FROM tblParts WHERE PNo = " & PNo)
+            RemoveStoredPart(PNo, BufPos)
         End Try
     End Sub
 
     <Fact>
     Public Sub EditingAPositionWhosePartHasNoPictureKeepsPalletAndBox()
-        Dim PNo As Integer = CInt(Sql("SELECT Max(PNo) AS LastPNo FROM tblParts").Rows(0)("LastPNo")) + 1
-        Dim BufPos As Integer = CInt(Sql("SELECT Max(BufPos) AS LastPos FROM tblBufferPos WHERE ResourceId = 1 AND BufNo = 1").Rows(0)("LastPos")) + 1
-        Sql("INSERT INTO tblParts (PNo, Type, Description, Picture, WPNo, BasePallet, MrpType, SafetyStock, LotSize) VALUES (" & PNo & ", 0, 'Blank, no picture', NULL, 0, 0, 0, 0, 1)")
-        Sql("INSERT INTO tblBufferPos (ResourceId, BufNo, BufPos, PNo, ONo, OPos, PalletID, BoxID, Type, Zone, PNoGroup, Booked) VALUES (1, 1, " & BufPos & ", " & PNo & ", 0, 0, 7, 5, 0, 0, 0, False)")
+        Dim Stored As Integer() = StorePart("Blank, no picture", "NULL", 7, 5)
+        Dim PNo As Integer = Stored(0), BufPos As Integer = Stored(1)
         Try
             Using W As New MainWindow
                 W.OpenNode("Buffers")
@@ -153,8 +166,7 @@ Public Class BufferTests
             Dim Position As DataRow = Sql("SELECT PNo, PalletID, BoxID FROM tblBufferPos WHERE ResourceId = 1 AND BufNo = 1 AND BufPos = " & BufPos).Rows(0)
             Assert.Equal({PNo, 7, 5}, {CInt(Position("PNo")), CInt(Position("PalletID")), CInt(Position("BoxID"))})
         Finally
-            Sql("DELETE FROM tblBufferPos WHERE ResourceId = 1 AND BufNo = 1 AND BufPos = " & BufPos)
-            Sql("DELETE FROM tblParts WHERE PNo = " & PNo)
+            RemoveStoredPart(PNo, BufPos)
         End Try
     End Sub
 
