@@ -166,6 +166,13 @@ Public Class PlanningOrders
 
     End Sub
 
+    Private Sub dtPlanedStart_Validated(sender As System.Object, e As System.EventArgs) Handles dtPlanedStart.Validated
+
+        ' The end picker is disabled and never validates, so the end is written with the start.
+        dtPlanedEnd.DataBindings("Text").WriteValue()
+
+    End Sub
+
     Private Sub dgvOrdersPos_SelectionChanged(sender As System.Object, e As System.EventArgs) Handles dgvOrdersPos.SelectionChanged
 
         ' Remembers the selected row's duration. For 08:00 to 10:30 it is 2:30, so moving the

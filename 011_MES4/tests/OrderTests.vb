@@ -288,6 +288,34 @@ Public Class OrderTests
     End Sub
 
     <Fact>
+    Public Sub PlanningAPositionLaterMovesTheOrdersEnd()
+        Dim ONo As Integer
+        Try
+            Using W As New MainWindow
+                ONo = PlanOrder(W, "ProdOrder", 10)
+                W.OpenNode("PlanedOrders")
+                ' The order's last position starts a day later: its start picker changed, then Ok.
+                W.Dialog = Sub(Dialog)
+                               Dim Planning As MES4.PlanningOrders = CType(Dialog, MES4.PlanningOrders)
+                               Planning.dgvOrdersPos.CurrentCell = Planning.dgvOrdersPos.Rows.Cast(Of DataGridViewRow).Last(Function(r) CInt(r.Cells("ONo").Value) = ONo).Cells("ONo")
+                               Planning.ActiveControl = Planning.dtPlanedStart
+                               Planning.dtPlanedStart.Value = Planning.dtPlanedStart.Value.AddDays(1)
+                               Planning.ActiveControl = Planning.bttOk
+                               Planning.bttOk.PerformClick()
+                           End Sub
+                Dim Before As Date = CDate(Sql("SELECT PlanedEnd FROM tblOrder WHERE ONo = " & ONo).Rows(0)("PlanedEnd"))
+                W.Run(Sub() MES4.My.MyProject.Forms.ShowPlanedOrders.bttPlanPos.PerformClick())
+                Dim LastEnd As Date = CDate(Sql("SELECT Max(PlanedEnd) AS LastEnd FROM tblOrderPos WHERE ONo = " & ONo).Rows(0)("LastEnd"))
+                Assert.True(LastEnd > Before, "the position did not move")
+                Assert.Equal(LastEnd, CDate(Sql("SELECT PlanedEnd FROM tblOrder WHERE ONo = " & ONo).Rows(0)("PlanedEnd")))
+                Assert.Empty(W.Boxes)
+            End Using
+        Finally
+            DeleteOrder(ONo)
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub BoxDetailsOpenFromTheDetailsMenuOfAnOrder()
         Using W As New MainWindow
             Dim ONo As Integer = PlanOrder(W, "ProdOrder", 10)
