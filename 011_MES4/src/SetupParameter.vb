@@ -223,10 +223,10 @@ Public Class SetupParameter
         'Variablen füllen
         _OpNo = getOpNo
         _ParameterNo = getParameterNo
-        ' The text is converted to Integer implicitly. An empty field throws InvalidCastException.
+        ' The text is read as its number (Val), so an empty field gives 0.
         ' A fraction is rounded to even, so 2.5 gives 2.
-        _HighLimit = txtHighLimit.Text
-        _LowLimit = txtLowLimit.Text
+        _HighLimit = Val(txtHighLimit.Text)
+        _LowLimit = Val(txtLowLimit.Text)
         _ParameterType = cbType.SelectedValue
         _Description = txtDescription.Text
         _ValueType = cbValueType.SelectedValue
@@ -234,7 +234,7 @@ Public Class SetupParameter
         'ist der wert von SQL? ja dann aus box nehmen
         'if the input box is shown (no sql string, or type 4) then value is from inputbox
         If txtValue.Visible Then
-            _Value = txtValue.Text
+            _Value = Val(txtValue.Text)
 
         Else
 

@@ -52,6 +52,25 @@ Public Class WorkplanTests
     End Sub
 
     <Fact>
+    Public Sub ParameterOkReadsClearedNumbersAsZero()
+        Using W As New MainWindow
+            ' The high limit and the value cleared, the low limit typed with Shift held on its last digit.
+            Dim Taken As Integer() = W.Run(Function()
+                                               Using Parameter As New MES4.SetupParameter(510, 1, 50, 1, 2, "Depth", 10, "", 1)
+                                                   Parameter.Show()
+                                                   Parameter.txtHighLimit.Text = ""
+                                                   Parameter.txtLowLimit.Text = "2%"
+                                                   Parameter.txtValue.Text = ""
+                                                   Parameter.bttOk.PerformClick()
+                                                   Return {Parameter.ParameterNo, Parameter.HighLimit, Parameter.LowLimit, Parameter.Value}
+                                               End Using
+                                           End Function)
+            Assert.Equal({1, 0, 2, 0}, Taken)
+            Assert.Empty(W.Boxes)
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub ResourceOperationDialogEndsWhenNoOperationIsLeft()
         Using W As New MainWindow
             W.Dialog = Sub(F) CType(F, MES4.SetupResOp).bttOk.PerformClick()
