@@ -106,10 +106,10 @@ Public Class SetupResOp
 
         _Description = dt.Rows(0)("Description")
         _OpNo = cbOperation.SelectedValue
-        _WorkingTime = txtWorkingTime.Text
-        _OffsetTime = txtOffsetTime.Text
-        _ElectricEnergy = txtElectricEnergy.Text
-        _CompressedAir = txtCompressedAir.Text
+        _WorkingTime = Val(txtWorkingTime.Text)
+        _OffsetTime = Val(txtOffsetTime.Text)
+        _ElectricEnergy = Val(txtElectricEnergy.Text)
+        _CompressedAir = Val(txtCompressedAir.Text)
         Close()
     End Sub
 

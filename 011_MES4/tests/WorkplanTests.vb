@@ -52,20 +52,27 @@ Public Class WorkplanTests
     End Sub
 
     <Fact>
-    Public Sub ParameterOkReadsClearedNumbersAsZero()
+    Public Sub ParameterAndResourceOperationOkReadClearedNumbersAsZero()
         Using W As New MainWindow
-            ' The high limit and the value cleared, the low limit typed with Shift held on its last digit.
+            ' The parameter's high limit and value cleared, its low limit typed with Shift held on the last digit;
+            ' the operation's working time cleared, a unit typed into its energy field, which takes letters.
             Dim Taken As Integer() = W.Run(Function()
-                                               Using Parameter As New MES4.SetupParameter(510, 1, 50, 1, 2, "Depth", 10, "", 1)
+                                               Using Parameter As New MES4.SetupParameter(510, 1, 50, 1, 2, "Depth", 10, "", 1), Operation As New MES4.SetupResOp(0, 0, 0, True, New ArrayList, 0, 0)
                                                    Parameter.Show()
                                                    Parameter.txtHighLimit.Text = ""
                                                    Parameter.txtLowLimit.Text = "2%"
                                                    Parameter.txtValue.Text = ""
                                                    Parameter.bttOk.PerformClick()
-                                                   Return {Parameter.ParameterNo, Parameter.HighLimit, Parameter.LowLimit, Parameter.Value}
+                                                   Operation.Show()
+                                                   Operation.txtWorkingTime.Text = ""
+                                                   Operation.txtOffsetTime.Text = "30"
+                                                   Operation.txtElectricEnergy.Text = "kW"
+                                                   Operation.txtCompressedAir.Text = "4"
+                                                   Operation.bttOk.PerformClick()
+                                                   Return {Parameter.HighLimit, Parameter.LowLimit, Parameter.Value, Operation.WorkingTime, Operation.OffsetTime, Operation.ElectricEnergy, Operation.CompressedAir}
                                                End Using
                                            End Function)
-            Assert.Equal({1, 0, 2, 0}, Taken)
+            Assert.Equal({0, 2, 0, 0, 30, 0, 4}, Taken)
             Assert.Empty(W.Boxes)
         End Using
     End Sub
