@@ -162,8 +162,8 @@ Public Class SetupBuffer
     End Property
 
     Private Sub bttChangePositions_Click(sender As Object, e As EventArgs) Handles bttChangePositions.Click
-        If dgvBuffer.Rows.Count < txtPositions.Text Then
-            For Item = dgvBuffer.Rows.Count To CInt(txtPositions.Text) - 1
+        If dgvBuffer.Rows.Count < Val(txtPositions.Text) Then
+            For Item = dgvBuffer.Rows.Count To CInt(Val(txtPositions.Text)) - 1
                 Dim zero As Int16 = 0
                 ' New positions are numbered from the current row count plus one, with zone and
                 ' restriction 0. For example, 3 rows and a target of 5 add positions 4 and 5.
@@ -171,10 +171,10 @@ Public Class SetupBuffer
             Next
         End If
 
-        If dgvBuffer.Rows.Count > txtPositions.Text Then
+        If dgvBuffer.Rows.Count > Val(txtPositions.Text) Then
             ' Rows are removed from the end. For example, 5 rows and a target of 3 remove
             ' positions 5 and 4.
-            For Item = 0 To dgvBuffer.Rows.Count - txtPositions.Text - 1
+            For Item = 0 To dgvBuffer.Rows.Count - Val(txtPositions.Text) - 1
                 Try
                     Dim zahl As Integer = dgvBuffer.Rows.Count
                     dgvBuffer.Rows.Remove(dgvBuffer.Rows(zahl - 1))

@@ -37,19 +37,24 @@ Public Class BufferTests
                                                For Each Name As String In {"BufNo", "BufPos", "Type", "Zone", "PNoGroup"}
                                                    Positions.Columns.Add(Name, GetType(Integer))
                                                Next
+                                               Positions.Rows.Add(3, 1, 10, 0, 0)
                                                Dim Ok = Function(BufferNo As String, BeltNo As String) As Integer()
                                                             Using Dialog As New MES4.SetupBuffer(3, "Output", 10, Positions, 2)
                                                                 Dialog.Show()
                                                                 Dialog.txtBufferNo.Text = BufferNo
                                                                 Dialog.txtBeltNo.Text = BeltNo
+                                                                ' The number of positions cleared before they are changed.
+                                                                Dialog.txtPositions.Text = ""
+                                                                Dialog.bttChangePositions.PerformClick()
+                                                                Dim Left As Integer = Dialog.dgvBuffer.Rows.Count
                                                                 Dialog.bttOk.PerformClick()
-                                                                Return {Dialog.BufferNo, Dialog.BeltNo}
+                                                                Return {Dialog.BufferNo, Dialog.BeltNo, Left}
                                                             End Using
                                                         End Function
                                                Return Ok("", "2").Concat(Ok("3", "")).ToArray()
                                            End Function)
-            ' Buffer number 0: the caller keeps its buffers as they were; no belt number: belt 0.
-            Assert.Equal({0, 2, 3, 0}, Taken)
+            ' Buffer number 0: the caller keeps its buffers as they were; no belt number: belt 0; no number of positions: none.
+            Assert.Equal({0, 2, 0, 3, 0, 0}, Taken)
             Assert.Empty(W.Boxes)
         End Using
     End Sub
