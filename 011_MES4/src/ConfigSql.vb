@@ -353,8 +353,7 @@ Public Class ConfigSql
         If iParId = 0 Then
             pc.SqlCommand("INSERT INTO tblSqlQueryParameterList(ParameterListId, ParameterListName) VALUES(" & CInt(txtParId.Text) & ", '" & txtParDescription.Text.Replace("'", "''") & "')")
 
-            ' Each row's ParameterListId is written as it stands in the grid, not taken from
-            ' txtParId.
+            ' Each row is written under the list's id from txtParId, whatever its grid cell holds.
             For Each dtRow As DataRow In dtParameters.Rows
                 pc.SqlCommand("INSERT INTO tblSqlQueryParameter(" & _
                               "ParameterId, " & _
@@ -366,7 +365,7 @@ Public Class ConfigSql
                               "Step7_Address" & _
                               ") VALUES(" & _
                               dtRow("ParameterId") & ", " & _
-                              dtRow("ParameterListId") & ", '" & _
+                              CInt(txtParId.Text) & ", '" & _
                               dtRow("ParameterName").ToString.Replace("'", "''") & "', " & _
                               dtRow("Type") & ", " & _
                               dtRow("StringLength") & ", " & _
@@ -376,7 +375,7 @@ Public Class ConfigSql
 
         Else
             ' The list row is renamed first. Its parameters are then deleted under the old id and
-            ' all grid rows are inserted again, so the grid replaces the whole list.
+            ' all grid rows are inserted under the new id, so the grid replaces the whole list.
             pc.SqlCommand("UPDATE tblSqlQueryParameterList SET ParameterListId =" & _
                          CInt(txtParId.Text) & ", ParameterListName='" & txtParDescription.Text.Replace("'", "''") & "' WHERE ParameterListId =" & iParId)
 
@@ -395,7 +394,7 @@ Public Class ConfigSql
                               "Step7_Address" & _
                               ") VALUES(" & _
                               dtRow("ParameterId") & ", " & _
-                              dtRow("ParameterListId") & ", '" & _
+                              CInt(txtParId.Text) & ", '" & _
                               dtRow("ParameterName").ToString.Replace("'", "''") & "', " & _
                               dtRow("Type") & ", " & _
                               dtRow("StringLength") & ", " & _

@@ -209,7 +209,10 @@ Public Class TelegramTests
         End Try
     End Sub
 
-    ''' <summary>Tools › Config SQL saves a parameter list without the parameter removed from its grid; the other stays.</summary>
+    ''' <summary>
+    ''' Tools › Config SQL saves a parameter list without the parameter removed from its grid; the other stays, under
+    ''' the list's new id 91. A new list 92 keeps the parameter whose list id its grid row leaves empty.
+    ''' </summary>
     <Fact>
     Public Sub ConfigSqlSavesAParameterListWithoutTheRemovedParameter()
         Sql("INSERT INTO tblSqlQueryParameterList (ParameterListId, ParameterListName) VALUES (90, 'Pallet')")
@@ -224,15 +227,20 @@ Public Class TelegramTests
                           ' The second row selected, then the Delete key.
                           Config.dgvParameters.Rows(1).Selected = True
                           GetType(DataGridView).GetMethod("ProcessDeleteKey", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(Config.dgvParameters, {Keys.Delete})
+                          Config.txtParId.Text = "91"
+                          Config.bttSaveParameter.PerformClick()
+                          Config.bttAddParList.PerformClick()
+                          Config.txtParId.Text = "92"
+                          CType(Config.dgvParameters.DataSource, DataTable).Rows.Add(1, DBNull.Value, "BoxID", 1, 0, 0, 0)
                           Config.bttSaveParameter.PerformClick()
                           Config.Close()
                       End Sub)
                 Assert.Empty(W.Boxes)
             End Using
-            Assert.Equal({"PalletID"}, Sql("SELECT ParameterName FROM tblSqlQueryParameter WHERE ParameterListId = 90").Rows.Cast(Of DataRow).Select(Function(r) CStr(r("ParameterName"))))
+            Assert.Equal({"91 PalletID", "92 BoxID"}, Sql("SELECT ParameterListId, ParameterName FROM tblSqlQueryParameter WHERE ParameterListId >= 90 ORDER BY ParameterListId").Rows.Cast(Of DataRow).Select(Function(r) r("ParameterListId") & " " & CStr(r("ParameterName"))))
         Finally
-            Sql("DELETE FROM tblSqlQueryParameter WHERE ParameterListId = 90")
-            Sql("DELETE FROM tblSqlQueryParameterList WHERE ParameterListId = 90")
+            Sql("DELETE FROM tblSqlQueryParameter WHERE ParameterListId >= 90")
+            Sql("DELETE FROM tblSqlQueryParameterList WHERE ParameterListId >= 90")
         End Try
     End Sub
 
