@@ -709,7 +709,7 @@ Public Class ShowResources
                     strBufTyp = "stack"
                     'AGV
                 Case 10
-                    strBufTyp = "to AGV "
+                    strBufTyp = "to AGV"
                 Case 11
                     strBufTyp = "from AGV"
                 Case 12
@@ -775,7 +775,7 @@ Public Class ShowResources
                     Case 3
                         strBufTyp = "stack"
                     Case 10
-                        strBufTyp = "to AGV "
+                        strBufTyp = "to AGV"
                     Case 11
                         strBufTyp = "from AGV"
                     Case 12

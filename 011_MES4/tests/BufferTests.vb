@@ -59,6 +59,33 @@ Public Class BufferTests
         End Using
     End Sub
 
+    ''' <summary>A buffer of type 10 added to a resource in its edit mode shows "to AGV" and keeps that type when edited.</summary>
+    <Fact>
+    Public Sub BufferToTheAgvKeepsItsTypeWhenEdited()
+        Using W As New MainWindow
+            W.Dialog = Sub(Dialog)
+                           Dim Setup As MES4.SetupBuffer = CType(Dialog, MES4.SetupBuffer)
+                           If Setup.txtDescription.Text = "" Then Setup.cbType.SelectedValue = 10
+                           Setup.txtDescription.Text = "Output"
+                           Setup.bttOk.PerformClick()
+                       End Sub
+            W.OpenNode("Resources")
+            Dim Types As String() = W.Run(Function()
+                                              Dim Resources As MES4.ShowResources = MES4.My.MyProject.Forms.ShowResources
+                                              Resources.tvRescource.SelectedNode = Resources.tvRescource.Nodes("1")
+                                              Resources.bttEdit.PerformClick()
+                                              Resources.bttAddBuffer.PerformClick()
+                                              Dim Added As ListViewItem = Resources.lvBuffers.Items(Resources.lvBuffers.Items.Count - 1)
+                                              Dim Shown As String = Added.SubItems(3).Text
+                                              Added.Selected = True
+                                              Resources.bttEditBuffer.PerformClick()
+                                              Return {Shown, Added.SubItems(3).Text}
+                                          End Function)
+            Assert.Equal({"to AGV", "to AGV"}, Types)
+            Assert.Empty(W.Boxes)
+        End Using
+    End Sub
+
     <Fact>
     Public Sub ClearingTwoFifoPositionsRemovesJustThose()
         ' The drilling station's fifo (resource 2, buffer 1, type 2) gets three parts after its position 1.
