@@ -43,7 +43,7 @@ Public Class ShowUtilitiDetails
         ' Assumes the part exists; an empty dtParts throws here.
         txtDescription.Text = dtParts(0)("Description")
 
-        If dtParts(0)("Picture") = "" Then
+        If dtParts(0)("Picture").ToString = "" Then
             Dim NoImage As Image = Image.FromFile("Pictures/Default/empty.png")
             PictureBox1.Image = NoImage
         Else

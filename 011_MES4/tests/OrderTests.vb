@@ -315,12 +315,13 @@ Public Class OrderTests
         End Try
     End Sub
 
-    <Fact>
-    Public Sub BoxDetailsOpenFromTheDetailsMenuOfAnOrder()
+    <Theory, InlineData("'Pictures/Default/Empty.png'"), InlineData("NULL")>
+    Public Sub BoxDetailsOpenFromTheDetailsMenuOfAnOrder(ByVal Picture As String)
         Using W As New MainWindow
             Dim ONo As Integer = PlanOrder(W, "ProdOrder", 10)
-            ' Its first position lies in box 1 of the box part 91.
+            ' Its first position lies in box 1 of the box part 91, with this picture (NULL: the default one).
             Sql("UPDATE tblBoxPos SET ONo = " & ONo & ", OPos = 1 WHERE BoxPNo = 91 AND BoxId = 1 AND BoxPos = 1")
+            Sql("UPDATE tblParts SET Picture = " & Picture & " WHERE PNo = 91")
             Try
                 W.OpenNode("PlanedOrders")
                 W.Run(Sub()
@@ -337,10 +338,11 @@ Public Class OrderTests
                       End Sub)
                 ' They show box 1 of the box part 91 with its four positions.
                 Dim Box As MES4.ShowUtilitiDetails = W.Run(Function() W.Form.MdiChildren.OfType(Of MES4.ShowUtilitiDetails)().Single())
-                Assert.Equal({"91", "Box No.: 1", "4"}, W.Run(Function() {Box.txtPNo.Text, Box.Text, CStr(Box.dgvPositions.Rows.Count)}))
+                Assert.Equal({"91", "Box No.: 1", "4", "True"}, W.Run(Function() {Box.txtPNo.Text, Box.Text, CStr(Box.dgvPositions.Rows.Count), CStr(Box.PictureBox1.Image IsNot Nothing)}))
                 Assert.Empty(W.Boxes)
             Finally
                 Sql("UPDATE tblBoxPos SET ONo = 0, OPos = 0 WHERE BoxPNo = 91 AND BoxId = 1")
+                Sql("UPDATE tblParts SET Picture = 'Pictures/Default/Empty.png' WHERE PNo = 91")
             End Try
         End Using
     End Sub
