@@ -299,12 +299,10 @@ Public Class EfficiencyReport
 
         'Diagram for Quantity Control
         For Each dgvr As DataGridViewRow In dgvMachineReport.SelectedRows
-            ' The grid row index is used as the dtEffReport row index. This holds only while the
-            ' grid shows the table in its own order.
-            Dim ResourceID As Integer = dtEffReport.Rows(dgvr.Index()).Item("ID")
+            Dim ResourceID As Integer = dgvr.Cells("ID").Value
             drSelectedReportData = dtEffReport.Select("ID = " & ResourceID)
             'Fill the datatable
-            dtChartSource.Rows.Add(ResourceID & " | " & dtEffReport.Rows(dgvr.Index()).Item("Name"), drSelectedReportData(0)("Yield"), drSelectedReportData(0)("Scrap"))
+            dtChartSource.Rows.Add(ResourceID & " | " & drSelectedReportData(0)("Name"), drSelectedReportData(0)("Yield"), drSelectedReportData(0)("Scrap"))
 
         Next
 
@@ -339,7 +337,7 @@ Public Class EfficiencyReport
 
             'Duration Control
             For Each dgvr As DataGridViewRow In dgvMachineReport.SelectedRows
-                Dim ResourceID As Integer = dtEffReport.Rows(dgvr.Index()).Item("ID")
+                Dim ResourceID As Integer = dgvr.Cells("ID").Value
                 drSelectedReportData = dtEffReport.Select("ID = " & ResourceID)
                 'Calculate Total Times
                 _SumWorking = _SumWorking + CType(drSelectedReportData(0)("Busy"), TimeSpan)

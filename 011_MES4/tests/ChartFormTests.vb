@@ -48,11 +48,13 @@ Public Class ChartFormTests
         Next
     End Sub
 
-    <Fact>
-    Public Sub EfficiencyReportChartsDurationsAndQuantities()
+    <Theory, InlineData(False), InlineData(True)>
+    Public Sub EfficiencyReportChartsDurationsAndQuantities(ByVal Sorted As Boolean)
         WithForm(Of MES4.EfficiencyReport)("Efficiency",
             Sub(W, Form)
                 ApplyHour(Form.dtStart, Form.dtEnd, Form.bttLoad)
+                ' Sorted: by ID, highest first, as a second click on the column's header sorts the grid.
+                If Sorted Then Form.dgvMachineReport.Sort(Form.dgvMachineReport.Columns("ID"), ComponentModel.ListSortDirection.Descending)
                 SelectResource(Form.dgvMachineReport, 2)
                 ' Work: busy 10:10-10:40; idle: the rest of the hour; error: level 1 10:40-10:50; startup: manual
                 ' and reset 10:50-11:00, each counted.
@@ -60,6 +62,7 @@ Public Class ChartFormTests
                 Assert.Equal({"Work", "Idle", "Error", "Startup"}, Form.chEfficiency.Series("Serie1").Points.Select(Function(p) p.AxisLabel))
                 Assert.Equal(New Double() {4}, YValues(Form.chQunatity, "Yield"))
                 Assert.Equal(New Double() {1}, YValues(Form.chQunatity, "Scrap"))
+                Assert.Equal("2 | Drilling", Form.chQunatity.Series("Yield").Points(0).AxisLabel)
             End Sub)
     End Sub
 
