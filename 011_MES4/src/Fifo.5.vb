@@ -7,12 +7,15 @@ Partial Public Class Fifo
     ''' <summary>
     ''' Walks tblTopology backwards from the target position until it finds a link that starts
     ''' at the requested source. It returns that link, which is the first hop out of the source,
-    ''' not the hop into the target. Any exception ends the search with the result unfound.
+    ''' not the hop into the target. Any exception ends the search with the result unfound. A position
+    ''' already in Searched is not searched again, so a loop of links ends its branch unfound.
     ''' </summary>
-    Private Function SearchTopologie(ByVal SourceResourceId As Integer, ByVal SourcePositionId As Integer, ByVal TargetResourceId As Integer, ByVal TargetPositionId As Integer) As TargetTopologie
+    Private Function SearchTopologie(ByVal SourceResourceId As Integer, ByVal SourcePositionId As Integer, ByVal TargetResourceId As Integer, ByVal TargetPositionId As Integer, Optional ByVal Searched As HashSet(Of String) = Nothing) As TargetTopologie
         Dim ReturnResult As New TargetTopologie
         Dim bTargetFound As Boolean = False
         Try
+            If Searched Is Nothing Then Searched = New HashSet(Of String)
+            If Not Searched.Add(TargetResourceId & "/" & TargetPositionId) Then Return ReturnResult
             Dim ResourceId As Integer = TargetResourceId
             Dim dtUpper As DataTable = db.SqlCommand("SELECT tblTopology.SourceId, tblTopology.TargetId, tblTopology.ShuntId, tblTopology.SourcePositionId, tblTopology.TargetPositionId FROM tblTopology WHERE tblTopology.TargetId=" & ResourceId & " AND tblTopology.TargetPositionId=" & TargetPositionId & "; ")
             For Each UpperRow As DataRow In dtUpper.Rows
@@ -39,7 +42,7 @@ Partial Public Class Fifo
             ' routes; after that, the first upstream branch that reaches the source is taken.
             If Not bTargetFound Then
                 For Each UpperRow As DataRow In dtUpper.Rows
-                    Dim tmp As TargetTopologie = SearchTopologie(SourceResourceId, SourcePositionId, CInt(UpperRow.Item("SourceId")), CInt(UpperRow.Item("SourcePositionId")))
+                    Dim tmp As TargetTopologie = SearchTopologie(SourceResourceId, SourcePositionId, CInt(UpperRow.Item("SourceId")), CInt(UpperRow.Item("SourcePositionId")), Searched)
                     If tmp.bTargetFound Then
                         ReturnResult.bTargetFound = True
                         ReturnResult.SourceId = tmp.SourceId

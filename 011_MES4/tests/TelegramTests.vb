@@ -349,6 +349,19 @@ Public Class TelegramTests
         End Using
     End Sub
 
+    ''' <summary>
+    ''' Shunt requests (110/1) on the seed's topology, whose positions 1/1 and 2/1 link into each other: the shunt of
+    ''' the link out of the source, and 0 for a source outside that loop, which no link reaches.
+    ''' </summary>
+    <Fact>
+    Public Sub ShuntRequestIsAnsweredAlsoForASourceOutsideALoop()
+        Using W As New MainWindow, Client As TcpClient = Connect(W.Port1)
+            Dim Shunt = Function(Source As Byte, Target As Byte) BitConverter.ToInt16(Send(Client, 110, 1, New Dictionary(Of Integer, Integer), {Source, 0, 1, 0, Target, 0, 1, 0}), 128)
+            Assert.Equal(1S, Shunt(1, 2))
+            Assert.Equal(0S, Shunt(3, 1))
+        End Using
+    End Sub
+
     <Fact>
     Public Sub MachineStatePacketWritesTheMachineReport()
         Using W As New MainWindow, Client As TcpClient = Connect(W.Port2)
