@@ -56,8 +56,9 @@ Public Class TaskHandling
         Dim dataRowCommands() As DataRow
         Dim dataRowStepDef As DataTable
 
-        ' Each pass handles only the first row, the earliest PlanedStart. The loop ends only when
-        ' the query returns no rows, so every pass has to move its position out of the result.
+        ' Each pass handles only the first row, the earliest PlanedStart. The loop ends when the
+        ' query returns no rows, so every pass has to move its position out of the result. A pass
+        ' that fails ends the loop too, since it would fail again on the same row.
         While (1)
             sSqlCommand = "SELECT tblOrderPos.ONo, tblOrderPos.Start, tblOrderPos.StepNo, tblOrderPos.OPos, tblOrderPos.WPNo, tblOrderPos.ResourceID, tblOrderPos.OpNo, tblStepParameter.ParameterNo, tblStepParameter.Parameter FROM tblOrder INNER JOIN (tblOrderPos INNER JOIN tblStepParameter ON (tblOrderPos.StepNo = tblStepParameter.StepNo) AND (tblOrderPos.ONo = tblStepParameter.ONo) AND (tblOrderPos.OPos = tblStepParameter.OPos) AND (tblOrderPos.WPNo = tblStepParameter.WPNo)) ON (tblStepParameter.ONo = tblOrder.ONo) AND (tblOrder.ONo = tblOrderPos.ONo) WHERE(((tblOrderPos.ResourceID) = 0) And ((tblOrderPos.OpNo) = 1010) And ((tblOrderPos.PlanedStart) <= Now()) And ((tblOrderPos.State) < 10) And ((tblOrder.Enabled) = True))  ORDER BY tblOrderPos.PlanedStart, tblOrderPos.OPos, tblStepParameter.ParameterNo;"
             Main.bAutohandling = True
@@ -156,7 +157,7 @@ Public Class TaskHandling
 
                 Catch ex As Exception
                     MsgBox(ex.Message)
-
+                    Exit While
             End Try
         End While
     End Sub
@@ -380,7 +381,7 @@ Public Class TaskHandling
                     Exit While
                 End If
             Catch ex As Exception
-
+                Exit While
             End Try
             ' Yields between passes of the loop.
             Threading.Thread.Sleep(1)

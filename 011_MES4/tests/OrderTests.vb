@@ -466,4 +466,27 @@ Public Class OrderTests
             Sql("UPDATE tblAutomaticOrder SET PNo = 1 WHERE ID = 1")
         End Try
     End Sub
+
+    ''' <summary>
+    ''' The task handling shows the error of a sub order step (operation 1010) that lacks its position parameter, and
+    ''' its pass goes on: a position that starts its run again (operation 1120) is put back on its first step.
+    ''' </summary>
+    <Fact>
+    Public Sub SubOrderStepWithoutItsPositionShowsTheErrorAndThePassGoesOn()
+        Dim ONo As Integer = NextONo()
+        Sql("INSERT INTO tblOrder (ONo, State, Enabled) VALUES (" & ONo & ", 1, True)")
+        Sql("INSERT INTO tblOrderPos (ONo, OPos, PlanedStart, WPNo, StepNo, State, ResourceID, OpNo) VALUES (" & ONo & ", 1, Now(), 90, 10, 1, 0, 1010), (" & ONo & ", 2, Now(), 90, 20, 1, 0, 1120)")
+        Sql("INSERT INTO tblStepParameter (WPNo, StepNo, ONo, OPos, ParameterNo, Parameter) VALUES (90, 10, " & ONo & ", 1, 1, 3), (90, 10, " & ONo & ", 1, 2, 0)")
+        Sql("INSERT INTO tblStep (WPNo, StepNo, ONo, OPos, OpNo, NextStepNo, FirstStep, ResourceID) VALUES (90, 10, " & ONo & ", 2, 100, 20, True, 2)")
+        Try
+            Using W As New MainWindow
+                WaitFor(Function() CInt(Sql("SELECT OpNo FROM tblOrderPos WHERE OPos = 2 AND ONo = " & ONo).Rows(0)("OpNo")) = 100, "the pass does not go on")
+                Assert.NotEmpty(W.Boxes)
+                ' Gone before Main closes, so that no later pass shows the error with no one to answer it.
+                DeleteOrder(ONo)
+            End Using
+        Finally
+            DeleteOrder(ONo)
+        End Try
+    End Sub
 End Class
