@@ -315,13 +315,11 @@ Public Class TcpIpServerStates
                                 While bBusy
                                     Thread.Sleep(1)
                                 End While
-                                If Not bBusy Then
-                                    bBusy = True
-                                    SyncLock qStates
-                                        qStates.Enqueue(State)
-                                    End SyncLock
-                                    bBusy = False
-                                End If
+                                bBusy = True
+                                SyncLock qStates
+                                    qStates.Enqueue(State)
+                                End SyncLock
+                                bBusy = False
                             End If
 
                         End If
@@ -373,13 +371,11 @@ Public Class TcpIpServerStates
                             Thread.Sleep(1)
 
                         End While
-                        If Not bBusy Then
-                            bBusy = True
-                            SyncLock qStates
-                                qStates.Enqueue(State)
-                            End SyncLock
-                            bBusy = False
-                        End If
+                        bBusy = True
+                        SyncLock qStates
+                            qStates.Enqueue(State)
+                        End SyncLock
+                        bBusy = False
                     End If
                 Catch ex As Exception
 
