@@ -273,6 +273,7 @@ Public Class GenericOrders
         cbType.Enabled = True
         chkActive.Enabled = True
         cbDispo.Enabled = True
+        bEdit = True
 
         ' Only types 1, 2 and 10 switch the group boxes. For any other type they keep their
         ' current state.

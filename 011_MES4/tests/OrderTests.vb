@@ -489,4 +489,24 @@ Public Class OrderTests
             DeleteOrder(ONo)
         End Try
     End Sub
+
+    <Fact>
+    Public Sub GenericOrderEditorOpensTheBufferAndMessageFieldsOfTheTypeChosen()
+        ' Rule 1 is of type 1 (stock level: a buffer only); type 2 (request) takes a buffer and a message.
+        Using W As New MainWindow
+            Dim MessageOpen As Boolean() = W.Run(Function()
+                                                     W.Form.SetGenericOrdersToolStripMenuItem.PerformClick()
+                                                     Dim Editor As MES4.GenericOrders = MES4.My.MyProject.Forms.GenericOrders
+                                                     Editor.tvAutoOrders.SelectedNode = Editor.tvAutoOrders.Nodes("1").Nodes("1")
+                                                     Editor.bttEdit.PerformClick()
+                                                     Editor.cbType.SelectedValue = 2
+                                                     Dim Edited As Boolean = Editor.gpMessage.Enabled
+                                                     Editor.bttAddOrder.PerformClick()
+                                                     Editor.cbType.SelectedValue = 1
+                                                     Return {Edited, Editor.gpMessage.Enabled}
+                                                 End Function)
+            Assert.Equal({True, False}, MessageOpen)
+            Assert.Empty(W.Boxes)
+        End Using
+    End Sub
 End Class
