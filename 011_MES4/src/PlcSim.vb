@@ -261,11 +261,11 @@ Partial Public Class PlcSim
                         Dim ByteArray() As Byte
                         ' ReDim with an upper bound of Stringlength gives Stringlength + 1 bytes,
                         ' zero-filled after the text. With Stringlength 10, "ABC" becomes 3 text
-                        ' bytes and 8 zero bytes.
+                        ' bytes and 8 zero bytes; a longer text is cut to the 11 bytes.
                         ReDim ByteArray(Stringlength)
 
                         value = objEncoding.GetBytes(CurrentString)
-                        For i As Integer = 0 To value.Count - 1
+                        For i As Integer = 0 To Math.Min(value.Count, ByteArray.Length) - 1
                             ByteArray(i) = value(i)
                         Next
 

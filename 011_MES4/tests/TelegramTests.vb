@@ -186,6 +186,24 @@ Public Class TelegramTests
         End Try
     End Sub
 
+    ''' <summary>Tools › Com.-Simulator sends a resource's text message (10/10) longer than its text parameter (80): cut to its 81 bytes.</summary>
+    <Fact>
+    Public Sub SimulatorCutsALongTextToItsParameterLength()
+        Dim Message As String = "Coolant low at the drilling station: refill the tank before the next order starts there."
+        Using W As New MainWindow
+            W.Run(Sub()
+                      W.Form.PLCSimToolStripMenuItem.PerformClick()
+                      Dim Simulator As MES4.PlcSim = MES4.My.MyProject.Forms.PlcSim
+                      Simulator.lvMessages.Items.Cast(Of ListViewItem).First(Function(i) i.Text = "10" AndAlso i.SubItems(1).Text = "10").Selected = True
+                      CType(Simulator.dgvSendData.DataSource, DataTable).Rows(0)("Parameter") = Message
+                      Simulator.bttSend.PerformClick()
+                  End Sub)
+            WaitFor(Function() MES4.Main.dtMessages.Select("Text = '" & Message.Substring(0, 81) & "'").Length > 0, "the text is not in the messages")
+            W.Run(Sub() MES4.My.MyProject.Forms.PlcSim.Close())
+            Assert.Empty(W.Boxes)
+        End Using
+    End Sub
+
     ''' <summary>Tools › Config SQL saves a telegram definition that has neither a query nor an answer parameter list.</summary>
     <Fact>
     Public Sub ConfigSqlSavesADefinitionWithoutParameterLists()
