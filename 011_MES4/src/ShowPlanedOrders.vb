@@ -890,15 +890,15 @@ Public Class ShowPlanedOrders
     End Sub
 
     ''' <summary>
-    ''' Formats a value for an SQL VALUES list. Nothing, DBNull and blank text give an empty string.
+    ''' Formats a value for an SQL VALUES list. Nothing, DBNull and blank text give NULL.
     ''' Text that parses as Boolean comes back as True or False. Anything else is read and written
     ''' as a decimal in the invariant culture, so 1.5 stays "1.5" and "1e3" becomes "1000".
     ''' Non-numeric text makes Decimal.Parse throw.
     ''' </summary>
     Private Function SqlNumber(ByVal value As Object) As String
-        If value Is Nothing OrElse IsDBNull(value) Then Return String.Empty
+        If value Is Nothing OrElse IsDBNull(value) Then Return "NULL"
         Dim s As String = Convert.ToString(value, System.Globalization.CultureInfo.InvariantCulture).Trim()
-        If s = "" Then Return String.Empty
+        If s = "" Then Return "NULL"
         Dim flag As Boolean
         If Boolean.TryParse(s, flag) Then Return flag.ToString()
         Return Decimal.Parse(s, System.Globalization.NumberStyles.Float, System.Globalization.CultureInfo.InvariantCulture).ToString(System.Globalization.CultureInfo.InvariantCulture)

@@ -413,6 +413,38 @@ Public Class OrderTests
         End Using
     End Sub
 
+    ''' <summary>The planned orders exported as XML and imported again, one position without resource and one step without error step.</summary>
+    <Fact>
+    Public Sub PlannedOrdersAreExportedAndImportedAsXmlWithEmptyFields()
+        Using W As New MainWindow
+            Dim ONo As Integer = PlanOrder(W, "ProdOrder", 10)
+            Sql("UPDATE tblOrderPos SET ResourceID = NULL WHERE ONo = " & ONo & " AND OPos = 2")
+            Sql("UPDATE tblStep SET ErrorStepNo = NULL WHERE ONo = " & ONo & " AND OPos = 1 AND StepNo = 10")
+            Dim Rows = Function(Where As String) String.Join(" ", {"tblOrderPos", "tblStep", "tblStepParameter"}.Select(Function(Table) Sql("SELECT ONo FROM " & Table & " WHERE " & Where).Rows.Count))
+            Dim Exported As String = Rows("ONo IN (SELECT ONo FROM tblOrder WHERE Enabled = False)")
+            W.OpenNode("PlanedOrders")
+            Dim FileName As String = Path.Combine(W.Folder, "OrderPos.xml")
+            Dim Imported As Integer() = W.Run(Function()
+                                                  Dim Planned As MES4.ShowPlanedOrders = MES4.My.MyProject.Forms.ShowPlanedOrders
+                                                  W.AnswerFileDialogs(FileName, Planned.sfdExport, Planned.ofdImport)
+                                                  Planned.sfdExport.FilterIndex = 1
+                                                  Planned.bttExport.PerformClick()
+                                                  Dim First As Integer = CInt(MES4.Main.dtConfigONo.Rows(0)("nextONo"))
+                                                  Planned.ofdImport.FilterIndex = 1
+                                                  Planned.bttImport.PerformClick()
+                                                  Return Enumerable.Range(First, CInt(MES4.Main.dtConfigONo.Rows(0)("nextONo")) - First).ToArray()
+                                              End Function)
+            Try
+                Assert.Equal(Exported, Rows("ONo IN (" & String.Join(", ", Imported) & ")"))
+                Assert.Empty(W.Boxes)
+            Finally
+                For Each Order As Integer In Imported.Concat({ONo})
+                    DeleteOrder(Order)
+                Next
+            End Try
+        End Using
+    End Sub
+
     <Fact>
     Public Sub DispositionMakesTheOrdersItsDemandNeeds()
         ' Housing covers (part 11, work plan 4) are kept at a safety stock of 2 by production orders.
