@@ -148,8 +148,8 @@ Public Class SetNewProdOrder
         ds.Clear()
         ds.ReadXml("Configuration\Config.xml")
         ' Column lookup by name is case-insensitive, so "nextONo" matches "NextONo". The file gets
-        ' the number taken by this order.
-        ds.Tables("ConfigONo").Rows(0).Item("nextONo") = currentONo
+        ' the number the next order takes.
+        ds.Tables("ConfigONo").Rows(0).Item("nextONo") = Main.dtConfigONo.Rows(0).Item("NextONo")
         ds.WriteXml("Configuration\Config.xml")
 
         myOrderManagement.WriteOrders(dsOrder, True, currentONo, CDate(dtPlanedStart.Text), CDate(dtPlanedStart.Text), 0)
@@ -167,7 +167,7 @@ Public Class SetNewProdOrder
         Dim ds As New DataSet
         ds.Clear()
         ds.ReadXml("Configuration\Config.xml")
-        ds.Tables("ConfigONo").Rows(0).Item("nextONo") = currentONo
+        ds.Tables("ConfigONo").Rows(0).Item("nextONo") = Main.dtConfigONo.Rows(0).Item("NextONo")
         ds.WriteXml("Configuration\Config.xml")
 
         myOrderManagement.WriteOrders(dsOrder, False, currentONo, CDate(dtPlanedStart.Text), CDate(dtPlanedStart.Text), 0)

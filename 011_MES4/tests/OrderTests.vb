@@ -79,17 +79,17 @@ Public Class OrderTests
         Dim Orders As New List(Of Integer)
         Try
             Using W As New MainWindow
-                For Each Save As String In {"bttCreateActiveOrder", "bttCreateOrder"}
-                    W.OpenNode("CustomerOrder")
+                For Each Save As String In {"CustomerOrder bttCreateActiveOrder", "CustomerOrder bttCreateOrder", "ProdOrder bttCreateActiveOrder", "ProdOrder bttCreateOrder"}
+                    W.OpenNode(Save.Split(" "c)(0))
                     W.Dialog = Sub(Dialog)
-                                   CType(Dialog.Controls.Find("cbPart", True)(0), ComboBox).SelectedValue = 20
+                                   CType(Dialog.Controls.Find("cbPart", True)(0), ComboBox).SelectedValue = If(Save.StartsWith("Prod"), 10, 20)
                                    CType(Dialog.Controls.Find("bttOk", True)(0), Button).PerformClick()
                                End Sub
                     Orders.Add(W.Run(Function()
                                          Dim OrderForm As Form = W.Form.ActiveMdiChild
                                          Dim ONo As Integer = CInt(MES4.Main.dtConfigONo.Rows(0)("nextONo"))
                                          CType(OrderForm.Controls.Find("bttAddPosition", True)(0), Button).PerformClick()
-                                         CType(OrderForm.Controls.Find(Save, True)(0), Button).PerformClick()
+                                         CType(OrderForm.Controls.Find(Save.Split(" "c)(1), True)(0), Button).PerformClick()
                                          OrderForm.Close()
                                          Return ONo
                                      End Function))
@@ -97,7 +97,7 @@ Public Class OrderTests
                     Saved.ReadXml("Configuration/Config.xml")
                     Assert.Equal(Orders.Last() + 1, CInt(Saved.Tables("ConfigONo").Rows(0)("nextONo")))
                 Next
-                Assert.Equal(2, Sql("SELECT ONo FROM tblOrder WHERE ONo = " & Orders(0) & " OR ONo = " & Orders(1)).Rows.Count)
+                Assert.Equal(4, Sql("SELECT ONo FROM tblOrder WHERE ONo IN (" & String.Join(", ", Orders) & ")").Rows.Count)
                 Assert.Empty(W.Boxes)
             End Using
         Finally
