@@ -878,8 +878,8 @@ Public Class OrderManagement
                 ' part without a row in dtDem.
                 Try
                     Dim tempQuantity As Integer = dtRowDemand(0).Item("Quantity") + dtPartsdef.Item("SafetyStock") - stockQuantity
-                    Dim DemandSize As Integer = tempQuantity / dtPartsdef.Item("LotSize")
-                    If tempQuantity Mod dtPartsdef.Item("LotSize") <> 0 Then
+                    Dim DemandSize As Integer = (tempQuantity \ dtPartsdef.Item("LotSize")) * dtPartsdef.Item("LotSize")
+                    If tempQuantity Mod dtPartsdef.Item("LotSize") > 0 Then
                         DemandSize += dtPartsdef.Item("LotSize")
                     End If
                     Dim finalSize As Integer = DemandSize
@@ -896,8 +896,8 @@ Public Class OrderManagement
                 Dim NoDemQuantity As Integer = dtPartsdef.Item("SafetyStock") - stockQuantity
                 ' The same empty catch applies here: a throw leaves the part out of dtDem.
                 Try
-                    Dim DemandSize As Integer = NoDemQuantity / dtPartsdef.Item("LotSize")
-                    If NoDemQuantity Mod dtPartsdef.Item("LotSize") <> 0 Then
+                    Dim DemandSize As Integer = (NoDemQuantity \ dtPartsdef.Item("LotSize")) * dtPartsdef.Item("LotSize")
+                    If NoDemQuantity Mod dtPartsdef.Item("LotSize") > 0 Then
                         DemandSize += dtPartsdef.Item("LotSize")
                     End If
                     Dim finalSize As Integer = DemandSize

@@ -463,6 +463,25 @@ Public Class OrderTests
     End Sub
 
     <Fact>
+    Public Sub DispositionOrdersWholeLotsOfTheNeed()
+        ' A safety stock of 7 housing covers in lots of 5 takes two lots; then the 10 on order cover it (a need of -3).
+        DeleteOrdersOf(4)
+        Sql("UPDATE tblParts SET SafetyStock = 7, LotSize = 5 WHERE PNo = 11")
+        Try
+            Using W As New MainWindow
+                For Each Pass As Integer In {1, 2}
+                    W.Run(Sub() W.Form.DispositionToolStripMenuItem.PerformClick())
+                    Assert.Equal(10, Sql("SELECT ONo FROM tblOrderPos WHERE PNo = 11").Rows.Count)
+                Next
+                Assert.Empty(W.Boxes)
+            End Using
+        Finally
+            Sql("UPDATE tblParts SET SafetyStock = 2, LotSize = 1 WHERE PNo = 11")
+            DeleteOrdersOf(4)
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub GenericOrdersOnMakeTheCyclicOrdersAndOffStopThem()
         ' The cyclic rule keeps 3 or more housing blanks (work plan 3) in store or on order, refilling to 4;
         ' the store holds 2.
