@@ -108,6 +108,26 @@ Public Class OrderTests
     End Sub
 
     <Fact>
+    Public Sub OrderMadeWithoutParametersIsStoredDisabledWhenAskedTo()
+        Dim Order As Integer
+        Try
+            Using W As New MainWindow
+                Order = W.Run(Function()
+                                  Dim Orders As New MES4.Functions
+                                  Orders.InitTablesForOrders()
+                                  Dim ONo As Integer = CInt(MES4.Main.dtConfigONo.Rows(0)("nextONo"))
+                                  Orders.createOrderWithOutParameters(10, 1, 1, False)
+                                  Return ONo
+                              End Function)
+                Assert.False(CBool(Sql("SELECT Enabled FROM tblOrder WHERE ONo = " & Order).Rows(0)("Enabled")))
+                Assert.Empty(W.Boxes)
+            End Using
+        Finally
+            DeleteOrder(Order)
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub DeletedPositionLeavesTheOtherPositionsNumbered()
         ' Part 19's work plan 9 has a sub order (operation 1010, run by no resource): position 1 of work plan 3
         ' (delivery), as sub position n * 100 + 1 of its position n.
