@@ -37,19 +37,51 @@ Public Class BufferTests
                                                For Each Name As String In {"BufNo", "BufPos", "Type", "Zone", "PNoGroup"}
                                                    Positions.Columns.Add(Name, GetType(Integer))
                                                Next
+                                               Positions.Rows.Add(3, 1, 10, 0, 0)
                                                Dim Ok = Function(BufferNo As String, BeltNo As String) As Integer()
                                                             Using Dialog As New MES4.SetupBuffer(3, "Output", 10, Positions, 2)
                                                                 Dialog.Show()
                                                                 Dialog.txtBufferNo.Text = BufferNo
                                                                 Dialog.txtBeltNo.Text = BeltNo
+                                                                ' The number of positions cleared before they are changed.
+                                                                Dialog.txtPositions.Text = ""
+                                                                Dialog.bttChangePositions.PerformClick()
+                                                                Dim Left As Integer = Dialog.dgvBuffer.Rows.Count
                                                                 Dialog.bttOk.PerformClick()
-                                                                Return {Dialog.BufferNo, Dialog.BeltNo}
+                                                                Return {Dialog.BufferNo, Dialog.BeltNo, Left}
                                                             End Using
                                                         End Function
                                                Return Ok("", "2").Concat(Ok("3", "")).ToArray()
                                            End Function)
-            ' Buffer number 0: the caller keeps its buffers as they were; no belt number: belt 0.
-            Assert.Equal({0, 2, 3, 0}, Taken)
+            ' Buffer number 0: the caller keeps its buffers as they were; no belt number: belt 0; no number of positions: none.
+            Assert.Equal({0, 2, 0, 3, 0, 0}, Taken)
+            Assert.Empty(W.Boxes)
+        End Using
+    End Sub
+
+    ''' <summary>A buffer of type 10 added to a resource in its edit mode shows "to AGV" and keeps that type when edited.</summary>
+    <Fact>
+    Public Sub BufferToTheAgvKeepsItsTypeWhenEdited()
+        Using W As New MainWindow
+            W.Dialog = Sub(Dialog)
+                           Dim Setup As MES4.SetupBuffer = CType(Dialog, MES4.SetupBuffer)
+                           If Setup.txtDescription.Text = "" Then Setup.cbType.SelectedValue = 10
+                           Setup.txtDescription.Text = "Output"
+                           Setup.bttOk.PerformClick()
+                       End Sub
+            W.OpenNode("Resources")
+            Dim Types As String() = W.Run(Function()
+                                              Dim Resources As MES4.ShowResources = MES4.My.MyProject.Forms.ShowResources
+                                              Resources.tvRescource.SelectedNode = Resources.tvRescource.Nodes("1")
+                                              Resources.bttEdit.PerformClick()
+                                              Resources.bttAddBuffer.PerformClick()
+                                              Dim Added As ListViewItem = Resources.lvBuffers.Items(Resources.lvBuffers.Items.Count - 1)
+                                              Dim Shown As String = Added.SubItems(3).Text
+                                              Added.Selected = True
+                                              Resources.bttEditBuffer.PerformClick()
+                                              Return {Shown, Added.SubItems(3).Text}
+                                          End Function)
+            Assert.Equal({"to AGV", "to AGV"}, Types)
             Assert.Empty(W.Boxes)
         End Using
     End Sub

@@ -79,17 +79,17 @@ Public Class OrderTests
         Dim Orders As New List(Of Integer)
         Try
             Using W As New MainWindow
-                For Each Save As String In {"bttCreateActiveOrder", "bttCreateOrder"}
-                    W.OpenNode("CustomerOrder")
+                For Each Save As String In {"CustomerOrder bttCreateActiveOrder", "CustomerOrder bttCreateOrder", "ProdOrder bttCreateActiveOrder", "ProdOrder bttCreateOrder"}
+                    W.OpenNode(Save.Split(" "c)(0))
                     W.Dialog = Sub(Dialog)
-                                   CType(Dialog.Controls.Find("cbPart", True)(0), ComboBox).SelectedValue = 20
+                                   CType(Dialog.Controls.Find("cbPart", True)(0), ComboBox).SelectedValue = If(Save.StartsWith("Prod"), 10, 20)
                                    CType(Dialog.Controls.Find("bttOk", True)(0), Button).PerformClick()
                                End Sub
                     Orders.Add(W.Run(Function()
                                          Dim OrderForm As Form = W.Form.ActiveMdiChild
                                          Dim ONo As Integer = CInt(MES4.Main.dtConfigONo.Rows(0)("nextONo"))
                                          CType(OrderForm.Controls.Find("bttAddPosition", True)(0), Button).PerformClick()
-                                         CType(OrderForm.Controls.Find(Save, True)(0), Button).PerformClick()
+                                         CType(OrderForm.Controls.Find(Save.Split(" "c)(1), True)(0), Button).PerformClick()
                                          OrderForm.Close()
                                          Return ONo
                                      End Function))
@@ -97,13 +97,33 @@ Public Class OrderTests
                     Saved.ReadXml("Configuration/Config.xml")
                     Assert.Equal(Orders.Last() + 1, CInt(Saved.Tables("ConfigONo").Rows(0)("nextONo")))
                 Next
-                Assert.Equal(2, Sql("SELECT ONo FROM tblOrder WHERE ONo = " & Orders(0) & " OR ONo = " & Orders(1)).Rows.Count)
+                Assert.Equal(4, Sql("SELECT ONo FROM tblOrder WHERE ONo IN (" & String.Join(", ", Orders) & ")").Rows.Count)
                 Assert.Empty(W.Boxes)
             End Using
         Finally
             For Each ONo As Integer In Orders
                 DeleteOrder(ONo)
             Next
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub OrderMadeWithoutParametersIsStoredDisabledWhenAskedTo()
+        Dim Order As Integer
+        Try
+            Using W As New MainWindow
+                Order = W.Run(Function()
+                                  Dim Orders As New MES4.Functions
+                                  Orders.InitTablesForOrders()
+                                  Dim ONo As Integer = CInt(MES4.Main.dtConfigONo.Rows(0)("nextONo"))
+                                  Orders.createOrderWithOutParameters(10, 1, 1, False)
+                                  Return ONo
+                              End Function)
+                Assert.False(CBool(Sql("SELECT Enabled FROM tblOrder WHERE ONo = " & Order).Rows(0)("Enabled")))
+                Assert.Empty(W.Boxes)
+            End Using
+        Finally
+            DeleteOrder(Order)
         End Try
     End Sub
 
@@ -288,11 +308,40 @@ Public Class OrderTests
     End Sub
 
     <Fact>
-    Public Sub BoxDetailsOpenFromTheDetailsMenuOfAnOrder()
+    Public Sub PlanningAPositionLaterMovesTheOrdersEnd()
+        Dim ONo As Integer
+        Try
+            Using W As New MainWindow
+                ONo = PlanOrder(W, "ProdOrder", 10)
+                W.OpenNode("PlanedOrders")
+                ' The order's last position starts a day later: its start picker changed, then Ok.
+                W.Dialog = Sub(Dialog)
+                               Dim Planning As MES4.PlanningOrders = CType(Dialog, MES4.PlanningOrders)
+                               Planning.dgvOrdersPos.CurrentCell = Planning.dgvOrdersPos.Rows.Cast(Of DataGridViewRow).Last(Function(r) CInt(r.Cells("ONo").Value) = ONo).Cells("ONo")
+                               Planning.ActiveControl = Planning.dtPlanedStart
+                               Planning.dtPlanedStart.Value = Planning.dtPlanedStart.Value.AddDays(1)
+                               Planning.ActiveControl = Planning.bttOk
+                               Planning.bttOk.PerformClick()
+                           End Sub
+                Dim Before As Date = CDate(Sql("SELECT PlanedEnd FROM tblOrder WHERE ONo = " & ONo).Rows(0)("PlanedEnd"))
+                W.Run(Sub() MES4.My.MyProject.Forms.ShowPlanedOrders.bttPlanPos.PerformClick())
+                Dim LastEnd As Date = CDate(Sql("SELECT Max(PlanedEnd) AS LastEnd FROM tblOrderPos WHERE ONo = " & ONo).Rows(0)("LastEnd"))
+                Assert.True(LastEnd > Before, "the position did not move")
+                Assert.Equal(LastEnd, CDate(Sql("SELECT PlanedEnd FROM tblOrder WHERE ONo = " & ONo).Rows(0)("PlanedEnd")))
+                Assert.Empty(W.Boxes)
+            End Using
+        Finally
+            DeleteOrder(ONo)
+        End Try
+    End Sub
+
+    <Theory, InlineData("'Pictures/Default/Empty.png'"), InlineData("NULL")>
+    Public Sub BoxDetailsOpenFromTheDetailsMenuOfAnOrder(ByVal Picture As String)
         Using W As New MainWindow
             Dim ONo As Integer = PlanOrder(W, "ProdOrder", 10)
-            ' Its first position lies in box 1 of the box part 91.
+            ' Its first position lies in box 1 of the box part 91, with this picture (NULL: the default one).
             Sql("UPDATE tblBoxPos SET ONo = " & ONo & ", OPos = 1 WHERE BoxPNo = 91 AND BoxId = 1 AND BoxPos = 1")
+            Sql("UPDATE tblParts SET Picture = " & Picture & " WHERE PNo = 91")
             Try
                 W.OpenNode("PlanedOrders")
                 W.Run(Sub()
@@ -309,10 +358,11 @@ Public Class OrderTests
                       End Sub)
                 ' They show box 1 of the box part 91 with its four positions.
                 Dim Box As MES4.ShowUtilitiDetails = W.Run(Function() W.Form.MdiChildren.OfType(Of MES4.ShowUtilitiDetails)().Single())
-                Assert.Equal({"91", "Box No.: 1", "4"}, W.Run(Function() {Box.txtPNo.Text, Box.Text, CStr(Box.dgvPositions.Rows.Count)}))
+                Assert.Equal({"91", "Box No.: 1", "4", "True"}, W.Run(Function() {Box.txtPNo.Text, Box.Text, CStr(Box.dgvPositions.Rows.Count), CStr(Box.PictureBox1.Image IsNot Nothing)}))
                 Assert.Empty(W.Boxes)
             Finally
                 Sql("UPDATE tblBoxPos SET ONo = 0, OPos = 0 WHERE BoxPNo = 91 AND BoxId = 1")
+                Sql("UPDATE tblParts SET Picture = 'Pictures/Default/Empty.png' WHERE PNo = 91")
             End Try
         End Using
     End Sub
@@ -383,6 +433,38 @@ Public Class OrderTests
         End Using
     End Sub
 
+    ''' <summary>The planned orders exported as XML and imported again, one position without resource and one step without error step.</summary>
+    <Fact>
+    Public Sub PlannedOrdersAreExportedAndImportedAsXmlWithEmptyFields()
+        Using W As New MainWindow
+            Dim ONo As Integer = PlanOrder(W, "ProdOrder", 10)
+            Sql("UPDATE tblOrderPos SET ResourceID = NULL WHERE ONo = " & ONo & " AND OPos = 2")
+            Sql("UPDATE tblStep SET ErrorStepNo = NULL WHERE ONo = " & ONo & " AND OPos = 1 AND StepNo = 10")
+            Dim Rows = Function(Where As String) String.Join(" ", {"tblOrderPos", "tblStep", "tblStepParameter"}.Select(Function(Table) Sql("SELECT ONo FROM " & Table & " WHERE " & Where).Rows.Count))
+            Dim Exported As String = Rows("ONo IN (SELECT ONo FROM tblOrder WHERE Enabled = False)")
+            W.OpenNode("PlanedOrders")
+            Dim FileName As String = Path.Combine(W.Folder, "OrderPos.xml")
+            Dim Imported As Integer() = W.Run(Function()
+                                                  Dim Planned As MES4.ShowPlanedOrders = MES4.My.MyProject.Forms.ShowPlanedOrders
+                                                  W.AnswerFileDialogs(FileName, Planned.sfdExport, Planned.ofdImport)
+                                                  Planned.sfdExport.FilterIndex = 1
+                                                  Planned.bttExport.PerformClick()
+                                                  Dim First As Integer = CInt(MES4.Main.dtConfigONo.Rows(0)("nextONo"))
+                                                  Planned.ofdImport.FilterIndex = 1
+                                                  Planned.bttImport.PerformClick()
+                                                  Return Enumerable.Range(First, CInt(MES4.Main.dtConfigONo.Rows(0)("nextONo")) - First).ToArray()
+                                              End Function)
+            Try
+                Assert.Equal(Exported, Rows("ONo IN (" & String.Join(", ", Imported) & ")"))
+                Assert.Empty(W.Boxes)
+            Finally
+                For Each Order As Integer In Imported.Concat({ONo})
+                    DeleteOrder(Order)
+                Next
+            End Try
+        End Using
+    End Sub
+
     <Fact>
     Public Sub DispositionMakesTheOrdersItsDemandNeeds()
         ' Housing covers (part 11, work plan 4) are kept at a safety stock of 2 by production orders.
@@ -398,6 +480,25 @@ Public Class OrderTests
             Assert.Empty(W.Boxes)
         End Using
         DeleteOrdersOf(4)
+    End Sub
+
+    <Fact>
+    Public Sub DispositionOrdersWholeLotsOfTheNeed()
+        ' A safety stock of 7 housing covers in lots of 5 takes two lots; then the 10 on order cover it (a need of -3).
+        DeleteOrdersOf(4)
+        Sql("UPDATE tblParts SET SafetyStock = 7, LotSize = 5 WHERE PNo = 11")
+        Try
+            Using W As New MainWindow
+                For Each Pass As Integer In {1, 2}
+                    W.Run(Sub() W.Form.DispositionToolStripMenuItem.PerformClick())
+                    Assert.Equal(10, Sql("SELECT ONo FROM tblOrderPos WHERE PNo = 11").Rows.Count)
+                Next
+                Assert.Empty(W.Boxes)
+            End Using
+        Finally
+            Sql("UPDATE tblParts SET SafetyStock = 2, LotSize = 1 WHERE PNo = 11")
+            DeleteOrdersOf(4)
+        End Try
     End Sub
 
     <Fact>
@@ -435,5 +536,48 @@ Public Class OrderTests
             ' The editor saves a rule of a work plan with part 0 (the work plan's part is made); the seed names the part.
             Sql("UPDATE tblAutomaticOrder SET PNo = 1 WHERE ID = 1")
         End Try
+    End Sub
+
+    ''' <summary>
+    ''' The task handling shows the error of a sub order step (operation 1010) that lacks its position parameter, and
+    ''' its pass goes on: a position that starts its run again (operation 1120) is put back on its first step.
+    ''' </summary>
+    <Fact>
+    Public Sub SubOrderStepWithoutItsPositionShowsTheErrorAndThePassGoesOn()
+        Dim ONo As Integer = NextONo()
+        Sql("INSERT INTO tblOrder (ONo, State, Enabled) VALUES (" & ONo & ", 1, True)")
+        Sql("INSERT INTO tblOrderPos (ONo, OPos, PlanedStart, WPNo, StepNo, State, ResourceID, OpNo) VALUES (" & ONo & ", 1, Now(), 90, 10, 1, 0, 1010), (" & ONo & ", 2, Now(), 90, 20, 1, 0, 1120)")
+        Sql("INSERT INTO tblStepParameter (WPNo, StepNo, ONo, OPos, ParameterNo, Parameter) VALUES (90, 10, " & ONo & ", 1, 1, 3), (90, 10, " & ONo & ", 1, 2, 0)")
+        Sql("INSERT INTO tblStep (WPNo, StepNo, ONo, OPos, OpNo, NextStepNo, FirstStep, ResourceID) VALUES (90, 10, " & ONo & ", 2, 100, 20, True, 2)")
+        Try
+            Using W As New MainWindow
+                WaitFor(Function() CInt(Sql("SELECT OpNo FROM tblOrderPos WHERE OPos = 2 AND ONo = " & ONo).Rows(0)("OpNo")) = 100, "the pass does not go on")
+                Assert.NotEmpty(W.Boxes)
+                ' Gone before Main closes, so that no later pass shows the error with no one to answer it.
+                DeleteOrder(ONo)
+            End Using
+        Finally
+            DeleteOrder(ONo)
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub GenericOrderEditorOpensTheBufferAndMessageFieldsOfTheTypeChosen()
+        ' Rule 1 is of type 1 (stock level: a buffer only); type 2 (request) takes a buffer and a message.
+        Using W As New MainWindow
+            Dim MessageOpen As Boolean() = W.Run(Function()
+                                                     W.Form.SetGenericOrdersToolStripMenuItem.PerformClick()
+                                                     Dim Editor As MES4.GenericOrders = MES4.My.MyProject.Forms.GenericOrders
+                                                     Editor.tvAutoOrders.SelectedNode = Editor.tvAutoOrders.Nodes("1").Nodes("1")
+                                                     Editor.bttEdit.PerformClick()
+                                                     Editor.cbType.SelectedValue = 2
+                                                     Dim Edited As Boolean = Editor.gpMessage.Enabled
+                                                     Editor.bttAddOrder.PerformClick()
+                                                     Editor.cbType.SelectedValue = 1
+                                                     Return {Edited, Editor.gpMessage.Enabled}
+                                                 End Function)
+            Assert.Equal({True, False}, MessageOpen)
+            Assert.Empty(W.Boxes)
+        End Using
     End Sub
 End Class

@@ -186,6 +186,24 @@ Public Class TelegramTests
         End Try
     End Sub
 
+    ''' <summary>Tools › Com.-Simulator sends a resource's text message (10/10) longer than its text parameter (80): cut to its 81 bytes.</summary>
+    <Fact>
+    Public Sub SimulatorCutsALongTextToItsParameterLength()
+        Dim Message As String = "Coolant low at the drilling station: refill the tank before the next order starts there."
+        Using W As New MainWindow
+            W.Run(Sub()
+                      W.Form.PLCSimToolStripMenuItem.PerformClick()
+                      Dim Simulator As MES4.PlcSim = MES4.My.MyProject.Forms.PlcSim
+                      Simulator.lvMessages.Items.Cast(Of ListViewItem).First(Function(i) i.Text = "10" AndAlso i.SubItems(1).Text = "10").Selected = True
+                      CType(Simulator.dgvSendData.DataSource, DataTable).Rows(0)("Parameter") = Message
+                      Simulator.bttSend.PerformClick()
+                  End Sub)
+            WaitFor(Function() MES4.Main.dtMessages.Select("Text = '" & Message.Substring(0, 81) & "'").Length > 0, "the text is not in the messages")
+            W.Run(Sub() MES4.My.MyProject.Forms.PlcSim.Close())
+            Assert.Empty(W.Boxes)
+        End Using
+    End Sub
+
     ''' <summary>Tools › Config SQL saves a telegram definition that has neither a query nor an answer parameter list.</summary>
     <Fact>
     Public Sub ConfigSqlSavesADefinitionWithoutParameterLists()
@@ -209,7 +227,10 @@ Public Class TelegramTests
         End Try
     End Sub
 
-    ''' <summary>Tools › Config SQL saves a parameter list without the parameter removed from its grid; the other stays.</summary>
+    ''' <summary>
+    ''' Tools › Config SQL saves a parameter list without the parameter removed from its grid; the other stays, under
+    ''' the list's new id 91. A new list 92 keeps the parameter whose list id its grid row leaves empty.
+    ''' </summary>
     <Fact>
     Public Sub ConfigSqlSavesAParameterListWithoutTheRemovedParameter()
         Sql("INSERT INTO tblSqlQueryParameterList (ParameterListId, ParameterListName) VALUES (90, 'Pallet')")
@@ -224,15 +245,20 @@ Public Class TelegramTests
                           ' The second row selected, then the Delete key.
                           Config.dgvParameters.Rows(1).Selected = True
                           GetType(DataGridView).GetMethod("ProcessDeleteKey", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(Config.dgvParameters, {Keys.Delete})
+                          Config.txtParId.Text = "91"
+                          Config.bttSaveParameter.PerformClick()
+                          Config.bttAddParList.PerformClick()
+                          Config.txtParId.Text = "92"
+                          CType(Config.dgvParameters.DataSource, DataTable).Rows.Add(1, DBNull.Value, "BoxID", 1, 0, 0, 0)
                           Config.bttSaveParameter.PerformClick()
                           Config.Close()
                       End Sub)
                 Assert.Empty(W.Boxes)
             End Using
-            Assert.Equal({"PalletID"}, Sql("SELECT ParameterName FROM tblSqlQueryParameter WHERE ParameterListId = 90").Rows.Cast(Of DataRow).Select(Function(r) CStr(r("ParameterName"))))
+            Assert.Equal({"91 PalletID", "92 BoxID"}, Sql("SELECT ParameterListId, ParameterName FROM tblSqlQueryParameter WHERE ParameterListId >= 90 ORDER BY ParameterListId").Rows.Cast(Of DataRow).Select(Function(r) r("ParameterListId") & " " & CStr(r("ParameterName"))))
         Finally
-            Sql("DELETE FROM tblSqlQueryParameter WHERE ParameterListId = 90")
-            Sql("DELETE FROM tblSqlQueryParameterList WHERE ParameterListId = 90")
+            Sql("DELETE FROM tblSqlQueryParameter WHERE ParameterListId >= 90")
+            Sql("DELETE FROM tblSqlQueryParameterList WHERE ParameterListId >= 90")
         End Try
     End Sub
 
@@ -338,6 +364,19 @@ Public Class TelegramTests
             Assert.NotEmpty(MES4.Main.dtMessages.Select("Text = 'Coolant low'"))
             ' The next telegram is read as one.
             Assert.Equal(10, Send(Client, 11, 1, New Dictionary(Of Integer, Integer) From {{ResourceID, 2}}).Length - 128)
+        End Using
+    End Sub
+
+    ''' <summary>
+    ''' Shunt requests (110/1) on the seed's topology, whose positions 1/1 and 2/1 link into each other: the shunt of
+    ''' the link out of the source, and 0 for a source outside that loop, which no link reaches.
+    ''' </summary>
+    <Fact>
+    Public Sub ShuntRequestIsAnsweredAlsoForASourceOutsideALoop()
+        Using W As New MainWindow, Client As TcpClient = Connect(W.Port1)
+            Dim Shunt = Function(Source As Byte, Target As Byte) BitConverter.ToInt16(Send(Client, 110, 1, New Dictionary(Of Integer, Integer), {Source, 0, 1, 0, Target, 0, 1, 0}), 128)
+            Assert.Equal(1S, Shunt(1, 2))
+            Assert.Equal(0S, Shunt(3, 1))
         End Using
     End Sub
 
