@@ -116,6 +116,19 @@ namespace NormeTra.Tests
         }
 
         [Fact]
+        public void EndpointSettingsWithoutCertificateStillGiveTheNoneEndpoint()
+        {
+            ConfigurationInMemory configuration = CreateServerConfiguration();
+            configuration.EndpointSettings = new EndpointSettings() { Endpoint = new[] { new NormeTra.UaSchema.EndpointConfiguration() { EndpointUrl = BaseAddress } } };
+            ApplicationInstance application = new ApplicationInstance();
+            application.SetApplicationSettings(configuration);
+
+            application.Start();
+
+            Assert.Equal(MessageSecurityMode.None, Assert.Single(application.Endpoints).SecurityMode);
+        }
+
+        [Fact]
         public void AutoCreatedCertificateIsLoadedOnNextStart()
         {
             ApplicationInstance first = new ApplicationInstance() { AutoCreateCertificate = true };

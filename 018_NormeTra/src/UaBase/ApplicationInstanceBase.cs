@@ -2325,7 +2325,7 @@ namespace NormeTra.UaBase
             {
                 // use the single Certificate element as default
                 endpoint.ApplicationCertificateSubjectName = applicationCertificateId.SubjectName;
-                endpoint.ApplicationCertificateThumbprint = ApplicationCertificate.Thumbprint;
+                endpoint.ApplicationCertificateThumbprint = ApplicationCertificate?.Thumbprint;
             }
 
             // find the certificate in the store.
