@@ -166,6 +166,25 @@ namespace NormeTra.Tests
         }
 
         [Fact]
+        public void LocalhostInCommonNameAndDomainFindsTheCertificateOfTheHost()
+        {
+            string host = Dns.GetHostName();
+            ConfigurationInMemory configuration = CreateServerConfiguration();
+            configuration.ApplicationCertificate.SubjectName = "CN=TestServer@" + host + "/O=NormeTra/DC=" + host;
+            ApplicationInstance first = new ApplicationInstance() { AutoCreateCertificate = true };
+            first.SetApplicationSettings(configuration);
+            first.Start();
+
+            configuration = CreateServerConfiguration();
+            configuration.ApplicationCertificate.SubjectName = "CN=TestServer@localhost/O=NormeTra/DC=localhost";
+            ApplicationInstance second = new ApplicationInstance();
+            second.SetApplicationSettings(configuration);
+            second.Start();
+
+            Assert.Equal(first.ApplicationCertificate.Thumbprint, second.ApplicationCertificate?.Thumbprint);
+        }
+
+        [Fact]
         public void UntrustedCertificateIsRejectedUntilAcceptedAndPersisted()
         {
             ApplicationInstance server = StartWithCertificate("pki");

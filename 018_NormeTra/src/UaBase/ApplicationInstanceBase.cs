@@ -2016,7 +2016,7 @@ namespace NormeTra.UaBase
                             // check for localhost in DC field (unallowed since 1.05.00.184)
                             if (subjectName.Contains("@localhost"))
                             {
-                                certificateIdentifier.SubjectName = subjectName.Replace("@localhost", "@" + hostName);
+                                certificateIdentifier.SubjectName = certificateIdentifier.SubjectName.Replace("@localhost", "@" + hostName);
                             }
                         }
 
