@@ -330,6 +330,22 @@ namespace MelbeFen.Tests
         }
 
         [Fact]
+        public void RestoringDefaultsTellsTheViewTheImagesAreGone()
+        {
+            string logo = Path.Combine(Folder("logos"), "left.png");
+            using (var bitmap = new Bitmap(4, 4)) bitmap.Save(logo, ImageFormat.Png);
+            var vm = new LogoSettingsViewModel(Dialog) { InsertLogo = true, LeftLogo = true };
+            Messenger.Default.Send(new NotificationMessage<OpenFolderMessage>(new OpenFolderMessage(logo), string.Empty), "OpenLeftLogoFile");
+            string shown = null;
+            vm.PropertyChanged += (sender, e) => { if (e.PropertyName == "ImageForLeft") shown = vm.ImageForLeft; };
+            Dialog.Answer = true;
+
+            vm.DefaultSettingsCommand.Execute(null);
+
+            Assert.Equal(string.Empty, shown);
+        }
+
+        [Fact]
         public void OkRefusesALogoWithoutPositionOrAFileThatIsNoImage()
         {
             var vm = new LogoSettingsViewModel(Dialog) { InsertLogo = true };

@@ -1071,17 +1071,17 @@ namespace MelbeFen.ToolbarView.ViewModel
                 RaisePropertyChanged("CenterLogo");
                 LogoSettings.IsLogoAlignmentRight = false;
                 RaisePropertyChanged("RightLogo");
+                // The backing fields are set directly so the setters do not try to load an empty
+                // path as an image.
+                leftpath = string.Empty;
+                centerpath = string.Empty;
+                rightpath = string.Empty;
                 LogoSettings.LeftLogoPath = string.Empty;
                 RaisePropertyChanged("ImageForLeft");
                 LogoSettings.CenterLogoPath = string.Empty;
                 RaisePropertyChanged("ImageForCenter");
                 LogoSettings.RightLogoPath = string.Empty;
                 RaisePropertyChanged("ImageForRight");
-                // The backing fields are set directly so the setters do not try to load an empty
-                // path as an image.
-                leftpath = string.Empty;
-                centerpath = string.Empty;
-                rightpath = string.Empty;
 
                 // The invalid flags go back to their starting value of true, matching a position
                 // with no image.
