@@ -350,7 +350,7 @@ Public Class ShowOperations
         lvParameter.Items.Clear()
     End Sub
     Private Sub bttDelOperation_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles bttDelOperation.Click
-        If tvOperations.SelectedNode.Parent IsNot Nothing Then
+        If tvOperations.SelectedNode IsNot Nothing AndAlso tvOperations.SelectedNode.Parent IsNot Nothing Then
             Dim OpNo As Integer = tvOperations.SelectedNode.Name
             ' The default button is No, so pressing Enter does not delete.
             If MessageBox.Show("Do you realy want to delete Operation Number " & OpNo & "? " & vbCrLf & "Be sure that you have checked all connected resources and workplans!", "Delete Operation", MessageBoxButtons.YesNo, MessageBoxIcon.Exclamation, MessageBoxDefaultButton.Button2) = System.Windows.Forms.DialogResult.Yes Then

@@ -52,6 +52,22 @@ Public Class WorkplanTests
     End Sub
 
     <Fact>
+    Public Sub DeletingAfterAddWithNoOperationChosenDeletesNothing()
+        Using W As New MainWindow
+            W.OpenNode("Operations")
+            W.Run(Sub()
+                      Dim Operations As MES4.ShowOperations = MES4.My.MyProject.Forms.ShowOperations
+                      Operations.tvOperations.SelectedNode = Operations.tvOperations.Nodes("1").Nodes("510")
+                      ' Add clears the selection, so Delete has no operation to delete.
+                      Operations.bttAddOperation.PerformClick()
+                      Operations.bttDelOperation.PerformClick()
+                  End Sub)
+            Assert.Empty(W.Boxes)
+        End Using
+        Assert.Equal(1, Sql("SELECT OpNo FROM tblOperation WHERE OpNo = 510").Rows.Count)
+    End Sub
+
+    <Fact>
     Public Sub ParameterAndResourceOperationOkReadClearedNumbersAsZero()
         Using W As New MainWindow
             ' The parameter's high limit and value cleared, its low limit typed with Shift held on the last digit;
