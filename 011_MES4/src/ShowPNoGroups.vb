@@ -47,7 +47,7 @@ Public Class ShowPNoGroups
         Try
             Select Case ActualUserRights
                 Case 2, 3
-                    bttEdit.Enabled = True
+                    bttEdit.Enabled = lvGroups.SelectedItems.Count > 0
                     bttDelPart.Enabled = True
             End Select
             ' Save writes the grid to the group last edited or added, so it closes when another group is shown.

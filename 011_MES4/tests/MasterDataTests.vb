@@ -315,6 +315,23 @@ Public Class MasterDataTests
     End Sub
 
     <Fact>
+    Public Sub PartGroupEditClosesWhenTheSelectionIsCleared()
+        Using W As New MainWindow
+            W.Run(Sub() W.Form.tvMainMenu.Nodes.Find("Parts", True)(0).Parent.Expand())
+            W.OpenNode("PNoGroups")
+            Dim Editable As Boolean = W.Run(Function()
+                                                Dim Groups As MES4.ShowPNoGroups = MES4.My.MyProject.Forms.ShowPNoGroups
+                                                Groups.lvGroups.Items(0).Selected = True
+                                                Groups.lvGroups.SelectedItems.Clear()
+                                                Groups.bttEdit.PerformClick()
+                                                Return Groups.bttEdit.Enabled
+                                            End Function)
+            Assert.False(Editable)
+            Assert.Empty(W.Boxes)
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub GroupDialogTakesTheIdOfANewGroup()
         Using W As New MainWindow
             Dim Taken As Object() = W.Run(Function()
