@@ -142,7 +142,8 @@ Public Class ShowBuffer
     '----------------------------------------------------------------------------------------
     Public Sub autoReload()
         ' Runs only when Main.bDbChangeBuffer is set. After the reload, the selection and scroll
-        ' position are put back by row index, not by BufPos, and the flag is reset.
+        ' position are put back by row index, not by BufPos, where that row is still there, and the
+        ' flag is reset.
         If Main.bDbChangeBuffer Then
             Dim arrSelRows As New ArrayList
             Dim arrSelRowsCount As Integer
@@ -157,9 +158,9 @@ Public Class ShowBuffer
 
             arrSelRowsCount = arrSelRows.Count
             For i As Integer = 0 To arrSelRowsCount - 1
-                dgvBuffer.Rows(arrSelRows(i)).Selected = True
+                If arrSelRows(i) < dgvBuffer.RowCount Then dgvBuffer.Rows(arrSelRows(i)).Selected = True
             Next
-            dgvBuffer.FirstDisplayedScrollingRowIndex = firstViewRow
+            If firstViewRow >= 0 And firstViewRow < dgvBuffer.RowCount Then dgvBuffer.FirstDisplayedScrollingRowIndex = firstViewRow
             Main.bDbChangeBuffer = False
         End If
     End Sub

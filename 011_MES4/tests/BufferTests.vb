@@ -114,6 +114,34 @@ Public Class BufferTests
     End Sub
 
     <Fact>
+    Public Sub BufferViewReloadsWhenPositionsAreGone()
+        For Each Position As Integer In {2, 3}
+            Sql("INSERT INTO tblBufferPos (ResourceId, BufNo, BufPos, PNo, ONo, OPos, PalletID, BoxID, Type, Zone, PNoGroup, Booked) VALUES (2, 1, " & Position & ", 0, 0, 0, 0, 0, 0, 0, 0, False)")
+        Next
+        Try
+            Using W As New MainWindow
+                W.OpenNode("Buffers")
+                Dim Buffers As MES4.ShowBuffer = W.Run(Function() MES4.My.MyProject.Forms.ShowBuffer)
+                W.Run(Sub()
+                          Buffers.tvBuffers.SelectedNode = Buffers.tvBuffers.Nodes("2").Nodes("1")
+                          Buffers.dgvBuffer.Rows(2).Selected = True
+                      End Sub)
+                ' Another client removed the last two positions; Main's refresh reloads the view.
+                Sql("DELETE FROM tblBufferPos WHERE ResourceId = 2 AND BufNo = 1 AND BufPos > 1")
+                Dim Shown As Object() = W.Run(Function()
+                                                  W.Form.bDbChangeBuffer = True
+                                                  Buffers.autoReload()
+                                                  Return New Object() {Buffers.dgvBuffer.RowCount, W.Form.bDbChangeBuffer}
+                                              End Function)
+                Assert.Equal(New Object() {1, False}, Shown)
+                Assert.Empty(W.Boxes)
+            End Using
+        Finally
+            Sql("DELETE FROM tblBufferPos WHERE ResourceId = 2 AND BufNo = 1 AND BufPos > 1")
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub FillWorksOnABoxThatShowsNoPositions()
         ' Box 2 of box type 91 has no positions, so its positions grid stays empty.
         Sql("INSERT INTO tblBox (BoxPNo, BoxID, ONo, OPos) VALUES (91, 2, 0, 0)")
