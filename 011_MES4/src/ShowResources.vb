@@ -477,17 +477,17 @@ Public Class ShowResources
             Dim picGrey As Image
             ' These paths are relative, so they resolve against the current directory.
             ' Image.FromFile throws if the file is missing.
-            picGrey = Image.FromFile("Pictures" & "\Default\grey.png")
+            picGrey = Image.FromFile("Pictures" & "/Default/grey.png")
 
             Dim picRed As Image
-            picRed = Image.FromFile("Pictures" & "\Default\red.png")
+            picRed = Image.FromFile("Pictures" & "/Default/red.png")
 
             Dim picLand As Image
             ' A picture that cannot be loaded is replaced by Empty.png.
             Try
                 picLand = Image.FromFile(txtPicture.Text)
             Catch ex As Exception
-                picLand = Image.FromFile("Pictures" & "\Default\Empty.png")
+                picLand = Image.FromFile("Pictures" & "/Default/Empty.png")
             End Try
 
             Dim t As New Tools

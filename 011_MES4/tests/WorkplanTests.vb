@@ -114,6 +114,36 @@ Public Class WorkplanTests
     End Sub
 
     <Fact>
+    Public Sub NewResourceIsSavedWithItsOperation()
+        Try
+            Using W As New MainWindow
+                W.Dialog = Sub(F)
+                               Dim Operation As MES4.SetupResOp = CType(F, MES4.SetupResOp)
+                               Operation.txtElectricEnergy.Text = "3"
+                               Operation.txtCompressedAir.Text = "4"
+                               Operation.bttOk.PerformClick()
+                           End Sub
+                W.OpenNode("Resources")
+                Dim Shown As String = W.Run(Function()
+                                                Dim Resources As MES4.ShowResources = MES4.My.MyProject.Forms.ShowResources
+                                                Resources.bttAddResource.PerformClick()
+                                                Resources.txtResourceId.Text = "9041"
+                                                Resources.txtResourceName.Text = "Test cell"
+                                                Resources.bttAddOperation.PerformClick()
+                                                Resources.bttSave.PerformClick()
+                                                Return Resources.tvRescource.SelectedNode.Name
+                                            End Function)
+                Assert.Equal("9041", Shown)
+                Assert.Empty(W.Boxes)
+            End Using
+        Finally
+            Sql("DELETE FROM tblResourceOperation WHERE ResourceID = 9041")
+            Sql("DELETE FROM tblTopology WHERE SourceId = 9041")
+            Sql("DELETE FROM tblResource WHERE ResourceID = 9041")
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub WorkplanWithoutTypeIsNotSaved()
         Sql("INSERT INTO tblWorkPlanDef (WPNo, Description, Type, Short, PictureNo, PNo) VALUES (9039, 'Test plan', 1, 'Test', 0, 0)")
         Sql("INSERT INTO tblStepDef (WPNo, StepNo, Description, OpNo, NextStepNo, FirstStep, ErrorStepNo, NewPNo, OpNoType, ResourceID, TransportTime, ErrorStep) VALUES (9039, 10, 'Drill', 510, 0, True, 0, 0, 1, 2, 0, False)")
