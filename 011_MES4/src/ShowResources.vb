@@ -444,7 +444,7 @@ Public Class ShowResources
 
 
             For Each Item As ListViewItem In lvOperations.Items
-                dbCommand.SqlCommand("INSERT INTO tblResourceOperation(ResourceID, OpNo, WorkingTime, OffsetTime) VALUES(" & iResourceId & ", " & CInt(Item.Text) & ", " & CInt(Item.SubItems(2).Text) & ", " & CInt(Item.SubItems(3).Text) & ")")
+                dbCommand.SqlCommand("INSERT INTO tblResourceOperation(ResourceID, OpNo, WorkingTime, OffsetTime, ElectricEnergy, CompressedAir) VALUES(" & iResourceId & ", " & CInt(Item.Text) & ", " & CInt(Item.SubItems(2).Text) & ", " & CInt(Item.SubItems(3).Text) & ", " & CInt(Item.SubItems(4).Text) & ", " & CInt(Item.SubItems(5).Text) & ")")
             Next
 
             'Save Topology

@@ -114,7 +114,7 @@ Public Class WorkplanTests
     End Sub
 
     <Fact>
-    Public Sub NewResourceIsSavedWithItsOperation()
+    Public Sub NewResourceIsSavedWithTheEnergyAndAirOfItsOperation()
         Try
             Using W As New MainWindow
                 W.Dialog = Sub(F)
@@ -136,6 +136,8 @@ Public Class WorkplanTests
                 Assert.Equal("9041", Shown)
                 Assert.Empty(W.Boxes)
             End Using
+            Dim Stored As DataRow = Sql("SELECT ElectricEnergy, CompressedAir FROM tblResourceOperation WHERE ResourceID = 9041").Rows(0)
+            Assert.Equal("3/4", Stored("ElectricEnergy") & "/" & Stored("CompressedAir"))
         Finally
             Sql("DELETE FROM tblResourceOperation WHERE ResourceID = 9041")
             Sql("DELETE FROM tblTopology WHERE SourceId = 9041")
