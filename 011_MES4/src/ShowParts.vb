@@ -363,6 +363,14 @@ Public Class ShowParts
     End Sub
 
     Private Sub bttAddPart_Click(sender As System.Object, e As System.EventArgs) Handles bttAddPart.Click
+        ' A new part starts in no group, without MRP and with zero stock values, not with those of
+        ' the part shown before.
+        For Each grpRow As DataGridViewRow In dgvGroups.Rows
+            grpRow.Cells(2).Value = False
+        Next
+        cbDispositionType.SelectedValue = 0
+        txtSafetyStock.Text = "0"
+        txtMinLotSize.Text = "0"
         ' A type node gives the type, a part node gives its parent's type, and anything else falls
         ' back to the first type (Mono's tree selects no node of its own).
         If tvParts.SelectedNode IsNot Nothing AndAlso tvParts.SelectedNode.Name <> "" Then

@@ -49,6 +49,31 @@ Public Class MasterDataTests
     End Sub
 
     <Fact>
+    Public Sub NewPartTakesNoGroupsOrStockValuesOfThePartShownBefore()
+        Dim PNo As Integer = CInt(Sql("SELECT Max(PNo) AS LastPNo FROM tblParts").Rows(0)("LastPNo")) + 1
+        Try
+            Using W As New MainWindow
+                W.OpenNode("Parts")
+                W.Run(Sub()
+                          Dim Parts As MES4.ShowParts = MES4.My.MyProject.Forms.ShowParts
+                          ' Part 1 is in group 1, with MRP type 1, safety stock 2 and lot size 1.
+                          Parts.tvParts.SelectedNode = Parts.tvParts.Nodes("0").Nodes("1")
+                          Parts.bttAddPart.PerformClick()
+                          Parts.txtPNo.Text = CStr(PNo)
+                          Parts.txtDescription.Text = "Cover blank"
+                          Parts.bttSave.PerformClick()
+                      End Sub)
+                Assert.Empty(W.Boxes)
+            End Using
+            Dim Part As DataRow = Sql("SELECT MrpType, SafetyStock, LotSize FROM tblParts WHERE PNo = " & PNo).Rows(0)
+            Assert.Equal("0/0/0/0", Part("MrpType") & "/" & Part("SafetyStock") & "/" & Part("LotSize") & "/" & Sql("SELECT Id FROM tblPNoGroup WHERE PNo = " & PNo).Rows.Count)
+        Finally
+            Sql("DELETE FROM tblPNoGroup WHERE PNo = " & PNo)
+            Sql("DELETE FROM tblParts WHERE PNo = " & PNo)
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub PartsShowTheBillOfMaterialsOfTheirWorkPlan()
         Dim PNo As Integer = CInt(Sql("SELECT Max(PNo) AS LastPNo FROM tblParts").Rows(0)("LastPNo")) + 1
         ' Work plan 1 takes a housing blank (part 1) at its drilling step; a second part is made by it.
