@@ -154,7 +154,8 @@ Public Class ShowBuffer
             Next
             firstViewRow = dgvBuffer.FirstDisplayedScrollingRowIndex
 
-            LoadData()
+            ' With no buffer or resource chosen yet there is nothing to reload.
+            If tvBuffers.SelectedNode IsNot Nothing Then LoadData()
 
             arrSelRowsCount = arrSelRows.Count
             For i As Integer = 0 To arrSelRowsCount - 1

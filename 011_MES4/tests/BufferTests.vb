@@ -142,6 +142,21 @@ Public Class BufferTests
     End Sub
 
     <Fact>
+    Public Sub BufferViewWithNothingChosenLetsTheNextReloadStart()
+        Using W As New MainWindow
+            W.OpenNode("Buffers")
+            Dim Waiting As Boolean = W.Run(Function()
+                                               W.Form.bDbChangeBuffer = True
+                                               MES4.My.MyProject.Forms.ShowBuffer.autoReload()
+                                               Return W.Form.bDbChangeBuffer
+                                           End Function)
+            ' Main starts the next reload only once this one has cleared the flag.
+            Assert.False(Waiting)
+            Assert.Empty(W.Boxes)
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub FillWorksOnABoxThatShowsNoPositions()
         ' Box 2 of box type 91 has no positions, so its positions grid stays empty.
         Sql("INSERT INTO tblBox (BoxPNo, BoxID, ONo, OPos) VALUES (91, 2, 0, 0)")
