@@ -503,6 +503,9 @@ Partial Public Class Fifo
                         bRefreshUI = False
                     End If
                 Else
+                    SyncLock Main.qMessages
+                        Main.qMessages.Dequeue()
+                    End SyncLock
                     MsgBox("Error in Fifo")
                 End If
 

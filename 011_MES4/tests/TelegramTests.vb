@@ -367,6 +367,16 @@ Public Class TelegramTests
         End Using
     End Sub
 
+    ''' <summary>A telegram queued without the address of its station is dropped with a box, and the next one is answered.</summary>
+    <Fact>
+    Public Sub TelegramWithoutAddressIsDroppedAndTheNextIsAnswered()
+        Using W As New MainWindow, Client As TcpClient = Connect(W.Port1)
+            W.Form.DataReceived(W.Form, EventArgs.Empty, New MES4.Main.TcpIpStream With {.Header = New Byte(127) {}})
+            Assert.Equal(10, Send(Client, 11, 1, New Dictionary(Of Integer, Integer) From {{ResourceID, 2}}).Length - 128)
+            Assert.Equal({"Error in Fifo"}, W.Boxes)
+        End Using
+    End Sub
+
     ''' <summary>
     ''' Shunt requests (110/1) on the seed's topology, whose positions 1/1 and 2/1 link into each other: the shunt of
     ''' the link out of the source, and 0 for a source outside that loop, which no link reaches.
