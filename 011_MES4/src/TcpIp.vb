@@ -124,6 +124,7 @@ Public Class TcpIp
 
 
         Catch ex As Exception
+            MessageBox.Show(ex.Message)
         End Try
 
         TcpServergestartet = False

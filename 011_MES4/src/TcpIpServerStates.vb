@@ -171,6 +171,7 @@ Public Class TcpIpServerStates
 
             End While
         Catch ex As Exception
+            MessageBox.Show(ex.Message)
         End Try
 
         TcpServergestartet = False

@@ -390,6 +390,16 @@ Public Class TelegramTests
         End Using
     End Sub
 
+    ''' <summary>A telegram server started on a port that is already in use says so in a box.</summary>
+    <Fact>
+    Public Sub ServerOnAPortInUseSaysSo()
+        Using W As New MainWindow
+            Dim Server As New MES4.TcpIp
+            Server.StartTcpServer(1, W.Port1)
+            WaitFor(Function() W.Boxes.Count = 1, "no box")
+        End Using
+    End Sub
+
     <Fact>
     Public Sub MachineStatePacketWritesTheMachineReport()
         Using W As New MainWindow, Client As TcpClient = Connect(W.Port2)
