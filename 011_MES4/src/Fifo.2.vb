@@ -154,6 +154,7 @@ Partial Public Class Fifo
                                     Catch ex As Exception
                                         MsgBox("Error beim Senden der SQL Abfrage hier muss noch ein ruecksendestring an PLC definiert werden")
                                     End Try
+                                    If dt Is Nothing Then Throw New DataException("SQL statement of MClass " & iClass & " MNo " & iMNo & " failed")
                                     If (sstmt.ToLower().Contains("select") = False) Or (sstmt.ToLower().Contains("insert") = True) Then
                                         bRefreshUI = True
                                     End If

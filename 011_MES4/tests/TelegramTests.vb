@@ -71,6 +71,19 @@ Public Class TelegramTests
         End Using
     End Sub
 
+    ''' <summary>A telegram whose definition's SQL fails in the database (a column that tblResource lacks) gets error state 1.</summary>
+    <Fact>
+    Public Sub TelegramWhoseSqlFailsGetsErrorState1()
+        Sql("INSERT INTO tblSqlQuery (MClass, MNo, Short, Description, SqlString, AnswerParameterList, QueryParameterList, MaxRecords) VALUES (2, 11, 'ResourceNote', 'Note of a resource', 'SELECT Note FROM tblResource WHERE ResourceID = #ResourceID', 0, 0, 0)")
+        Try
+            Using W As New MainWindow, Client As TcpClient = Connect(W.Port1)
+                Assert.Equal(1S, BitConverter.ToInt16(Send(Client, 2, 11, New Dictionary(Of Integer, Integer) From {{ResourceID, 2}}), 10))
+            End Using
+        Finally
+            Sql("DELETE FROM tblSqlQuery WHERE MClass = 2 AND MNo = 11")
+        End Try
+    End Sub
+
     <Fact>
     Public Sub StepStartAndEndMoveThePositionAndTheLastEndFinishesTheOrder()
         Using W As New MainWindow, Client As TcpClient = Connect(W.Port1)
