@@ -59,7 +59,7 @@ Partial Public Class Fifo
         End Try
         Return ReturnResult
     End Function
-    Private Function SearchTopologieToAgvDocking(ByVal TargetResourceId As Integer, ByVal dtPosibleDockings As DataTable, Optional ByVal TargetPosition As Integer = 1) As TargetAGVTopologie
+    Private Function SearchTopologieToAgvDocking(ByVal TargetResourceId As Integer, ByVal dtPosibleDockings As DataTable, Optional ByVal TargetPosition As Integer = 1, Optional ByVal bSearchStart As Boolean = True) As TargetAGVTopologie
         Dim ReturnResult As New TargetAGVTopologie
         Dim bTargetFound As Boolean = False
         Dim dtUpper As DataTable = Nothing
@@ -111,7 +111,7 @@ Partial Public Class Fifo
             If Not bTargetFound Then
                 For Each UpperRow As DataRow In dtUpper.Rows
                     Dim ActCheckResourceId As Integer = CInt(UpperRow.Item("SourceId"))
-                    Dim tmp As TargetAGVTopologie = SearchTopologieToAgvDocking(CInt(UpperRow.Item("SourceId")), dtPosibleDockings, CInt(UpperRow.Item("SourcePositionId")))
+                    Dim tmp As TargetAGVTopologie = SearchTopologieToAgvDocking(CInt(UpperRow.Item("SourceId")), dtPosibleDockings, CInt(UpperRow.Item("SourcePositionId")), False)
                     If tmp.bTargetFound Then
                         bTargetFound = True
                         ReturnResult.bTargetFound = True
@@ -125,9 +125,9 @@ Partial Public Class Fifo
                 Next
 
             End If
-        Else
-            ' When nothing feeds this target, a message box is shown and the result is
-            ' returned unfound.
+        ElseIf bSearchStart Then
+            ' When nothing feeds the target the search started at, a message box is shown. Either
+            ' way the result is returned unfound.
             MsgBox("Error")
         End If
 

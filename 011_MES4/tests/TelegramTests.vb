@@ -403,6 +403,30 @@ Public Class TelegramTests
         End Using
     End Sub
 
+    ''' <summary>
+    ''' AGV transport request (200/21) for a part on the AGV (buffer type 10) whose next station 93 only station 92
+    ''' feeds, which nothing feeds: the docking search ends there unfound (target 0), without a box.
+    ''' </summary>
+    <Fact>
+    Public Sub AgvDockingSearchEndsWithoutABoxWhereNothingFeeds()
+        Sql("INSERT INTO tblBuffer (ResourceId, BufNo, Description, Type, BeltNo) VALUES (91, 1, 'AGV', 10, 0)")
+        Sql("INSERT INTO tblBufferPos (ResourceId, BufNo, BufPos, PNo, ONo, OPos, [TimeStamp]) VALUES (91, 1, 1, 10, 990, 1, Now())")
+        Sql("INSERT INTO tblOrderPos (ONo, OPos, ResourceID, PNo) VALUES (990, 1, 93, 10)")
+        Sql("INSERT INTO tblTopology (SourceId, TargetId, ShuntId, SourcePositionId, TargetPositionId) VALUES (92, 93, 1, 1, 1)")
+        Try
+            Using W As New MainWindow, Client As TcpClient = Connect(W.Port1)
+                Dim Answer As Byte() = Send(Client, 200, 21, New Dictionary(Of Integer, Integer) From {{MaxRecords, 1}})
+                Assert.Equal({91S, 0S}, {BitConverter.ToInt16(Answer, 128), BitConverter.ToInt16(Answer, 136)})
+                Assert.Empty(W.Boxes)
+            End Using
+        Finally
+            Sql("DELETE FROM tblTopology WHERE SourceId = 92")
+            Sql("DELETE FROM tblBufferPos WHERE ResourceId = 91")
+            Sql("DELETE FROM tblBuffer WHERE ResourceId = 91")
+            DeleteOrder(990)
+        End Try
+    End Sub
+
     ''' <summary>A telegram server started on a port that is already in use says so in a box.</summary>
     <Fact>
     Public Sub ServerOnAPortInUseSaysSo()
