@@ -299,12 +299,12 @@ Partial Public Class Fifo
                                                     Dim i As Integer = 0
                                                     Dim ParaName As String = dr_parameter(i).Item("ParameterName")
                                                     Dim k As Integer = 0
-                                                    Dim values As Byte() = BitConverter.GetBytes(CInt(dr_1.Item("Parameter")))
+                                                    Dim values As Byte() = BitConverter.GetBytes(CInt(dr2.Item("Parameter")))
                                                     If Main.bLogfile Then sendbackSpecial = sendbackSpecial & " | " & dr_parameter(i).Item("ParameterName").ToString & ": " & dr2.Item("Parameter")
                                                     k = k + 4
 
                                                     For j As Integer = 0 To 3
-                                                        list(k - 4 + j) = values(j)
+                                                        list(ListEnd - 3 + j) = values(j)
                                                     Next
 
                                                     ListEnd = ListEnd + 4

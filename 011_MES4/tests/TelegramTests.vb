@@ -321,7 +321,7 @@ Public Class TelegramTests
     ''' <summary>
     ''' The telegrams Fifo handles itself, each answered from its definition without error: a resource's message and
     ''' state, the AGV's transports, an order created unreleased that is then put on the drilling station's fifo,
-    ''' offered there as next order with its step parameter, moved to the store and back, taken off and aborted.
+    ''' offered there as next order with its step parameters, moved to the store and back, taken off and aborted.
     ''' </summary>
     <Fact>
     Public Sub TelegramsFifoHandlesItselfAreAnsweredAndMoveTheParts()
@@ -347,8 +347,9 @@ Public Class TelegramTests
             Dim Fifo As String = Buffer(2), Store As String = Buffer(1)
             Answered(151, 1, New Dictionary(Of Integer, Integer) From {{ResourceID, 2}, {BufNo, 1}, {Pno, 10}, {ONo, Order}, {OPos, 1}}, Nothing)
             Assert.Equal(Fifo & "," & Order, Buffer(2))
+            Sql("INSERT INTO tblStepParameter (WPNo, StepNo, ONo, OPos, ParameterNo, Parameter) VALUES (1, 20, " & Order & ", 1, 2, 7)") ' a second parameter of the step
             Dim [Next] As Byte() = Answered(100, 101, New Dictionary(Of Integer, Integer) From {{ResourceID, 2}, {BufNo, 1}, {TargetBufNo, 1}}, Nothing)
-            Assert.Equal({Order, 4}, {BitConverter.ToInt32([Next], ONo), [Next].Length - 128})
+            Assert.Equal({Order, 8, 0, 7}, {BitConverter.ToInt32([Next], ONo), [Next].Length - 128, BitConverter.ToInt32([Next], 128), BitConverter.ToInt32([Next], 132)})
 
             Dim Last As Short = CShort(Fifo.Split(","c).Length + 1)
             Answered(151, 5, New Dictionary(Of Integer, Integer), {2, 0, 1, 0, CByte(Last), 0, 1, 0, 1, 0, 3, 0}) ' fifo (2, 1, Last) to store (1, 1, 3)
