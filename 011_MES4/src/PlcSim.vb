@@ -191,7 +191,7 @@ Partial Public Class PlcSim
             Dim ID As Integer = prow.Item("ID")
             Dim TypeID As Integer = prow.Item("TypeID")
             Dim value() As Byte = Nothing
-            Dim stringValue As String = prow.Item("Value")
+            Dim stringValue As String = Val(prow.Item("Value").ToString)
 
             Select Case TypeID
                 Case 1 'Int16
@@ -217,7 +217,7 @@ Partial Public Class PlcSim
 
                 Dim value() As Byte = Nothing
 
-                value = BitConverter.GetBytes(CInt(CType(d_row.Item("Parameter"), String)))
+                value = BitConverter.GetBytes(CInt(Val(d_row.Item("Parameter").ToString)))
                 For i As Integer = 0 To value.Length - 1
                     Buffer(ByteCount + i) = value(i)
                 Next
@@ -236,7 +236,7 @@ Partial Public Class PlcSim
 
                 Select Case MessageType
                     Case 1 'Int16
-                        value = BitConverter.GetBytes(CType(stringValue, Int16))
+                        value = BitConverter.GetBytes(CType(Val(stringValue), Int16))
                         DataLength = DataLength + 2
 
                         For i As Integer = 0 To value.Length - 1
@@ -245,7 +245,7 @@ Partial Public Class PlcSim
                         ByteCount = ByteCount + value.Length
 
                     Case 2 'Int32
-                        value = BitConverter.GetBytes(CType(stringValue, Int32))
+                        value = BitConverter.GetBytes(CType(Val(stringValue), Int32))
                         DataLength = DataLength + 4
 
                         For i As Integer = 0 To value.Length - 1
@@ -469,12 +469,12 @@ Partial Public Class PlcSim
             Dim ONo As Integer
 
             ' IDs 8, 9 and 20 are sorted ascending, so they map in turn to ONo, OPos and StepNo.
-            ' All three rows must exist in dtParameter.
+            ' All three rows must exist in dtParameter; a cleared value counts as 0.
             Dim Values() As DataRow = dtParameter.Select("ID = 8 OR ID = 9 OR ID = 20", "ID ASC")
 
-            ONo = CInt(Values(0).Item("Value"))
-            OPos = CInt(Values(1).Item("Value"))
-            StepNo = CInt(Values(2).Item("Value"))
+            ONo = Val(Values(0).Item("Value").ToString)
+            OPos = Val(Values(1).Item("Value").ToString)
+            StepNo = Val(Values(2).Item("Value").ToString)
 
             ' Step parameters are loaded only when all three values are positive. Otherwise the
             ' previous dtSendData stays in place.

@@ -126,7 +126,7 @@ Public Class TelegramTests
         End Using
     End Sub
 
-    ''' <summary>Tools › Com.-Simulator sends an order telegram (101/2) with the header fields the handler reads.</summary>
+    ''' <summary>Tools › Com.-Simulator sends an order telegram (101/2) with the header fields the handler reads; the order number cleared (Ctrl+0) goes as 0.</summary>
     <Fact>
     Public Sub SimulatorOrderTelegramCreatesTheOrderOfItsQuantity()
         Using W As New MainWindow
@@ -139,6 +139,9 @@ Public Class TelegramTests
                                                      Case "#PNo" : Field.Cells("Value").Value = 10
                                                      Case "#WPNo" : Field.Cells("Value").Value = 1
                                                      Case "#Quantity" : Field.Cells("Value").Value = 2
+                                                     Case "#ONo"
+                                                         Simulator.dgvSendParameter.CurrentCell = Field.Cells("Value")
+                                                         GetType(DataGridView).GetMethod("ProcessZeroKey", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(Simulator.dgvSendParameter, {Keys.Control Or Keys.D0})
                                                  End Select
                                              Next
                                              Dim Number As Integer = CInt(MES4.Main.dtConfigONo.Rows(0)("nextONo"))
@@ -212,6 +215,27 @@ Public Class TelegramTests
                       Simulator.bttSend.PerformClick()
                   End Sub)
             WaitFor(Function() MES4.Main.dtMessages.Select("Text = '" & Message.Substring(0, 81) & "'").Length > 0, "the text is not in the messages")
+            W.Run(Sub() MES4.My.MyProject.Forms.PlcSim.Close())
+            Assert.Empty(W.Boxes)
+        End Using
+    End Sub
+
+    ''' <summary>Tools › Com.-Simulator sends a part report (2/1) whose error ID is left empty: as 0.</summary>
+    <Fact>
+    Public Sub SimulatorSendsAnEmptyDataValueAsZero()
+        Using W As New MainWindow
+            W.Run(Sub()
+                      W.Form.PLCSimToolStripMenuItem.PerformClick()
+                      Dim Simulator As MES4.PlcSim = MES4.My.MyProject.Forms.PlcSim
+                      Simulator.lvMessages.Items.Cast(Of ListViewItem).First(Function(i) i.Text = "2" AndAlso i.SubItems(1).Text = "1").Selected = True
+                      Simulator.dgvSendParameter.Rows.Cast(Of DataGridViewRow).First(Function(r) CStr(r.Cells("Parameter").Value) = "#PNo").Cells("Value").Value = 9099
+                      Simulator.bttSend.PerformClick()
+                  End Sub)
+            Try
+                WaitFor(Function() Sql("SELECT PNo FROM tblPartsReport WHERE PNo = 9099 AND ErrorID = 0").Rows.Count = 1, "the part report is not written")
+            Finally
+                Sql("DELETE FROM tblPartsReport WHERE PNo = 9099")
+            End Try
             W.Run(Sub() MES4.My.MyProject.Forms.PlcSim.Close())
             Assert.Empty(W.Boxes)
         End Using
