@@ -52,23 +52,29 @@ Public Class Options
         dsConfiguration.Tables("Config").Rows(0).Item("GenOrdersActive") = chkGenOrdersAct.Checked
         dsConfiguration.Tables("Config").Rows(0).Item("DeleteOrderFin") = chkDeleteFinOrders.Checked
         dsConfiguration.Tables("Config").Rows(0).Item("DeleteOrders") = chkDeleteOrders.Checked
-        ' CInt throws on non-numeric text, so then nothing below is stored and the file is not
-        ' written. The new interval applies at once; the other settings wait for the restart.
-        Main.tRefreshUi.Interval = CInt(txtRefreshTime.Text)
-        dsConfiguration.Tables("Config").Rows(0).Item("RefreshTime") = txtRefreshTime.Text
-        dsConfiguration.Tables("ConfigONo").Rows(0).Item("nextONo") = txtNextONo.Text
-        dsConfiguration.Tables("ConfigONo").Rows(0).Item("minONo") = txtMinONo.Text
-        dsConfiguration.Tables("ConfigONo").Rows(0).Item("maxONo") = txtMaxONo.Text
-        dsConfiguration.Tables("ConfigONo").Rows(0).Item("step") = txtStep.Text
-        dsConfiguration.Tables("Config").Rows(0).Item("Logfile") = cbLogfile.Checked
-        dsConfiguration.Tables("Config").Rows(0).Item("Clients1") = txtServer1Clients.Text
-        dsConfiguration.Tables("Config").Rows(0).Item("Port1") = txtServer1Port.Text
-        dsConfiguration.Tables("Config").Rows(0).Item("Clients2") = txtServer2Clients.Text
-        dsConfiguration.Tables("Config").Rows(0).Item("Port2") = txtServer2Port.Text
-        dsConfiguration.Tables("Config").Rows(0).Item("StartWindows") = txtPath.Text
-        dsConfiguration.Tables("Config").Rows(0).Item("dbPath") = txtPathDB.Text
-        dsConfiguration.Tables("Config").Rows(0).Item("RepairDatabase") = cbRepair.Checked
-        dsConfiguration.Tables("Config").Rows(0).Item("User") = cbUser.SelectedValue
+        ' CInt throws on non-numeric text and the timer refuses an interval below 1, so then the
+        ' message shows, nothing below is stored and the file is not written. The new interval
+        ' applies at once; the other settings wait for the restart.
+        Try
+            Main.tRefreshUi.Interval = CInt(txtRefreshTime.Text)
+            dsConfiguration.Tables("Config").Rows(0).Item("RefreshTime") = txtRefreshTime.Text
+            dsConfiguration.Tables("ConfigONo").Rows(0).Item("nextONo") = txtNextONo.Text
+            dsConfiguration.Tables("ConfigONo").Rows(0).Item("minONo") = txtMinONo.Text
+            dsConfiguration.Tables("ConfigONo").Rows(0).Item("maxONo") = txtMaxONo.Text
+            dsConfiguration.Tables("ConfigONo").Rows(0).Item("step") = txtStep.Text
+            dsConfiguration.Tables("Config").Rows(0).Item("Logfile") = cbLogfile.Checked
+            dsConfiguration.Tables("Config").Rows(0).Item("Clients1") = txtServer1Clients.Text
+            dsConfiguration.Tables("Config").Rows(0).Item("Port1") = txtServer1Port.Text
+            dsConfiguration.Tables("Config").Rows(0).Item("Clients2") = txtServer2Clients.Text
+            dsConfiguration.Tables("Config").Rows(0).Item("Port2") = txtServer2Port.Text
+            dsConfiguration.Tables("Config").Rows(0).Item("StartWindows") = txtPath.Text
+            dsConfiguration.Tables("Config").Rows(0).Item("dbPath") = txtPathDB.Text
+            dsConfiguration.Tables("Config").Rows(0).Item("RepairDatabase") = cbRepair.Checked
+            dsConfiguration.Tables("Config").Rows(0).Item("User") = cbUser.SelectedValue
+        Catch ex As Exception
+            MsgBox(ex.Message)
+            Exit Sub
+        End Try
         dsConfiguration.WriteXml("Configuration\Config.xml")
         MessageBox.Show("please restart the software")
         Close()

@@ -168,6 +168,9 @@ Public Class MasterDataTests
                                             Dim Settings As MES4.Options = MES4.My.MyProject.Forms.Options
                                             Dim User As Object = Settings.cbUser.SelectedValue
                                             Settings.cbUser.SelectedValue = 1
+                                            ' A cleared refresh time is refused with a message, the window stays.
+                                            Settings.txtRefreshTime.Text = ""
+                                            Settings.bttOk.PerformClick()
                                             Settings.txtRefreshTime.Text = "750"
                                             Settings.bttOk.PerformClick()
                                             Return User
@@ -175,7 +178,8 @@ Public Class MasterDataTests
             ' The start user of Config.xml (2) was shown.
             Assert.Equal(2, Shown)
             Assert.Equal(750, W.Run(Function() W.Form.tRefreshUi.Interval))
-            Assert.Equal({"please restart the software"}, W.Boxes)
+            Assert.Equal(2, W.Boxes.Count)
+            Assert.Equal("please restart the software", W.Boxes(1))
             Dim Config As New MES4.dsConfig
             Config.ReadXml("Configuration/Config.xml")
             Assert.Equal(1, CInt(Config.Tables("Config").Rows(0)("User")))
