@@ -6,7 +6,7 @@ Imports System.Text.RegularExpressions
 ''' </summary>
 Public Class ConfigSql
     Dim dtMessages As DataTable
-    Dim dtParameters As DataTable
+    Dim dtParameters As New DataTable
     ''' <summary>
     ''' 0 means "new list": bttSaveParameter then inserts instead of updating.
     ''' </summary>
@@ -350,63 +350,68 @@ Public Class ConfigSql
     Private Sub bttSaveParameter_Click(sender As Object, e As EventArgs) Handles bttSaveParameter.Click
         Dim pc As New DbCommand
         pc.Open()
-        If iParId = 0 Then
-            pc.SqlCommand("INSERT INTO tblSqlQueryParameterList(ParameterListId, ParameterListName) VALUES(" & CInt(txtParId.Text) & ", '" & txtParDescription.Text.Replace("'", "''") & "')")
+        Try
+            If iParId = 0 Then
+                If pc.SqlCommand("INSERT INTO tblSqlQueryParameterList(ParameterListId, ParameterListName) VALUES(" & CInt(txtParId.Text) & ", '" & txtParDescription.Text.Replace("'", "''") & "')") Is Nothing Then Throw New Exception("The parameter list could not be saved under id " & txtParId.Text & ".")
 
-            ' Each row is written under the list's id from txtParId, whatever its grid cell holds.
-            For Each dtRow As DataRow In dtParameters.Rows
-                pc.SqlCommand("INSERT INTO tblSqlQueryParameter(" & _
-                              "ParameterId, " & _
-                              "ParameterListId, " & _
-                              "ParameterName, " & _
-                              "Type, " & _
-                              "StringLength, " & _
-                              "CoDeSysV3_Address, " & _
-                              "Step7_Address" & _
-                              ") VALUES(" & _
-                              dtRow("ParameterId") & ", " & _
-                              CInt(txtParId.Text) & ", '" & _
-                              dtRow("ParameterName").ToString.Replace("'", "''") & "', " & _
-                              dtRow("Type") & ", " & _
-                              dtRow("StringLength") & ", " & _
-                              dtRow("CoDeSysV3_Address") & ", " & _
-                              dtRow("Step7_Address") & ")")
-            Next
+                ' Each row is written under the list's id from txtParId, whatever its grid cell holds.
+                For Each dtRow As DataRow In dtParameters.Rows
+                    pc.SqlCommand("INSERT INTO tblSqlQueryParameter(" & _
+                                  "ParameterId, " & _
+                                  "ParameterListId, " & _
+                                  "ParameterName, " & _
+                                  "Type, " & _
+                                  "StringLength, " & _
+                                  "CoDeSysV3_Address, " & _
+                                  "Step7_Address" & _
+                                  ") VALUES(" & _
+                                  dtRow("ParameterId") & ", " & _
+                                  CInt(txtParId.Text) & ", '" & _
+                                  dtRow("ParameterName").ToString.Replace("'", "''") & "', " & _
+                                  dtRow("Type") & ", " & _
+                                  dtRow("StringLength") & ", " & _
+                                  dtRow("CoDeSysV3_Address") & ", " & _
+                                  dtRow("Step7_Address") & ")")
+                Next
 
-        Else
-            ' The list row is renamed first. Its parameters are then deleted under the old id and
-            ' all grid rows are inserted under the new id, so the grid replaces the whole list.
-            pc.SqlCommand("UPDATE tblSqlQueryParameterList SET ParameterListId =" & _
-                         CInt(txtParId.Text) & ", ParameterListName='" & txtParDescription.Text.Replace("'", "''") & "' WHERE ParameterListId =" & iParId)
+            Else
+                ' The list row is renamed first (an id taken by another list stops the save here). Its
+                ' parameters are then deleted under the old id and all grid rows are inserted under the
+                ' new id, so the grid replaces the whole list.
+                If pc.SqlCommand("UPDATE tblSqlQueryParameterList SET ParameterListId =" & _
+                             CInt(txtParId.Text) & ", ParameterListName='" & txtParDescription.Text.Replace("'", "''") & "' WHERE ParameterListId =" & iParId) Is Nothing Then Throw New Exception("The parameter list could not be saved under id " & txtParId.Text & ".")
 
-            'Delete All
-            pc.SqlCommand("DELETE * FROM tblSqlQueryParameter WHERE ParameterListId=" & iParId)
+                'Delete All
+                pc.SqlCommand("DELETE * FROM tblSqlQueryParameter WHERE ParameterListId=" & iParId)
 
-            'Insert the new list
-            For Each dtRow As DataRow In dtParameters.Select()
-                pc.SqlCommand("INSERT INTO tblSqlQueryParameter(" & _
-                              "ParameterId, " & _
-                              "ParameterListId, " & _
-                              "ParameterName, " & _
-                              "Type, " & _
-                              "StringLength, " & _
-                              "CoDeSysV3_Address, " & _
-                              "Step7_Address" & _
-                              ") VALUES(" & _
-                              dtRow("ParameterId") & ", " & _
-                              CInt(txtParId.Text) & ", '" & _
-                              dtRow("ParameterName").ToString.Replace("'", "''") & "', " & _
-                              dtRow("Type") & ", " & _
-                              dtRow("StringLength") & ", " & _
-                              dtRow("CoDeSysV3_Address") & ", " & _
-                              dtRow("Step7_Address") & ")")
-            Next
+                'Insert the new list
+                For Each dtRow As DataRow In dtParameters.Select()
+                    pc.SqlCommand("INSERT INTO tblSqlQueryParameter(" & _
+                                  "ParameterId, " & _
+                                  "ParameterListId, " & _
+                                  "ParameterName, " & _
+                                  "Type, " & _
+                                  "StringLength, " & _
+                                  "CoDeSysV3_Address, " & _
+                                  "Step7_Address" & _
+                                  ") VALUES(" & _
+                                  dtRow("ParameterId") & ", " & _
+                                  CInt(txtParId.Text) & ", '" & _
+                                  dtRow("ParameterName").ToString.Replace("'", "''") & "', " & _
+                                  dtRow("Type") & ", " & _
+                                  dtRow("StringLength") & ", " & _
+                                  dtRow("CoDeSysV3_Address") & ", " & _
+                                  dtRow("Step7_Address") & ")")
+                Next
 
-        End If
-        ' The list is now addressed by the entered id, so a second save updates instead of
-        ' inserting.
-        iParId = txtParId.Text
-        LoadParameterList()
+            End If
+            ' The list is now addressed by the entered id, so a second save updates instead of
+            ' inserting.
+            iParId = txtParId.Text
+            LoadParameterList()
+        Catch ex As Exception
+            MsgBox(ex.Message)
+        End Try
         pc.Close()
         Main.TcpMessageHandling.InitFifoDB()      'reinitialize the fifo buffer (add new params or delete params
     End Sub

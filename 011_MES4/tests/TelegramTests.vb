@@ -300,6 +300,41 @@ Public Class TelegramTests
     End Sub
 
     ''' <summary>
+    ''' Tools › Config SQL: a new list 93 saved before any list was chosen (no grid) is saved without parameters; list 90
+    ''' saved under the taken id 93, then with its id cleared, is refused with a message, and both lists stay as they were.
+    ''' </summary>
+    <Fact>
+    Public Sub ConfigSqlRefusesAParameterListIdThatIsTakenOrEmpty()
+        Sql("INSERT INTO tblSqlQueryParameterList (ParameterListId, ParameterListName) VALUES (90, 'Pallet')")
+        Sql("INSERT INTO tblSqlQueryParameter (ParameterId, ParameterListId, ParameterName, Type, StringLength, CoDeSysV3_Address, Step7_Address) VALUES (1, 90, 'PalletID', 1, 0, 0, 0)")
+        Try
+            Using W As New MainWindow(3)
+                W.Run(Sub()
+                          W.Form.ConfigSQLToolStripMenuItem.PerformClick()
+                          Dim Config As MES4.ConfigSql = MES4.My.MyProject.Forms.ConfigSql
+                          Config.TabControl1.SelectedTab = Config.TabPage2
+                          Config.txtParId.Text = "93"
+                          Config.txtParDescription.Text = "Box"
+                          Config.bttSaveParameter.PerformClick()
+                          Config.lvParameters.Items.Cast(Of ListViewItem).First(Function(i) i.Text = "90").Selected = True
+                          Config.txtParId.Text = "93"
+                          Config.bttSaveParameter.PerformClick()
+                          Config.txtParId.Text = ""
+                          Config.bttSaveParameter.PerformClick()
+                          Config.Close()
+                      End Sub)
+                Assert.Equal(2, W.Boxes.Count)
+                Assert.Equal("The parameter list could not be saved under id 93.", W.Boxes(0))
+            End Using
+            Assert.Equal({"90 Pallet", "93 Box"}, Sql("SELECT ParameterListId, ParameterListName FROM tblSqlQueryParameterList WHERE ParameterListId >= 90 ORDER BY ParameterListId").Rows.Cast(Of DataRow).Select(Function(r) r("ParameterListId") & " " & CStr(r("ParameterListName"))))
+            Assert.Equal({"90 PalletID"}, Sql("SELECT ParameterListId, ParameterName FROM tblSqlQueryParameter WHERE ParameterListId >= 90").Rows.Cast(Of DataRow).Select(Function(r) r("ParameterListId") & " " & CStr(r("ParameterName"))))
+        Finally
+            Sql("DELETE FROM tblSqlQueryParameter WHERE ParameterListId >= 90")
+            Sql("DELETE FROM tblSqlQueryParameterList WHERE ParameterListId >= 90")
+        End Try
+    End Sub
+
+    ''' <summary>
     ''' A telegram definition whose SQL takes a text of the station (string list 4, quoted in the SQL): the text is
     ''' written as the station sent it, from a station with a little-endian controller and from one with a Siemens
     ''' controller (PLC type 2: header and data in S7 byte order, the text an S7 string of 80, its two length bytes first).
