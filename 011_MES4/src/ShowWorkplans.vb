@@ -580,13 +580,19 @@ Public Class ShowWorkplans
             End If
         Catch ex As Exception
         End Try
-        DbCmd.SqlCommand("INSERT INTO tblWorkPlanDef(WPNo, Description, Type, [Short], PictureNo, PNo) VALUES(" & txtWPNo.Text & ", '" & Replace(txtWpDescription.Text, "'", "''") & "', " & cbWpType.SelectedValue & ", '" & Replace(txtWpShort.Text, "'", "''") & "', " & 2 & ", " & WPPartNo & ")")
+        'ist die Nummer schon vergeben, wird nichts geschrieben
+        If DbCmd.SqlCommand("INSERT INTO tblWorkPlanDef(WPNo, Description, Type, [Short], PictureNo, PNo) VALUES(" & txtWPNo.Text & ", '" & Replace(txtWpDescription.Text, "'", "''") & "', " & cbWpType.SelectedValue & ", '" & Replace(txtWpShort.Text, "'", "''") & "', " & 2 & ", " & WPPartNo & ")") Is Nothing Then
+            DbCmd.Close()
+            MessageBox.Show("The work plan could not be saved under number " & WPNo & ".", "Error", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
+            Exit Sub
+        End If
 
         'Steps speicher
+        Dim NotSaved As String = ""
         For Each stepsrow As DataRow In dtActWpSteps.Rows
             Dim NewPartToCreate As Integer = 1 '0 nur Test gemacht (später False), 1 der zweite Teil von Test gemacht (später False), 2 Teil zur Montage erstmalig zu montieren( später true) , (neu 3 produkt wird repariert und später muss es reinmontiert werden)
             Try
-                DbCmd.SqlCommand("INSERT INTO tblStepDef(WPNo, StepNo,Description, OpNo, NextStepNo, FirstStep, ErrorStepNo, NewPNo, OpNoType, ResourceID, TransportTime, ErrorStep, SqlWrite) VALUES(" & txtWPNo.Text & ", " & stepsrow.Item("StepNo") & ", '" & Replace(stepsrow.Item("Description").ToString, "'", "''") & "', " & stepsrow.Item("OpNo") & ", " & stepsrow.Item("NextStepNo") & ", " & stepsrow.Item("FirstStep") & ", " & stepsrow.Item("ErrorStepNo") & ", " & stepsrow.Item("NewPNo") & ", " & NewPartToCreate & ", " & stepsrow.Item("ResourceID") & ", " & stepsrow.Item("TransportTime") & ", " & stepsrow.Item("ErrorStep") & ", '" & Replace(stepsrow.Item("SqlWrite").ToString, "'", "''") & "')")
+                If DbCmd.SqlCommand("INSERT INTO tblStepDef(WPNo, StepNo,Description, OpNo, NextStepNo, FirstStep, ErrorStepNo, NewPNo, OpNoType, ResourceID, TransportTime, ErrorStep, SqlWrite) VALUES(" & txtWPNo.Text & ", " & stepsrow.Item("StepNo") & ", '" & Replace(stepsrow.Item("Description").ToString, "'", "''") & "', " & stepsrow.Item("OpNo") & ", " & stepsrow.Item("NextStepNo") & ", " & stepsrow.Item("FirstStep") & ", " & stepsrow.Item("ErrorStepNo") & ", " & stepsrow.Item("NewPNo") & ", " & NewPartToCreate & ", " & stepsrow.Item("ResourceID") & ", " & stepsrow.Item("TransportTime") & ", " & stepsrow.Item("ErrorStep") & ", '" & Replace(stepsrow.Item("SqlWrite").ToString, "'", "''") & "')") Is Nothing Then NotSaved &= ", step " & stepsrow.Item("StepNo")
             Catch ex As Exception
 
             End Try
@@ -613,6 +619,13 @@ Public Class ShowWorkplans
         Next
 
         DbCmd.Close()
+
+        'was nicht gespeichert wurde, wird gemeldet; der Plan bleibt zum Ändern und erneuten Speichern offen
+        If NotSaved <> "" Then
+            OldWPNo = WPNo
+            MessageBox.Show("Not saved: " & Mid(NotSaved, 3) & ". Please change the work plan and save it again.", "Error", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
+            Exit Sub
+        End If
 
         DisbleEdit()
 

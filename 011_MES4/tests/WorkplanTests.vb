@@ -171,4 +171,41 @@ Public Class WorkplanTests
             Sql("DELETE FROM tblWorkPlanDef WHERE WPNo = 9039")
         End Try
     End Sub
+
+    ''' <summary>
+    ''' A new plan under the taken number 9078 is refused. In plan 9078 a step added with the number of another step is
+    ''' reported and the plan stays open; saved again under a free number, it is there.
+    ''' </summary>
+    <Fact>
+    Public Sub WorkplanStepNotSavedIsReported()
+        Sql("INSERT INTO tblWorkPlanDef (WPNo, Description, Type, Short, PictureNo, PNo) VALUES (9078, 'Test plan', 1, 'Test', 0, 0)")
+        Sql("INSERT INTO tblStepDef (WPNo, StepNo, Description, OpNo, NextStepNo, FirstStep, ErrorStepNo, NewPNo, OpNoType, ResourceID, TransportTime, ErrorStep) VALUES (9078, 10, 'Feed', 210, 20, True, 0, 0, 1, 1, 0, False), (9078, 20, 'Drill', 510, 0, False, 0, 0, 1, 2, 0, False)")
+        Try
+            Using W As New MainWindow
+                W.OpenNode("WorkPlans")
+                W.Run(Sub()
+                          Dim Plans As MES4.ShowWorkplans = MES4.My.MyProject.Forms.ShowWorkplans
+                          Plans.bttAddWorkplan.PerformClick()
+                          Plans.txtWPNo.Text = "9078"
+                          Plans.txtWpShort.Text = "New"
+                          CType(Plans.dgvSteps.DataSource, BindingSource).Current("NextStepNo") = 0
+                          Plans.bttSave.PerformClick()
+                          Plans.lvWorkplan.Items.Cast(Of ListViewItem).First(Function(i) i.Text = "9078").Selected = True
+                          Plans.bttEdit.PerformClick()
+                          Plans.bttAddStep.PerformClick()
+                          Dim Added As DataRowView = CType(Plans.dgvSteps.DataSource, BindingSource).Current
+                          Added("StepNo") = 20
+                          Added("NextStepNo") = 0
+                          Plans.bttSave.PerformClick()
+                          Added("StepNo") = 30
+                          Plans.bttSave.PerformClick()
+                      End Sub)
+                Assert.Equal({"The work plan could not be saved under number 9078.", "Not saved: step 20. Please change the work plan and save it again."}, W.Boxes)
+            End Using
+            Assert.Equal("Test plan 10 20 30", Sql("SELECT Description FROM tblWorkPlanDef WHERE WPNo = 9078").Rows(0)("Description") & " " & String.Join(" ", Sql("SELECT StepNo FROM tblStepDef WHERE WPNo = 9078 ORDER BY StepNo").Rows.Cast(Of DataRow).Select(Function(r) r("StepNo"))))
+        Finally
+            Sql("DELETE FROM tblStepDef WHERE WPNo = 9078")
+            Sql("DELETE FROM tblWorkPlanDef WHERE WPNo = 9078")
+        End Try
+    End Sub
 End Class
