@@ -612,7 +612,7 @@ Public Class ShowWorkplans
             End Try
 
             Try
-                DbCmd.SqlCommand("INSERT INTO tblStepParameterDef(WPNo, StepNo, ParameterNo, Parameter, ParameterType, QueryChooseParameter) VALUES(" & txtWPNo.Text & ", " & Parameterrow.Item("StepNo") & ", " & Parameterrow.Item("ParameterNo") & ", " & Parameterrow.Item("Parameter") & ", " & Parameterrow.Item("ParameterType") & ", '" & QueryString & "')")
+                If DbCmd.SqlCommand("INSERT INTO tblStepParameterDef(WPNo, StepNo, ParameterNo, Parameter, ParameterType, QueryChooseParameter) VALUES(" & txtWPNo.Text & ", " & Parameterrow.Item("StepNo") & ", " & Parameterrow.Item("ParameterNo") & ", " & Parameterrow.Item("Parameter") & ", " & Parameterrow.Item("ParameterType") & ", '" & QueryString & "')") Is Nothing Then NotSaved &= ", parameter " & Parameterrow.Item("ParameterNo") & " of step " & Parameterrow.Item("StepNo")
             Catch ex As Exception
             End Try
 

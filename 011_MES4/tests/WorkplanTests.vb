@@ -208,4 +208,31 @@ Public Class WorkplanTests
             Sql("DELETE FROM tblWorkPlanDef WHERE WPNo = 9078")
         End Try
     End Sub
+
+    ''' <summary>A parameter without value is reported and the plan stays open; saved again with a value, it is there.</summary>
+    <Fact>
+    Public Sub WorkplanParameterNotSavedIsReported()
+        Sql("INSERT INTO tblWorkPlanDef (WPNo, Description, Type, Short, PictureNo, PNo) VALUES (9093, 'Test plan', 1, 'Test', 0, 0)")
+        Sql("INSERT INTO tblStepDef (WPNo, StepNo, Description, OpNo, NextStepNo, FirstStep, ErrorStepNo, NewPNo, OpNoType, ResourceID, TransportTime, ErrorStep) VALUES (9093, 10, 'Drill', 510, 0, True, 0, 0, 1, 2, 0, False)")
+        Sql("INSERT INTO tblStepParameterDef (WPNo, StepNo, ParameterNo, Parameter, ParameterType) VALUES (9093, 10, 1, NULL, 2)")
+        Try
+            Using W As New MainWindow
+                W.OpenNode("WorkPlans")
+                W.Run(Sub()
+                          Dim Plans As MES4.ShowWorkplans = MES4.My.MyProject.Forms.ShowWorkplans
+                          Plans.lvWorkplan.Items.Cast(Of ListViewItem).First(Function(i) i.Text = "9093").Selected = True
+                          Plans.bttEdit.PerformClick()
+                          Plans.bttSave.PerformClick()
+                          CType(Plans.dgvParameter.DataSource, BindingSource).Current("Parameter") = 12
+                          Plans.bttSave.PerformClick()
+                      End Sub)
+                Assert.Equal({"Not saved: parameter 1 of step 10. Please change the work plan and save it again."}, W.Boxes)
+            End Using
+            Assert.Equal(12, Sql("SELECT Parameter FROM tblStepParameterDef WHERE WPNo = 9093 AND StepNo = 10 AND ParameterNo = 1").Rows(0)("Parameter"))
+        Finally
+            Sql("DELETE FROM tblStepParameterDef WHERE WPNo = 9093")
+            Sql("DELETE FROM tblStepDef WHERE WPNo = 9093")
+            Sql("DELETE FROM tblWorkPlanDef WHERE WPNo = 9093")
+        End Try
+    End Sub
 End Class
