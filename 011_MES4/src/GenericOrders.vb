@@ -199,8 +199,8 @@ Public Class GenericOrders
 
         ' Hier werden die aktuell gewählten Eigenschaften angezeigt
         txtDescription.Text = drRows(0)("Description")
-        ' A work plan takes precedence over a part. If both are 0, the create type and selection
-        ' are left unchanged. Setting the text first rebinds cbPNoWPNo, so SelectedValue is
+        ' A work plan takes precedence over a part. If both are 0, the placeholder work plan 0 is
+        ' selected. Setting the text first rebinds cbPNoWPNo, so SelectedValue is
         ' matched against the right list.
         If drRows(0)("WPNo") > 0 Then
             cbCreateType.Text = "work plan"
@@ -208,6 +208,9 @@ Public Class GenericOrders
         ElseIf drRows(0)("PNo") > 0 Then
             cbCreateType.Text = "part"
             cbPNoWPNo.SelectedValue = drRows(0)("PNo")
+        Else
+            cbCreateType.Text = "work plan"
+            cbPNoWPNo.SelectedValue = 0
         End If
         cbSendResource.SelectedValue = drRows(0)("ResourceIdSend")
         cbMClass.SelectedValue = drRows(0)("MClass")

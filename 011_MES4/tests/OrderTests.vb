@@ -538,6 +538,29 @@ Public Class OrderTests
         End Try
     End Sub
 
+    <Fact>
+    Public Sub GenericOrderRuleWithoutWorkPlanOrPartIsSavedWithNeither()
+        ' Rule 3 (a request) names neither a work plan nor a part; rule 1, shown before it, names work plan 3.
+        Sql("INSERT INTO tblAutomaticOrder (ID, ResourceID, PNo, MClass, MNo, WPNo, BufNo, Description, AutoOrderType, ResourceIdSend, PNoChk) VALUES (3, 1, 0, 101, 1, 0, 1, 'Request only', 2, 1, 1)")
+        Try
+            Using W As New MainWindow
+                W.Run(Sub()
+                          W.Form.SetGenericOrdersToolStripMenuItem.PerformClick()
+                          Dim Editor As MES4.GenericOrders = MES4.My.MyProject.Forms.GenericOrders
+                          Editor.tvAutoOrders.SelectedNode = Editor.tvAutoOrders.Nodes("1").Nodes("1")
+                          Editor.tvAutoOrders.SelectedNode = Editor.tvAutoOrders.Nodes("2").Nodes("3")
+                          Editor.bttEdit.PerformClick()
+                          Editor.bttSave.PerformClick()
+                      End Sub)
+                Assert.Empty(W.Boxes)
+            End Using
+            Dim Rule As DataRow = Sql("SELECT WPNo, PNo FROM tblAutomaticOrder WHERE ID = 3").Rows(0)
+            Assert.Equal({0, 0}, {CInt(Rule("WPNo")), CInt(Rule("PNo"))})
+        Finally
+            Sql("DELETE FROM tblAutomaticOrder WHERE ID = 3")
+        End Try
+    End Sub
+
     ''' <summary>
     ''' The task handling shows the error of a sub order step (operation 1010) that lacks its position parameter, and
     ''' its pass goes on: a position that starts its run again (operation 1120) is put back on its first step.
