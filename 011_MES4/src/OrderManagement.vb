@@ -373,10 +373,9 @@ Public Class OrderManagement
             Next
 
             'Write Steps to DB
-            Dim Electric_energy As Integer = 0
-            Dim Compressed_air As Integer = 0
-
             For Each datarow As DataRow In dsOrder.Tables("Step").Rows
+                Dim Electric_energy As Integer = 0
+                Dim Compressed_air As Integer = 0
 
                 ' Energy per step is ElectricEnergy times the step's planned seconds, e.g. 3 × 40
                 ' s = 120. CompressedAir is taken per operation without scaling.

@@ -466,6 +466,29 @@ Public Class OrderTests
     End Sub
 
     <Fact>
+    Public Sub StepWithoutResourceOperationIsWrittenWithoutEnergy()
+        ' Work plan 91 drills (resource 2: 0.8 a second for 120 s) and then stores by hand (no resource, no operation).
+        Sql("INSERT INTO tblWorkPlanDef (WPNo, Description, Type, Short, PictureNo, PNo) VALUES (91, 'Drill, store by hand', 1, 'By hand', 0, 10)")
+        Sql("INSERT INTO tblStepDef (WPNo, StepNo, Description, OpNo, NextStepNo, FirstStep, ErrorStepNo, NewPNo, OpNoType, ResourceID, TransportTime, ErrorStep) VALUES (91, 10, 'Drill', 510, 20, 1, 0, 0, 1, 2, 0, 0), (91, 20, 'Store by hand', 211, 0, 0, 0, 0, 1, 0, 0, 0)")
+        Dim ONo As Integer = NextONo()
+        Try
+            Using W As New MainWindow
+                W.Run(Sub()
+                          Dim Orders As New MES4.OrderManagement
+                          Orders.InitOrderManagement()
+                          Orders.WriteOrders(Orders.CalculateTimes(Orders.GetTablesForPNo(0, 91, 1, 1), Now), False, ONo, Now, Now)
+                      End Sub)
+                Assert.Empty(W.Boxes)
+            End Using
+            Assert.Equal(New Double() {96, 0}, Sql("SELECT ElectricEnergyCalc FROM tblStep WHERE ONo = " & ONo & " ORDER BY StepNo").Rows.Cast(Of DataRow).Select(Function(r) CDbl(r("ElectricEnergyCalc"))))
+        Finally
+            DeleteOrder(ONo)
+            Sql("DELETE FROM tblStepDef WHERE WPNo = 91")
+            Sql("DELETE FROM tblWorkPlanDef WHERE WPNo = 91")
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub DispositionMakesTheOrdersItsDemandNeeds()
         ' Housing covers (part 11, work plan 4) are kept at a safety stock of 2 by production orders.
         DeleteOrdersOf(4)
