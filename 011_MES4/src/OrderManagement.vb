@@ -640,6 +640,8 @@ Public Class OrderManagement
                     Return erg
                 End If
             End If
+            ' A start whose window meets no interval already fits and is kept.
+            If Not PosStartTimes.Select.Any(Function(w) w("StartWorkingTime") < PosOffsetTime And w("EndWorkingTime") > PlanedStart) Then Return erg
             For pos = 0 To PosStartTimes.Rows.Count - 2
                 Dim StartTimeOffset As DateTime = PosStartTimes(pos)("EndWorkingTime")
                 Dim NextEndTimeOfset As DateTime = PosStartTimes(pos + 1)("StartWorkingTime")

@@ -496,7 +496,9 @@ Public Class SetNewOrder
                 ' With several intervals, the start jumps to the end of the first interval that
                 ' ends after it and is followed by a gap longer than the held span. For example,
                 ' intervals 10:00–10:05 and 10:10–10:20 with start 09:58 and a span of 3 min: the
-                ' 5 min gap fits, so the start becomes 10:05. If no gap fits, the start stays.
+                ' 5 min gap fits, so the start becomes 10:05. If no gap fits, the start stays. A
+                ' start whose held span meets no interval already fits and stays too.
+                If Not dtWorkingTimes.Select.Any(Function(w) w("StartWorkingTime") < PosOffsetTime And w("EndWorkingTime") > DatRow1) Then Exit Sub
                 For i = 0 To dtWorkingTimes.Rows.Count - 2
                     Dim Seconds As DateTime = dtWorkingTimes(i).Item("EndWorkingTime")
                     Dim Seconds2 As DateTime = dtWorkingTimes(i + 1).Item("StartWorkingTime")

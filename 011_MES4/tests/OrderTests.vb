@@ -74,6 +74,41 @@ Public Class OrderTests
     End Sub
 
     <Fact>
+    Public Sub NewOrderThatFitsBeforeTheBusyTimesKeepsItsStart()
+        ' An order keeps the store busy in an hour, twice with a gap between; a new order started now leaves the store long before.
+        Dim Busy As Integer = NextONo()
+        Dim From As Date = Now.AddHours(1)
+        Dim Times As String() = {From, From.AddMinutes(5), From.AddMinutes(10), From.AddMinutes(20)}.Select(Function(t) "'" & t.ToString("yyyy-MM-dd HH:mm:ss") & "'").ToArray()
+        Sql("INSERT INTO tblOrder (ONo, PlanedStart, PlanedEnd, State, Enabled) VALUES (" & Busy & ", " & Times(0) & ", " & Times(3) & ", 0, False)")
+        For OPos As Integer = 1 To 2
+            Sql("INSERT INTO tblOrderPos (ONo, OPos, PlanedStart, PlanedEnd, WPNo, StepNo, ResourceID, OpNo, PNo) VALUES (" & Busy & ", " & OPos & ", " & Times(OPos * 2 - 2) & ", " & Times(OPos * 2 - 1) & ", 3, 10, 1, 211, 1)")
+            Sql("INSERT INTO tblStep (WPNo, StepNo, ONo, OPos, OpNo, FirstStep, ResourceID, PlanedStart, PlanedEnd) VALUES (3, 10, " & Busy & ", " & OPos & ", 211, True, 1, " & Times(OPos * 2 - 2) & ", " & Times(OPos * 2 - 1) & ")")
+        Next
+        Dim ONo As Integer
+        Try
+            Using W As New MainWindow
+                ' In the order window, and in the production order window (its order saved).
+                Dim Start As Date = W.Run(Function()
+                                              W.Form.ShowFormByName("SetNewOrder", 600, 800, 0, 0)
+                                              Dim Order As MES4.SetNewOrder = MES4.My.MyProject.Forms.SetNewOrder
+                                              Order.cbPart.SelectedValue = 10
+                                              Dim Planned As Date = Order.dtPlanedStart.Value
+                                              Order.Close()
+                                              Return Planned
+                                          End Function)
+                Assert.True(Start < From, Start.ToString())
+                ONo = PlanOrder(W, "ProdOrder", 10)
+                Start = CDate(Sql("SELECT PlanedStart FROM tblOrder WHERE ONo = " & ONo).Rows(0)("PlanedStart"))
+                Assert.True(Start < From, Start.ToString())
+                Assert.Empty(W.Boxes)
+            End Using
+        Finally
+            DeleteOrder(Busy)
+            If ONo > 0 Then DeleteOrder(ONo)
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub StartedAndPlannedOrdersLeaveTheNextNumberInTheConfiguration()
         ' Config.xml keeps the number the next order gets, for the next start of the program.
         Dim Orders As New List(Of Integer)
