@@ -207,6 +207,8 @@ Public Class MeasuredCharts
 
         'Zweites hier
         If intNumChartParts <= 0 Then
+            ' No histogram either, so GenChart2 shows an empty one, not the last load's.
+            dtChartData2 = Nothing
             Exit Sub
         End If
 

@@ -165,6 +165,21 @@ Public Class ChartFormTests
     End Sub
 
     <Fact>
+    Public Sub SpcOfARangeWithoutMeasurementsChartsNoHistogram()
+        WithForm(Of MES4.MeasuredCharts)("SPC",
+            Sub(W, Form)
+                Form.cbPart.SelectedValue = 13
+                Form.cbChart.SelectedValue = 2
+                ApplyHour(Form.dtStart, Form.dtEnd, Form.bttLoad)
+                ' The same hour a day before: no depth was measured.
+                Form.dtStart.Value = HourStart.AddDays(-1)
+                Form.dtEnd.Value = HourStart.AddDays(-1).AddHours(1)
+                Form.bttLoad.PerformClick()
+                Assert.Empty(Points(Form.chGauss, "Parts"))
+            End Sub)
+    End Sub
+
+    <Fact>
     Public Sub FinishedOrdersChartTheLeadTimesOfTheSelectedOrder()
         WithForm(Of MES4.ShowFinishedOrders)("FinishedOrders",
             Sub(W, Form)
