@@ -373,10 +373,9 @@ Public Class OrderManagement
             Next
 
             'Write Steps to DB
-            Dim Electric_energy As Integer = 0
-            Dim Compressed_air As Integer = 0
-
             For Each datarow As DataRow In dsOrder.Tables("Step").Rows
+                Dim Electric_energy As Integer = 0
+                Dim Compressed_air As Integer = 0
 
                 ' Energy per step is ElectricEnergy times the step's planned seconds, e.g. 3 × 40
                 ' s = 120. CompressedAir is taken per operation without scaling.
@@ -641,6 +640,8 @@ Public Class OrderManagement
                     Return erg
                 End If
             End If
+            ' A start whose window meets no interval already fits and is kept.
+            If Not PosStartTimes.Select.Any(Function(w) w("StartWorkingTime") < PosOffsetTime And w("EndWorkingTime") > PlanedStart) Then Return erg
             For pos = 0 To PosStartTimes.Rows.Count - 2
                 Dim StartTimeOffset As DateTime = PosStartTimes(pos)("EndWorkingTime")
                 Dim NextEndTimeOfset As DateTime = PosStartTimes(pos + 1)("StartWorkingTime")

@@ -49,6 +49,31 @@ Public Class MasterDataTests
     End Sub
 
     <Fact>
+    Public Sub NewPartTakesNoGroupsOrStockValuesOfThePartShownBefore()
+        Dim PNo As Integer = CInt(Sql("SELECT Max(PNo) AS LastPNo FROM tblParts").Rows(0)("LastPNo")) + 1
+        Try
+            Using W As New MainWindow
+                W.OpenNode("Parts")
+                W.Run(Sub()
+                          Dim Parts As MES4.ShowParts = MES4.My.MyProject.Forms.ShowParts
+                          ' Part 1 is in group 1, with MRP type 1, safety stock 2 and lot size 1.
+                          Parts.tvParts.SelectedNode = Parts.tvParts.Nodes("0").Nodes("1")
+                          Parts.bttAddPart.PerformClick()
+                          Parts.txtPNo.Text = CStr(PNo)
+                          Parts.txtDescription.Text = "Cover blank"
+                          Parts.bttSave.PerformClick()
+                      End Sub)
+                Assert.Empty(W.Boxes)
+            End Using
+            Dim Part As DataRow = Sql("SELECT MrpType, SafetyStock, LotSize FROM tblParts WHERE PNo = " & PNo).Rows(0)
+            Assert.Equal("0/0/0/0", Part("MrpType") & "/" & Part("SafetyStock") & "/" & Part("LotSize") & "/" & Sql("SELECT Id FROM tblPNoGroup WHERE PNo = " & PNo).Rows.Count)
+        Finally
+            Sql("DELETE FROM tblPNoGroup WHERE PNo = " & PNo)
+            Sql("DELETE FROM tblParts WHERE PNo = " & PNo)
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub PartsShowTheBillOfMaterialsOfTheirWorkPlan()
         Dim PNo As Integer = CInt(Sql("SELECT Max(PNo) AS LastPNo FROM tblParts").Rows(0)("LastPNo")) + 1
         ' Work plan 1 takes a housing blank (part 1) at its drilling step; a second part is made by it.
@@ -143,6 +168,9 @@ Public Class MasterDataTests
                                             Dim Settings As MES4.Options = MES4.My.MyProject.Forms.Options
                                             Dim User As Object = Settings.cbUser.SelectedValue
                                             Settings.cbUser.SelectedValue = 1
+                                            ' A cleared refresh time is refused with a message, the window stays.
+                                            Settings.txtRefreshTime.Text = ""
+                                            Settings.bttOk.PerformClick()
                                             Settings.txtRefreshTime.Text = "750"
                                             Settings.bttOk.PerformClick()
                                             Return User
@@ -150,7 +178,8 @@ Public Class MasterDataTests
             ' The start user of Config.xml (2) was shown.
             Assert.Equal(2, Shown)
             Assert.Equal(750, W.Run(Function() W.Form.tRefreshUi.Interval))
-            Assert.Equal({"please restart the software"}, W.Boxes)
+            Assert.Equal(2, W.Boxes.Count)
+            Assert.Equal("please restart the software", W.Boxes(1))
             Dim Config As New MES4.dsConfig
             Config.ReadXml("Configuration/Config.xml")
             Assert.Equal(1, CInt(Config.Tables("Config").Rows(0)("User")))
@@ -312,6 +341,23 @@ Public Class MasterDataTests
             Sql("DELETE FROM tblPNoGroup")
             Sql("INSERT INTO tblPNoGroup (Id, PNo) VALUES (1, 1), (1, 10)")
         End Try
+    End Sub
+
+    <Fact>
+    Public Sub PartGroupEditClosesWhenTheSelectionIsCleared()
+        Using W As New MainWindow
+            W.Run(Sub() W.Form.tvMainMenu.Nodes.Find("Parts", True)(0).Parent.Expand())
+            W.OpenNode("PNoGroups")
+            Dim Editable As Boolean = W.Run(Function()
+                                                Dim Groups As MES4.ShowPNoGroups = MES4.My.MyProject.Forms.ShowPNoGroups
+                                                Groups.lvGroups.Items(0).Selected = True
+                                                Groups.lvGroups.SelectedItems.Clear()
+                                                Groups.bttEdit.PerformClick()
+                                                Return Groups.bttEdit.Enabled
+                                            End Function)
+            Assert.False(Editable)
+            Assert.Empty(W.Boxes)
+        End Using
     End Sub
 
     <Fact>

@@ -74,6 +74,41 @@ Public Class OrderTests
     End Sub
 
     <Fact>
+    Public Sub NewOrderThatFitsBeforeTheBusyTimesKeepsItsStart()
+        ' An order keeps the store busy in an hour, twice with a gap between; a new order started now leaves the store long before.
+        Dim Busy As Integer = NextONo()
+        Dim From As Date = Now.AddHours(1)
+        Dim Times As String() = {From, From.AddMinutes(5), From.AddMinutes(10), From.AddMinutes(20)}.Select(Function(t) "'" & t.ToString("yyyy-MM-dd HH:mm:ss") & "'").ToArray()
+        Sql("INSERT INTO tblOrder (ONo, PlanedStart, PlanedEnd, State, Enabled) VALUES (" & Busy & ", " & Times(0) & ", " & Times(3) & ", 0, False)")
+        For OPos As Integer = 1 To 2
+            Sql("INSERT INTO tblOrderPos (ONo, OPos, PlanedStart, PlanedEnd, WPNo, StepNo, ResourceID, OpNo, PNo) VALUES (" & Busy & ", " & OPos & ", " & Times(OPos * 2 - 2) & ", " & Times(OPos * 2 - 1) & ", 3, 10, 1, 211, 1)")
+            Sql("INSERT INTO tblStep (WPNo, StepNo, ONo, OPos, OpNo, FirstStep, ResourceID, PlanedStart, PlanedEnd) VALUES (3, 10, " & Busy & ", " & OPos & ", 211, True, 1, " & Times(OPos * 2 - 2) & ", " & Times(OPos * 2 - 1) & ")")
+        Next
+        Dim ONo As Integer
+        Try
+            Using W As New MainWindow
+                ' In the order window, and in the production order window (its order saved).
+                Dim Start As Date = W.Run(Function()
+                                              W.Form.ShowFormByName("SetNewOrder", 600, 800, 0, 0)
+                                              Dim Order As MES4.SetNewOrder = MES4.My.MyProject.Forms.SetNewOrder
+                                              Order.cbPart.SelectedValue = 10
+                                              Dim Planned As Date = Order.dtPlanedStart.Value
+                                              Order.Close()
+                                              Return Planned
+                                          End Function)
+                Assert.True(Start < From, Start.ToString())
+                ONo = PlanOrder(W, "ProdOrder", 10)
+                Start = CDate(Sql("SELECT PlanedStart FROM tblOrder WHERE ONo = " & ONo).Rows(0)("PlanedStart"))
+                Assert.True(Start < From, Start.ToString())
+                Assert.Empty(W.Boxes)
+            End Using
+        Finally
+            DeleteOrder(Busy)
+            If ONo > 0 Then DeleteOrder(ONo)
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub StartedAndPlannedOrdersLeaveTheNextNumberInTheConfiguration()
         ' Config.xml keeps the number the next order gets, for the next start of the program.
         Dim Orders As New List(Of Integer)
@@ -466,6 +501,29 @@ Public Class OrderTests
     End Sub
 
     <Fact>
+    Public Sub StepWithoutResourceOperationIsWrittenWithoutEnergy()
+        ' Work plan 91 drills (resource 2: 0.8 a second for 120 s) and then stores by hand (no resource, no operation).
+        Sql("INSERT INTO tblWorkPlanDef (WPNo, Description, Type, Short, PictureNo, PNo) VALUES (91, 'Drill, store by hand', 1, 'By hand', 0, 10)")
+        Sql("INSERT INTO tblStepDef (WPNo, StepNo, Description, OpNo, NextStepNo, FirstStep, ErrorStepNo, NewPNo, OpNoType, ResourceID, TransportTime, ErrorStep) VALUES (91, 10, 'Drill', 510, 20, 1, 0, 0, 1, 2, 0, 0), (91, 20, 'Store by hand', 211, 0, 0, 0, 0, 1, 0, 0, 0)")
+        Dim ONo As Integer = NextONo()
+        Try
+            Using W As New MainWindow
+                W.Run(Sub()
+                          Dim Orders As New MES4.OrderManagement
+                          Orders.InitOrderManagement()
+                          Orders.WriteOrders(Orders.CalculateTimes(Orders.GetTablesForPNo(0, 91, 1, 1), Now), False, ONo, Now, Now)
+                      End Sub)
+                Assert.Empty(W.Boxes)
+            End Using
+            Assert.Equal(New Double() {96, 0}, Sql("SELECT ElectricEnergyCalc FROM tblStep WHERE ONo = " & ONo & " ORDER BY StepNo").Rows.Cast(Of DataRow).Select(Function(r) CDbl(r("ElectricEnergyCalc"))))
+        Finally
+            DeleteOrder(ONo)
+            Sql("DELETE FROM tblStepDef WHERE WPNo = 91")
+            Sql("DELETE FROM tblWorkPlanDef WHERE WPNo = 91")
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub DispositionMakesTheOrdersItsDemandNeeds()
         ' Housing covers (part 11, work plan 4) are kept at a safety stock of 2 by production orders.
         DeleteOrdersOf(4)
@@ -535,6 +593,29 @@ Public Class OrderTests
         Finally
             ' The editor saves a rule of a work plan with part 0 (the work plan's part is made); the seed names the part.
             Sql("UPDATE tblAutomaticOrder SET PNo = 1 WHERE ID = 1")
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub GenericOrderRuleWithoutWorkPlanOrPartIsSavedWithNeither()
+        ' Rule 3 (a request) names neither a work plan nor a part; rule 1, shown before it, names work plan 3.
+        Sql("INSERT INTO tblAutomaticOrder (ID, ResourceID, PNo, MClass, MNo, WPNo, BufNo, Description, AutoOrderType, ResourceIdSend, PNoChk) VALUES (3, 1, 0, 101, 1, 0, 1, 'Request only', 2, 1, 1)")
+        Try
+            Using W As New MainWindow
+                W.Run(Sub()
+                          W.Form.SetGenericOrdersToolStripMenuItem.PerformClick()
+                          Dim Editor As MES4.GenericOrders = MES4.My.MyProject.Forms.GenericOrders
+                          Editor.tvAutoOrders.SelectedNode = Editor.tvAutoOrders.Nodes("1").Nodes("1")
+                          Editor.tvAutoOrders.SelectedNode = Editor.tvAutoOrders.Nodes("2").Nodes("3")
+                          Editor.bttEdit.PerformClick()
+                          Editor.bttSave.PerformClick()
+                      End Sub)
+                Assert.Empty(W.Boxes)
+            End Using
+            Dim Rule As DataRow = Sql("SELECT WPNo, PNo FROM tblAutomaticOrder WHERE ID = 3").Rows(0)
+            Assert.Equal({0, 0}, {CInt(Rule("WPNo")), CInt(Rule("PNo"))})
+        Finally
+            Sql("DELETE FROM tblAutomaticOrder WHERE ID = 3")
         End Try
     End Sub
 

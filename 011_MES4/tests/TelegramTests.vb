@@ -71,6 +71,19 @@ Public Class TelegramTests
         End Using
     End Sub
 
+    ''' <summary>A telegram whose definition's SQL fails in the database (a column that tblResource lacks) gets error state 1.</summary>
+    <Fact>
+    Public Sub TelegramWhoseSqlFailsGetsErrorState1()
+        Sql("INSERT INTO tblSqlQuery (MClass, MNo, Short, Description, SqlString, AnswerParameterList, QueryParameterList, MaxRecords) VALUES (2, 11, 'ResourceNote', 'Note of a resource', 'SELECT Note FROM tblResource WHERE ResourceID = #ResourceID', 0, 0, 0)")
+        Try
+            Using W As New MainWindow, Client As TcpClient = Connect(W.Port1)
+                Assert.Equal(1S, BitConverter.ToInt16(Send(Client, 2, 11, New Dictionary(Of Integer, Integer) From {{ResourceID, 2}}), 10))
+            End Using
+        Finally
+            Sql("DELETE FROM tblSqlQuery WHERE MClass = 2 AND MNo = 11")
+        End Try
+    End Sub
+
     <Fact>
     Public Sub StepStartAndEndMoveThePositionAndTheLastEndFinishesTheOrder()
         Using W As New MainWindow, Client As TcpClient = Connect(W.Port1)
@@ -113,7 +126,7 @@ Public Class TelegramTests
         End Using
     End Sub
 
-    ''' <summary>Tools › Com.-Simulator sends an order telegram (101/2) with the header fields the handler reads.</summary>
+    ''' <summary>Tools › Com.-Simulator sends an order telegram (101/2) with the header fields the handler reads; the order number cleared (Ctrl+0) goes as 0.</summary>
     <Fact>
     Public Sub SimulatorOrderTelegramCreatesTheOrderOfItsQuantity()
         Using W As New MainWindow
@@ -126,6 +139,9 @@ Public Class TelegramTests
                                                      Case "#PNo" : Field.Cells("Value").Value = 10
                                                      Case "#WPNo" : Field.Cells("Value").Value = 1
                                                      Case "#Quantity" : Field.Cells("Value").Value = 2
+                                                     Case "#ONo"
+                                                         Simulator.dgvSendParameter.CurrentCell = Field.Cells("Value")
+                                                         GetType(DataGridView).GetMethod("ProcessZeroKey", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(Simulator.dgvSendParameter, {Keys.Control Or Keys.D0})
                                                  End Select
                                              Next
                                              Dim Number As Integer = CInt(MES4.Main.dtConfigONo.Rows(0)("nextONo"))
@@ -204,6 +220,27 @@ Public Class TelegramTests
         End Using
     End Sub
 
+    ''' <summary>Tools › Com.-Simulator sends a part report (2/1) whose error ID is left empty: as 0.</summary>
+    <Fact>
+    Public Sub SimulatorSendsAnEmptyDataValueAsZero()
+        Using W As New MainWindow
+            W.Run(Sub()
+                      W.Form.PLCSimToolStripMenuItem.PerformClick()
+                      Dim Simulator As MES4.PlcSim = MES4.My.MyProject.Forms.PlcSim
+                      Simulator.lvMessages.Items.Cast(Of ListViewItem).First(Function(i) i.Text = "2" AndAlso i.SubItems(1).Text = "1").Selected = True
+                      Simulator.dgvSendParameter.Rows.Cast(Of DataGridViewRow).First(Function(r) CStr(r.Cells("Parameter").Value) = "#PNo").Cells("Value").Value = 9099
+                      Simulator.bttSend.PerformClick()
+                  End Sub)
+            Try
+                WaitFor(Function() Sql("SELECT PNo FROM tblPartsReport WHERE PNo = 9099 AND ErrorID = 0").Rows.Count = 1, "the part report is not written")
+            Finally
+                Sql("DELETE FROM tblPartsReport WHERE PNo = 9099")
+            End Try
+            W.Run(Sub() MES4.My.MyProject.Forms.PlcSim.Close())
+            Assert.Empty(W.Boxes)
+        End Using
+    End Sub
+
     ''' <summary>Tools › Config SQL saves a telegram definition that has neither a query nor an answer parameter list.</summary>
     <Fact>
     Public Sub ConfigSqlSavesADefinitionWithoutParameterLists()
@@ -263,6 +300,41 @@ Public Class TelegramTests
     End Sub
 
     ''' <summary>
+    ''' Tools › Config SQL: a new list 93 saved before any list was chosen (no grid) is saved without parameters; list 90
+    ''' saved under the taken id 93, then with its id cleared, is refused with a message, and both lists stay as they were.
+    ''' </summary>
+    <Fact>
+    Public Sub ConfigSqlRefusesAParameterListIdThatIsTakenOrEmpty()
+        Sql("INSERT INTO tblSqlQueryParameterList (ParameterListId, ParameterListName) VALUES (90, 'Pallet')")
+        Sql("INSERT INTO tblSqlQueryParameter (ParameterId, ParameterListId, ParameterName, Type, StringLength, CoDeSysV3_Address, Step7_Address) VALUES (1, 90, 'PalletID', 1, 0, 0, 0)")
+        Try
+            Using W As New MainWindow(3)
+                W.Run(Sub()
+                          W.Form.ConfigSQLToolStripMenuItem.PerformClick()
+                          Dim Config As MES4.ConfigSql = MES4.My.MyProject.Forms.ConfigSql
+                          Config.TabControl1.SelectedTab = Config.TabPage2
+                          Config.txtParId.Text = "93"
+                          Config.txtParDescription.Text = "Box"
+                          Config.bttSaveParameter.PerformClick()
+                          Config.lvParameters.Items.Cast(Of ListViewItem).First(Function(i) i.Text = "90").Selected = True
+                          Config.txtParId.Text = "93"
+                          Config.bttSaveParameter.PerformClick()
+                          Config.txtParId.Text = ""
+                          Config.bttSaveParameter.PerformClick()
+                          Config.Close()
+                      End Sub)
+                Assert.Equal(2, W.Boxes.Count)
+                Assert.Equal("The parameter list could not be saved under id 93.", W.Boxes(0))
+            End Using
+            Assert.Equal({"90 Pallet", "93 Box"}, Sql("SELECT ParameterListId, ParameterListName FROM tblSqlQueryParameterList WHERE ParameterListId >= 90 ORDER BY ParameterListId").Rows.Cast(Of DataRow).Select(Function(r) r("ParameterListId") & " " & CStr(r("ParameterListName"))))
+            Assert.Equal({"90 PalletID"}, Sql("SELECT ParameterListId, ParameterName FROM tblSqlQueryParameter WHERE ParameterListId >= 90").Rows.Cast(Of DataRow).Select(Function(r) r("ParameterListId") & " " & CStr(r("ParameterName"))))
+        Finally
+            Sql("DELETE FROM tblSqlQueryParameter WHERE ParameterListId >= 90")
+            Sql("DELETE FROM tblSqlQueryParameterList WHERE ParameterListId >= 90")
+        End Try
+    End Sub
+
+    ''' <summary>
     ''' A telegram definition whose SQL takes a text of the station (string list 4, quoted in the SQL): the text is
     ''' written as the station sent it, from a station with a little-endian controller and from one with a Siemens
     ''' controller (PLC type 2: header and data in S7 byte order, the text an S7 string of 80, its two length bytes first).
@@ -308,7 +380,7 @@ Public Class TelegramTests
     ''' <summary>
     ''' The telegrams Fifo handles itself, each answered from its definition without error: a resource's message and
     ''' state, the AGV's transports, an order created unreleased that is then put on the drilling station's fifo,
-    ''' offered there as next order with its step parameter, moved to the store and back, taken off and aborted.
+    ''' offered there as next order with its step parameters, moved to the store and back, taken off and aborted.
     ''' </summary>
     <Fact>
     Public Sub TelegramsFifoHandlesItselfAreAnsweredAndMoveTheParts()
@@ -334,8 +406,9 @@ Public Class TelegramTests
             Dim Fifo As String = Buffer(2), Store As String = Buffer(1)
             Answered(151, 1, New Dictionary(Of Integer, Integer) From {{ResourceID, 2}, {BufNo, 1}, {Pno, 10}, {ONo, Order}, {OPos, 1}}, Nothing)
             Assert.Equal(Fifo & "," & Order, Buffer(2))
+            Sql("INSERT INTO tblStepParameter (WPNo, StepNo, ONo, OPos, ParameterNo, Parameter) VALUES (1, 20, " & Order & ", 1, 2, 7)") ' a second parameter of the step
             Dim [Next] As Byte() = Answered(100, 101, New Dictionary(Of Integer, Integer) From {{ResourceID, 2}, {BufNo, 1}, {TargetBufNo, 1}}, Nothing)
-            Assert.Equal({Order, 4}, {BitConverter.ToInt32([Next], ONo), [Next].Length - 128})
+            Assert.Equal({Order, 8, 0, 7}, {BitConverter.ToInt32([Next], ONo), [Next].Length - 128, BitConverter.ToInt32([Next], 128), BitConverter.ToInt32([Next], 132)})
 
             Dim Last As Short = CShort(Fifo.Split(","c).Length + 1)
             Answered(151, 5, New Dictionary(Of Integer, Integer), {2, 0, 1, 0, CByte(Last), 0, 1, 0, 1, 0, 3, 0}) ' fifo (2, 1, Last) to store (1, 1, 3)
@@ -367,6 +440,16 @@ Public Class TelegramTests
         End Using
     End Sub
 
+    ''' <summary>A telegram queued without the address of its station is dropped with a box, and the next one is answered.</summary>
+    <Fact>
+    Public Sub TelegramWithoutAddressIsDroppedAndTheNextIsAnswered()
+        Using W As New MainWindow, Client As TcpClient = Connect(W.Port1)
+            W.Form.DataReceived(W.Form, EventArgs.Empty, New MES4.Main.TcpIpStream With {.Header = New Byte(127) {}})
+            Assert.Equal(10, Send(Client, 11, 1, New Dictionary(Of Integer, Integer) From {{ResourceID, 2}}).Length - 128)
+            Assert.Equal({"Error in Fifo"}, W.Boxes)
+        End Using
+    End Sub
+
     ''' <summary>
     ''' Shunt requests (110/1) on the seed's topology, whose positions 1/1 and 2/1 link into each other: the shunt of
     ''' the link out of the source, and 0 for a source outside that loop, which no link reaches.
@@ -377,6 +460,40 @@ Public Class TelegramTests
             Dim Shunt = Function(Source As Byte, Target As Byte) BitConverter.ToInt16(Send(Client, 110, 1, New Dictionary(Of Integer, Integer), {Source, 0, 1, 0, Target, 0, 1, 0}), 128)
             Assert.Equal(1S, Shunt(1, 2))
             Assert.Equal(0S, Shunt(3, 1))
+        End Using
+    End Sub
+
+    ''' <summary>
+    ''' AGV transport request (200/21) for a part on the AGV (buffer type 10) whose next station 93 only station 92
+    ''' feeds, which nothing feeds: the docking search ends there unfound (target 0), without a box.
+    ''' </summary>
+    <Fact>
+    Public Sub AgvDockingSearchEndsWithoutABoxWhereNothingFeeds()
+        Sql("INSERT INTO tblBuffer (ResourceId, BufNo, Description, Type, BeltNo) VALUES (91, 1, 'AGV', 10, 0)")
+        Sql("INSERT INTO tblBufferPos (ResourceId, BufNo, BufPos, PNo, ONo, OPos, [TimeStamp]) VALUES (91, 1, 1, 10, 990, 1, Now())")
+        Sql("INSERT INTO tblOrderPos (ONo, OPos, ResourceID, PNo) VALUES (990, 1, 93, 10)")
+        Sql("INSERT INTO tblTopology (SourceId, TargetId, ShuntId, SourcePositionId, TargetPositionId) VALUES (92, 93, 1, 1, 1)")
+        Try
+            Using W As New MainWindow, Client As TcpClient = Connect(W.Port1)
+                Dim Answer As Byte() = Send(Client, 200, 21, New Dictionary(Of Integer, Integer) From {{MaxRecords, 1}})
+                Assert.Equal({91S, 0S}, {BitConverter.ToInt16(Answer, 128), BitConverter.ToInt16(Answer, 136)})
+                Assert.Empty(W.Boxes)
+            End Using
+        Finally
+            Sql("DELETE FROM tblTopology WHERE SourceId = 92")
+            Sql("DELETE FROM tblBufferPos WHERE ResourceId = 91")
+            Sql("DELETE FROM tblBuffer WHERE ResourceId = 91")
+            DeleteOrder(990)
+        End Try
+    End Sub
+
+    ''' <summary>A telegram server started on a port that is already in use says so in a box.</summary>
+    <Fact>
+    Public Sub ServerOnAPortInUseSaysSo()
+        Using W As New MainWindow
+            Dim Server As New MES4.TcpIp
+            Server.StartTcpServer(1, W.Port1)
+            WaitFor(Function() W.Boxes.Count = 1, "no box")
         End Using
     End Sub
 

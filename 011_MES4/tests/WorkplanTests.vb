@@ -52,6 +52,22 @@ Public Class WorkplanTests
     End Sub
 
     <Fact>
+    Public Sub DeletingAfterAddWithNoOperationChosenDeletesNothing()
+        Using W As New MainWindow
+            W.OpenNode("Operations")
+            W.Run(Sub()
+                      Dim Operations As MES4.ShowOperations = MES4.My.MyProject.Forms.ShowOperations
+                      Operations.tvOperations.SelectedNode = Operations.tvOperations.Nodes("1").Nodes("510")
+                      ' Add clears the selection, so Delete has no operation to delete.
+                      Operations.bttAddOperation.PerformClick()
+                      Operations.bttDelOperation.PerformClick()
+                  End Sub)
+            Assert.Empty(W.Boxes)
+        End Using
+        Assert.Equal(1, Sql("SELECT OpNo FROM tblOperation WHERE OpNo = 510").Rows.Count)
+    End Sub
+
+    <Fact>
     Public Sub ParameterAndResourceOperationOkReadClearedNumbersAsZero()
         Using W As New MainWindow
             ' The parameter's high limit and value cleared, its low limit typed with Shift held on the last digit;
@@ -98,6 +114,38 @@ Public Class WorkplanTests
     End Sub
 
     <Fact>
+    Public Sub NewResourceIsSavedWithTheEnergyAndAirOfItsOperation()
+        Try
+            Using W As New MainWindow
+                W.Dialog = Sub(F)
+                               Dim Operation As MES4.SetupResOp = CType(F, MES4.SetupResOp)
+                               Operation.txtElectricEnergy.Text = "3"
+                               Operation.txtCompressedAir.Text = "4"
+                               Operation.bttOk.PerformClick()
+                           End Sub
+                W.OpenNode("Resources")
+                Dim Shown As String = W.Run(Function()
+                                                Dim Resources As MES4.ShowResources = MES4.My.MyProject.Forms.ShowResources
+                                                Resources.bttAddResource.PerformClick()
+                                                Resources.txtResourceId.Text = "9041"
+                                                Resources.txtResourceName.Text = "Test cell"
+                                                Resources.bttAddOperation.PerformClick()
+                                                Resources.bttSave.PerformClick()
+                                                Return Resources.tvRescource.SelectedNode.Name
+                                            End Function)
+                Assert.Equal("9041", Shown)
+                Assert.Empty(W.Boxes)
+            End Using
+            Dim Stored As DataRow = Sql("SELECT ElectricEnergy, CompressedAir FROM tblResourceOperation WHERE ResourceID = 9041").Rows(0)
+            Assert.Equal("3/4", Stored("ElectricEnergy") & "/" & Stored("CompressedAir"))
+        Finally
+            Sql("DELETE FROM tblResourceOperation WHERE ResourceID = 9041")
+            Sql("DELETE FROM tblTopology WHERE SourceId = 9041")
+            Sql("DELETE FROM tblResource WHERE ResourceID = 9041")
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub WorkplanWithoutTypeIsNotSaved()
         Sql("INSERT INTO tblWorkPlanDef (WPNo, Description, Type, Short, PictureNo, PNo) VALUES (9039, 'Test plan', 1, 'Test', 0, 0)")
         Sql("INSERT INTO tblStepDef (WPNo, StepNo, Description, OpNo, NextStepNo, FirstStep, ErrorStepNo, NewPNo, OpNoType, ResourceID, TransportTime, ErrorStep) VALUES (9039, 10, 'Drill', 510, 0, True, 0, 0, 1, 2, 0, False)")
@@ -121,6 +169,70 @@ Public Class WorkplanTests
             Sql("DELETE FROM tblStepParameterDef WHERE WPNo = 9039")
             Sql("DELETE FROM tblStepDef WHERE WPNo = 9039")
             Sql("DELETE FROM tblWorkPlanDef WHERE WPNo = 9039")
+        End Try
+    End Sub
+
+    ''' <summary>
+    ''' A new plan under the taken number 9078 is refused. In plan 9078 a step added with the number of another step is
+    ''' reported and the plan stays open; saved again under a free number, it is there.
+    ''' </summary>
+    <Fact>
+    Public Sub WorkplanStepNotSavedIsReported()
+        Sql("INSERT INTO tblWorkPlanDef (WPNo, Description, Type, Short, PictureNo, PNo) VALUES (9078, 'Test plan', 1, 'Test', 0, 0)")
+        Sql("INSERT INTO tblStepDef (WPNo, StepNo, Description, OpNo, NextStepNo, FirstStep, ErrorStepNo, NewPNo, OpNoType, ResourceID, TransportTime, ErrorStep) VALUES (9078, 10, 'Feed', 210, 20, True, 0, 0, 1, 1, 0, False), (9078, 20, 'Drill', 510, 0, False, 0, 0, 1, 2, 0, False)")
+        Try
+            Using W As New MainWindow
+                W.OpenNode("WorkPlans")
+                W.Run(Sub()
+                          Dim Plans As MES4.ShowWorkplans = MES4.My.MyProject.Forms.ShowWorkplans
+                          Plans.bttAddWorkplan.PerformClick()
+                          Plans.txtWPNo.Text = "9078"
+                          Plans.txtWpShort.Text = "New"
+                          CType(Plans.dgvSteps.DataSource, BindingSource).Current("NextStepNo") = 0
+                          Plans.bttSave.PerformClick()
+                          Plans.lvWorkplan.Items.Cast(Of ListViewItem).First(Function(i) i.Text = "9078").Selected = True
+                          Plans.bttEdit.PerformClick()
+                          Plans.bttAddStep.PerformClick()
+                          Dim Added As DataRowView = CType(Plans.dgvSteps.DataSource, BindingSource).Current
+                          Added("StepNo") = 20
+                          Added("NextStepNo") = 0
+                          Plans.bttSave.PerformClick()
+                          Added("StepNo") = 30
+                          Plans.bttSave.PerformClick()
+                      End Sub)
+                Assert.Equal({"The work plan could not be saved under number 9078.", "Not saved: step 20. Please change the work plan and save it again."}, W.Boxes)
+            End Using
+            Assert.Equal("Test plan 10 20 30", Sql("SELECT Description FROM tblWorkPlanDef WHERE WPNo = 9078").Rows(0)("Description") & " " & String.Join(" ", Sql("SELECT StepNo FROM tblStepDef WHERE WPNo = 9078 ORDER BY StepNo").Rows.Cast(Of DataRow).Select(Function(r) r("StepNo"))))
+        Finally
+            Sql("DELETE FROM tblStepDef WHERE WPNo = 9078")
+            Sql("DELETE FROM tblWorkPlanDef WHERE WPNo = 9078")
+        End Try
+    End Sub
+
+    ''' <summary>A parameter without value is reported and the plan stays open; saved again with a value, it is there.</summary>
+    <Fact>
+    Public Sub WorkplanParameterNotSavedIsReported()
+        Sql("INSERT INTO tblWorkPlanDef (WPNo, Description, Type, Short, PictureNo, PNo) VALUES (9093, 'Test plan', 1, 'Test', 0, 0)")
+        Sql("INSERT INTO tblStepDef (WPNo, StepNo, Description, OpNo, NextStepNo, FirstStep, ErrorStepNo, NewPNo, OpNoType, ResourceID, TransportTime, ErrorStep) VALUES (9093, 10, 'Drill', 510, 0, True, 0, 0, 1, 2, 0, False)")
+        Sql("INSERT INTO tblStepParameterDef (WPNo, StepNo, ParameterNo, Parameter, ParameterType) VALUES (9093, 10, 1, NULL, 2)")
+        Try
+            Using W As New MainWindow
+                W.OpenNode("WorkPlans")
+                W.Run(Sub()
+                          Dim Plans As MES4.ShowWorkplans = MES4.My.MyProject.Forms.ShowWorkplans
+                          Plans.lvWorkplan.Items.Cast(Of ListViewItem).First(Function(i) i.Text = "9093").Selected = True
+                          Plans.bttEdit.PerformClick()
+                          Plans.bttSave.PerformClick()
+                          CType(Plans.dgvParameter.DataSource, BindingSource).Current("Parameter") = 12
+                          Plans.bttSave.PerformClick()
+                      End Sub)
+                Assert.Equal({"Not saved: parameter 1 of step 10. Please change the work plan and save it again."}, W.Boxes)
+            End Using
+            Assert.Equal(12, Sql("SELECT Parameter FROM tblStepParameterDef WHERE WPNo = 9093 AND StepNo = 10 AND ParameterNo = 1").Rows(0)("Parameter"))
+        Finally
+            Sql("DELETE FROM tblStepParameterDef WHERE WPNo = 9093")
+            Sql("DELETE FROM tblStepDef WHERE WPNo = 9093")
+            Sql("DELETE FROM tblWorkPlanDef WHERE WPNo = 9093")
         End Try
     End Sub
 End Class

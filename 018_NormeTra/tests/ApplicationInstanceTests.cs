@@ -116,6 +116,19 @@ namespace NormeTra.Tests
         }
 
         [Fact]
+        public void EndpointSettingsWithoutCertificateStillGiveTheNoneEndpoint()
+        {
+            ConfigurationInMemory configuration = CreateServerConfiguration();
+            configuration.EndpointSettings = new EndpointSettings() { Endpoint = new[] { new NormeTra.UaSchema.EndpointConfiguration() { EndpointUrl = BaseAddress } } };
+            ApplicationInstance application = new ApplicationInstance();
+            application.SetApplicationSettings(configuration);
+
+            application.Start();
+
+            Assert.Equal(MessageSecurityMode.None, Assert.Single(application.Endpoints).SecurityMode);
+        }
+
+        [Fact]
         public void AutoCreatedCertificateIsLoadedOnNextStart()
         {
             ApplicationInstance first = new ApplicationInstance() { AutoCreateCertificate = true };
@@ -150,6 +163,25 @@ namespace NormeTra.Tests
             application.SetApplicationSettings(CreateServerConfiguration(pki));
             application.Start();
             return application;
+        }
+
+        [Fact]
+        public void LocalhostInCommonNameAndDomainFindsTheCertificateOfTheHost()
+        {
+            string host = Dns.GetHostName();
+            ConfigurationInMemory configuration = CreateServerConfiguration();
+            configuration.ApplicationCertificate.SubjectName = "CN=TestServer@" + host + "/O=NormeTra/DC=" + host;
+            ApplicationInstance first = new ApplicationInstance() { AutoCreateCertificate = true };
+            first.SetApplicationSettings(configuration);
+            first.Start();
+
+            configuration = CreateServerConfiguration();
+            configuration.ApplicationCertificate.SubjectName = "CN=TestServer@localhost/O=NormeTra/DC=localhost";
+            ApplicationInstance second = new ApplicationInstance();
+            second.SetApplicationSettings(configuration);
+            second.Start();
+
+            Assert.Equal(first.ApplicationCertificate.Thumbprint, second.ApplicationCertificate?.Thumbprint);
         }
 
         [Fact]

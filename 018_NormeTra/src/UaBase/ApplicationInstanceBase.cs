@@ -2016,7 +2016,7 @@ namespace NormeTra.UaBase
                             // check for localhost in DC field (unallowed since 1.05.00.184)
                             if (subjectName.Contains("@localhost"))
                             {
-                                certificateIdentifier.SubjectName = subjectName.Replace("@localhost", "@" + hostName);
+                                certificateIdentifier.SubjectName = certificateIdentifier.SubjectName.Replace("@localhost", "@" + hostName);
                             }
                         }
 
@@ -2325,7 +2325,7 @@ namespace NormeTra.UaBase
             {
                 // use the single Certificate element as default
                 endpoint.ApplicationCertificateSubjectName = applicationCertificateId.SubjectName;
-                endpoint.ApplicationCertificateThumbprint = ApplicationCertificate.Thumbprint;
+                endpoint.ApplicationCertificateThumbprint = ApplicationCertificate?.Thumbprint;
             }
 
             // find the certificate in the store.
