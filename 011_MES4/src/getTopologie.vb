@@ -89,22 +89,22 @@ Public Class getTopologie
         End Get
     End Property
 
-    Private Sub getPart_Leave(sender As Object, e As EventArgs) Handles Me.Leave
+    Private Sub getTopologie_Leave(sender As Object, e As EventArgs) Handles Me.Leave
         If Not Disposing Then Close()
     End Sub
 
-    Private Sub lvParts_Leave(sender As Object, e As EventArgs) Handles lvResourceTop.Leave
+    Private Sub lvResourceTop_Leave(sender As Object, e As EventArgs) Handles lvResourceTop.Leave
         If Not Disposing Then Close()
     End Sub
 
-    Private Sub lvParts_LostFocus(sender As Object, e As EventArgs) Handles lvResourceTop.LostFocus
+    Private Sub lvResourceTop_LostFocus(sender As Object, e As EventArgs) Handles lvResourceTop.LostFocus
         If Not Disposing Then Close()
     End Sub
 
     ''' <summary>
     ''' Closing on Deactivate makes the pop-up vanish when the user clicks another window.
     ''' </summary>
-    Private Sub getPart_Deactivate(sender As Object, e As EventArgs) Handles Me.Deactivate
+    Private Sub getTopologie_Deactivate(sender As Object, e As EventArgs) Handles Me.Deactivate
         If Not Disposing Then Close()
     End Sub
 End Class
