@@ -39,18 +39,18 @@ Public Class MessageLog
             Dim objItem
             dgvMLog.Refresh()
 
-            Dim test As DataGridViewRow
-            For Each test In dgvMLog.Rows
-                objItem = test.Cells(3).Value
+            Dim row As DataGridViewRow
+            For Each row In dgvMLog.Rows
+                objItem = row.Cells(3).Value
                 If objItem = 0 OrElse objItem = 1 Then
-                    test.DefaultCellStyle.BackColor = Color.Red
-                    test.DefaultCellStyle.ForeColor = Color.Black
+                    row.DefaultCellStyle.BackColor = Color.Red
+                    row.DefaultCellStyle.ForeColor = Color.Black
                 ElseIf objItem = 2 Then
-                    test.DefaultCellStyle.BackColor = Color.Yellow
-                    test.DefaultCellStyle.ForeColor = Color.Black
+                    row.DefaultCellStyle.BackColor = Color.Yellow
+                    row.DefaultCellStyle.ForeColor = Color.Black
                 Else
-                    test.DefaultCellStyle.BackColor = test.DefaultCellStyle.BackColor
-                    test.DefaultCellStyle.ForeColor = test.DefaultCellStyle.ForeColor
+                    row.DefaultCellStyle.BackColor = row.DefaultCellStyle.BackColor
+                    row.DefaultCellStyle.ForeColor = row.DefaultCellStyle.ForeColor
                 End If
             Next
 
@@ -97,7 +97,7 @@ Public Class MessageLog
 
     Private Sub dgvMLog_SelectionChanged(sender As Object, e As System.EventArgs) Handles dgvMLog.SelectionChanged
         Dim _row As DataGridViewRow
-        Dim _selectionBackColor As Integer
+        Dim _messageLevel As Integer
         Try
 
             If dgvMLog IsNot Nothing AndAlso dgvMLog.SelectedRows.Count > 0 Then
@@ -106,14 +106,14 @@ Public Class MessageLog
                 If _row IsNot Nothing Then
                     ' The text is converted to Integer implicitly; a value that is not a number
                     ' throws, and the row keeps its colours.
-                    _selectionBackColor = _row.Cells(3).Value.ToString()
+                    _messageLevel = _row.Cells(3).Value.ToString()
                 End If
 
                 'clear previous selection color
                 _row.DefaultCellStyle.SelectionBackColor = _row.DefaultCellStyle.BackColor
                 _row.DefaultCellStyle.SelectionForeColor = _row.DefaultCellStyle.ForeColor
 
-                Select Case _selectionBackColor
+                Select Case _messageLevel
                     Case 0, 1
                         _row.DefaultCellStyle.SelectionBackColor = Color.Red
                         _row.DefaultCellStyle.SelectionForeColor = Color.Black
