@@ -460,9 +460,9 @@ Public Class GenericOrders
             ' the fields again.
             If tvNode.Name = AutoOrderType Then
                 tvNode.Expand()
-                For Each parentNode As TreeNode In tvNode.Nodes
-                    If parentNode.Name = ID Then
-                        tvAutoOrders.SelectedNode = parentNode
+                For Each orderNode As TreeNode In tvNode.Nodes
+                    If orderNode.Name = ID Then
+                        tvAutoOrders.SelectedNode = orderNode
                     End If
                 Next
             End If
