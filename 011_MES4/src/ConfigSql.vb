@@ -148,11 +148,11 @@ Public Class ConfigSql
         dtAnswer = pc.SqlCommand("SELECT tblSqlQueryParameterList.* FROM tblSqlQueryParameterList;")
 
         pc.Close()
-        cbAnswer.DataSource = dtRequest
+        cbAnswer.DataSource = dtAnswer
         cbAnswer.DisplayMember = "ParameterListName"
         cbAnswer.ValueMember = "ParameterListID"
 
-        cbRequest.DataSource = dtAnswer
+        cbRequest.DataSource = dtRequest
         cbRequest.DisplayMember = "ParameterListName"
         cbRequest.ValueMember = "ParameterListID"
 
