@@ -60,8 +60,8 @@ Public Class EditPNoGroups
             Else
                 Dim img As Image = Image.FromFile(CType(row("Picture"), String))
                 ' A height of 40 keeps the thumbnail inside the 42-pixel row template.
-                Dim niu As Image = Tools.PicResizeByHeight(img, 40)
-                dgvGroupDetails.Rows.Add(row("PNo"), row("Description"), niu)
+                Dim thumbnail As Image = Tools.PicResizeByHeight(img, 40)
+                dgvGroupDetails.Rows.Add(row("PNo"), row("Description"), thumbnail)
             End If
         Next
     End Sub
@@ -83,20 +83,20 @@ Public Class EditPNoGroups
 
         ' "PNo < 0" only seeds the WHERE clause so each ticked part can be appended as "OR PNo =
         ' n". With nothing ticked, none of the listed parts (all PNo > 0) is returned.
-        Dim Part As String = "SELECT tblParts.PNo, tblParts.Description, tblParts.Picture" & _
+        Dim sqlParts As String = "SELECT tblParts.PNo, tblParts.Description, tblParts.Picture" & _
                              " FROM tblParts" & _
                              " WHERE PNo < 0"
 
 
         For Each rowview As DataGridViewRow In dgvGroupDetails.Rows
             If rowview.Cells(3).Value = True Then
-                Part = Part & " OR PNo = " & rowview.Cells(0).Value
+                sqlParts = sqlParts & " OR PNo = " & rowview.Cells(0).Value
             End If
         Next
 
         Dim DbCmd As New DbCommand
         DbCmd.Open()
-        _send_data = DbCmd.SqlCommand(Part)
+        _send_data = DbCmd.SqlCommand(sqlParts)
         DbCmd.Close()
         _sendDescription = txtDescription.Text
         ' This is an implicit conversion, so an empty or non-numeric ID throws here, before the
