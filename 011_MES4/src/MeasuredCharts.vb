@@ -68,10 +68,10 @@ Public Class MeasuredCharts
     Private Sub cbPart_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cbPart.SelectedIndexChanged
         Try
             pbPNo.Image = newilmagelist.Images(cbPart.SelectedValue.ToString)
-            Dim dvNSemis As New BindingSource
-            dvNSemis.DataSource = dtCharts
-            dvNSemis.Filter = "PNo = " & cbPart.SelectedValue.ToString
-            cbChart.DataSource = dvNSemis
+            Dim bsCharts As New BindingSource
+            bsCharts.DataSource = dtCharts
+            bsCharts.Filter = "PNo = " & cbPart.SelectedValue.ToString
+            cbChart.DataSource = bsCharts
             cbChart.ValueMember = "ChartNo"
             cbChart.DisplayMember = "Description"
 
