@@ -89,9 +89,7 @@ Partial Public Class Fifo
                     ' the Catch skips that row.
                     If UpperRow.Item("Type") = 11 Or UpperRow.Item("Type") = 12 Then
                         Dim iSureResourceId As Integer = UpperRow.Item("TargetID")
-                        Dim c As Integer
-                        c = dtPosibleDockings.Select("ResourceID = " & UpperRow.Item("SourceId")).Count
-                        If c > 0 Then
+                        If dtPosibleDockings.Select("ResourceID = " & UpperRow.Item("SourceId")).Count > 0 Then
                             ' Wunschelement gefunden
                             bTargetFound = True
                             ReturnResult.bTargetFound = True
@@ -376,8 +374,7 @@ Partial Public Class Fifo
                                 For a As Integer = 0 To 7
                                     ' Hex adds no leading zero, so a byte 0x05 contributes "5"
                                     ' and the text length varies with the values.
-                                    Dim l As String = Hex(myStreamParts.Data(i2 + a))
-                                    val2 += l
+                                    val2 += Hex(myStreamParts.Data(i2 + a))
                                 Next
                                 i2 += 7
                         End Select
@@ -394,8 +391,7 @@ Partial Public Class Fifo
             End If
         End If
         strData &= Chr(13)
-        Dim stt() As Byte = New ASCIIEncoding().GetBytes(strData)
-        Return stt
+        Return New ASCIIEncoding().GetBytes(strData)
     End Function
 
 End Class

@@ -146,8 +146,7 @@ Partial Public Class Fifo
                             Case 4 'Uni8
                                 For iLauf As Integer = 0 To 7 'Uni8 geht von B0 bis B7
                                     ' Each byte is written as hex with no fixed width.
-                                    Dim SimpleRobotParameter As String = Hex(TcpIpStream.Data(i + iLauf))
-                                    ReturnValue2 = ReturnValue2 & SimpleRobotParameter
+                                    ReturnValue2 = ReturnValue2 & Hex(TcpIpStream.Data(i + iLauf))
                                 Next
                                 i = i + 7
                         End Select

@@ -131,8 +131,7 @@ Partial Public Class Fifo
                 ' So with an Int16 and a 4-byte row, records start at 0, 6, 12 and so on.
                 For p As Integer = 0 To iDatalength - 1
                     Dim qParaAddr As Integer = p
-                    Dim qPara() As DataRow = qParaSQ
-                    For Each pr As DataRow In qPara
+                    For Each pr As DataRow In qParaSQ
                         Dim Address As Integer = pr("Step7_Address")
                         Dim iType As Object = pr("Type")
                         If iType = 1 Then ' Int16
