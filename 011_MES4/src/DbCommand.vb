@@ -224,9 +224,7 @@ Public Class DbCommand
     End Function
 
     Public Function getDestination() As String
-        Dim Destination As String
-        Destination = Con.Database.ToString
-        Return Destination
+        Return Con.Database.ToString
     End Function
 
     ''' <summary>
