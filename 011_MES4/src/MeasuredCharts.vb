@@ -56,8 +56,7 @@ Public Class MeasuredCharts
             cbPart.SelectedIndex = 0
             ' Defaults the window to the last two hours.
             Me.dtEnd.Text = Now
-            Dim myNow As Date = Now
-            Me.dtStart.Text = myNow.AddHours(-2)
+            Me.dtStart.Text = Now.AddHours(-2)
         Catch ex As Exception
 
         End Try
