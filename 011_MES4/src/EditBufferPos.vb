@@ -20,9 +20,8 @@ Public Class EditBufferPos
 
         lMessage.Visible = False
 
-        Dim userRights As Integer = ActualUserRights
         ' Only rights level 3 sees the pallet and box fields; other levels leave them hidden.
-        Select Case userRights
+        Select Case ActualUserRights
             Case 3
                 lPalletID.Visible = True
                 lBoxId.Visible = True

@@ -147,12 +147,10 @@ Public Class GenericOrders
 
     End Sub
     Private Sub ConfigUser()
-        Dim currentRights As Integer
-        currentRights = Main.ActualUserRights
 
         ' Rights 0 and 1 are read only, and 2 and 3 may add, edit and delete. Any other value
         ' changes nothing, so the buttons keep their designer state.
-        Select Case currentRights
+        Select Case Main.ActualUserRights
             Case 0, 1
                 bttDelOrder.Enabled = False
                 bttAddOrder.Enabled = False
