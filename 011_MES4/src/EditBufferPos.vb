@@ -22,14 +22,14 @@ Public Class EditBufferPos
 
         ' Only rights level 3 sees the pallet and box fields; other levels leave them hidden.
         Select Case ActualUserRights
-            Case 3
+            Case UserRights.Admin
                 lPalletID.Visible = True
                 lBoxId.Visible = True
                 txtPalletID.Visible = True
                 txtBoxID.Visible = True
-            Case 0
-            Case 1
-            Case 2
+            Case UserRights.Kein_Zugriff
+            Case UserRights.Lesen
+            Case UserRights.Schreiben
         End Select
 
         ' Any position whose PNo differs from the first shows the mixed-parts message.

@@ -151,12 +151,12 @@ Public Class GenericOrders
         ' Rights 0 and 1 are read only, and 2 and 3 may add, edit and delete. Any other value
         ' changes nothing, so the buttons keep their designer state.
         Select Case Main.ActualUserRights
-            Case 0, 1
+            Case UserRights.Kein_Zugriff, UserRights.Lesen
                 bttDelOrder.Enabled = False
                 bttAddOrder.Enabled = False
                 bttEdit.Enabled = False
 
-            Case 2, 3
+            Case UserRights.Schreiben, UserRights.Admin
                 bttDelOrder.Enabled = True
                 bttAddOrder.Enabled = True
                 bttEdit.Enabled = True
@@ -180,8 +180,8 @@ Public Class GenericOrders
             ' The key of an order node is the order ID as text.
             SelectAutoOrder(CInt(tvAutoOrders.SelectedNode.Name))
             disableDisplay()
-            bttEdit.Enabled = Main.ActualUserRights >= 2
-            bttDelOrder.Enabled = Main.ActualUserRights >= 2
+            bttEdit.Enabled = Main.ActualUserRights >= UserRights.Schreiben
+            bttDelOrder.Enabled = Main.ActualUserRights >= UserRights.Schreiben
         End If
 
 
