@@ -1070,7 +1070,7 @@ Partial Public Class Fifo
 
                             Dim dtBufType As DataTable = db.SqlCommand("SELECT tblBuffer.Type FROM tblBuffer WHERE tblBuffer.ResourceId=" & ResourceID & " AND tblBuffer.BufNo=" & BufNo)
                             If dtBufType.Rows.Count > 0 Then
-                                If dtBufType.Rows(0).Item("Type") = 2 Then
+                                If dtBufType.Rows(0).Item("Type") = bufType.FiFo Then
                                     Dim MaxPos As DataTable = db.SqlCommand("SELECT tblBufferPos.ResourceId, tblBufferPos.BufNo, tblBufferPos.BufPos FROM tblBufferPos WHERE (((tblBufferPos.ResourceId)=" & ResourceID & ") AND ((tblBufferPos.BufNo)=" & BufNo & ")) ORDER BY tblBufferPos.BufPos DESC;")
                                     Dim BufPos As Integer
                                     If MaxPos.Rows.Count = 0 Then
