@@ -111,7 +111,7 @@ Public Class Functions
             Dim BlockSize As Integer = dtOrderPos.Rows.Count * 20
             ' The header gets the creation time for start, end and release, not the times planned
             ' by calculateTimes.
-            db.SqlCommand("INSERT INTO tblOrder(ONo, PlanedStart, PlanedEnd, CNo, State, Enabled, Release) VALUES(" & CStr(iTmpValue) & ", '" & CStr(PlanedStart) & "', '" & CStr(PlanedEnd) & "', 0, 0, " & CStr(Enabled) & ", '" & CStr(PlanedStart) & "' )")
+            db.SqlCommand("INSERT INTO tblOrder(ONo, PlanedStart, PlanedEnd, CNo, State, Enabled, Release) VALUES(" & CStr(iTmpValue) & ", '" & PlanedStart & "', '" & PlanedEnd & "', 0, 0, " & CStr(Enabled) & ", '" & PlanedStart & "' )")
             For Each row As DataRow In dtOrderPos.Rows
                 db.SqlCommand("INSERT INTO tblOrderPos(ONo, OPos, PlanedStart, PlanedEnd, WPNo, StepNo, MainOPos, State, ResourceID, OpNo, WONo, PNo, subOrderBlocked) VALUES(" & CStr(iTmpValue) & ", " & row("OPos") & ", '" & row("PlanedStart") & "', '" & row("PlanedEnd") & "', " & row("WPNo") & ", " & row("StepNo") & ", " & row("MainOPos") & ", 0, " & row("ResourceID") & ", " & row("OpNo") & ", 0, " & row("PNo") & ", " & row("subOrderBlocked") & ")")
             Next
