@@ -235,7 +235,7 @@ Partial Public Class Fifo
                         Dim MNo As Integer = CInt(ItIsTheValue)
                 End Select
 
-                Dim Rows() As DataRow = dtHeaderGet.Select("ParameterName= '" & ItIsTheName.ToString & "'")
+                Dim Rows() As DataRow = dtHeaderGet.Select("ParameterName= '" & ItIsTheName & "'")
                 If Rows.Count > 0 Then
                     Dim iAddress As Integer = CInt(Rows(0).Item("CoDeSysV3_Address"))
                     Select Case Rows(0).Item("Type")
@@ -368,7 +368,7 @@ Partial Public Class Fifo
                                 val2 = BitConverter.ToInt32(myStreamParts.Data, i2)
                                 i2 += 3
                             Case 3
-                                val2 = (New ASCIIEncoding).GetString(myStreamParts.Data, CInt(i2), CInt(DbWithPara(i1).Item("StringLength")))
+                                val2 = (New ASCIIEncoding).GetString(myStreamParts.Data, i2, CInt(DbWithPara(i1).Item("StringLength")))
                                 i2 = i2 + DbWithPara(i1).Item("StringLength")
                             Case 4
                                 For a As Integer = 0 To 7
