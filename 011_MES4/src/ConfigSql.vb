@@ -238,7 +238,7 @@ Public Class ConfigSql
     Private Sub bttSave_Click(sender As Object, e As EventArgs) Handles bttSave.Click
         Dim sTemp As String = ""
 
-        If txtEditor.Text.ToString <> "" Then
+        If txtEditor.Text <> "" Then
             sTemp = Replace(txtEditor.Text, vbNewLine, " ")
             ' This is a single pass: four spaces become two, not one.
             sTemp = sTemp.Replace("  ", " ")

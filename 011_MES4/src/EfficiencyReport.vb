@@ -457,7 +457,7 @@ Public Class EfficiencyReport
         csvString = t.table_to_csv(dtReportData)
 
         ' False means an existing file is overwritten, not appended to.
-        My.Computer.FileSystem.WriteAllText(fullfile, csvString.ToString, False)
+        My.Computer.FileSystem.WriteAllText(fullfile, csvString, False)
 
     End Sub
 

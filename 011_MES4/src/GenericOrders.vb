@@ -381,9 +381,9 @@ Public Class GenericOrders
         Dim LowLimit As Integer
         ' Text that is not a whole number raises an InvalidCastException here, before anything is
         ' written.
-        LowLimit = txtLowLimit.Text.ToString
+        LowLimit = txtLowLimit.Text
         Dim HighLimit As Integer
-        HighLimit = txtHighLimit.Text.ToString
+        HighLimit = txtHighLimit.Text
         Dim MClass As Integer
         MClass = cbMClass.SelectedValue
         Dim MNo As Integer
