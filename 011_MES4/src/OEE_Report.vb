@@ -180,8 +180,8 @@ Public Class OEE_Report
             ' s of a 3600 s range gives 0.833. A range of zero seconds gives 0.
             If timeSpanAll.TotalSeconds <> 0 Then availability = timeSpanAuto.TotalSeconds / timeSpanAll.TotalSeconds
 
-            Dim prekresekSart As Integer = 0 ' --- pocet povych clanku z dane doby
-            Dim prekresekEnd As Integer = 0 ' --- pocet uplne spatnych clanku z dane doby
+            Dim goodParts As Integer = 0 ' --- pocet povych clanku z dane doby
+            Dim faultyParts As Integer = 0 ' --- pocet uplne spatnych clanku z dane doby
 
             Dim dtPartsReport As DataTable = SqlCommand.SqlCommand("SELECT tblPartsReport.* " &
                                    "FROM tblPartsReport " &
@@ -191,9 +191,9 @@ Public Class OEE_Report
 
                 ' An ErrorId of 0 counts as a good part; any other value counts as faulty.
                 If rowParts.Item("ErrorId") = 0 Then
-                    prekresekSart += 1
+                    goodParts += 1
                 Else
-                    prekresekEnd += 1
+                    faultyParts += 1
                 End If
             Next
 
@@ -202,10 +202,10 @@ Public Class OEE_Report
             ' With no good parts, quality is set to 0 instead of dividing by zero. Otherwise it is
             ' (good − faulty) / good. Example: 10 good and 2 faulty give 0.8. More faulty than
             ' good parts gives a negative value, which is clamped further down.
-            If prekresekSart = 0 Then
+            If goodParts = 0 Then
                 quality = 0
             Else
-                quality = (prekresekSart - prekresekEnd) / prekresekSart
+                quality = (goodParts - faultyParts) / goodParts
             End If
 
             ' These are steps planned to end strictly inside the range. The filter compares
@@ -226,9 +226,9 @@ Public Class OEE_Report
             ' OEE is built from the unclamped factors. Example: 0.833 × 0.8 × 0.8 ≈ 0.533.
             Dim OEE As Decimal = efficiency * quality * availability
 
-            Dim but As New Tools
+            Dim myTools As New Tools
             Dim img As System.Drawing.Image = System.Drawing.Image.FromFile(rowResource("Picture"))
-            Dim newPic As System.Drawing.Image = but.PicResizeByWidth(img, 28)
+            Dim newPic As System.Drawing.Image = myTools.PicResizeByWidth(img, 28)
             ' Each value is held to 0..1 so it fits the fixed 0..1 chart axis.
             If OEE > 1 Then
                 OEE = 1

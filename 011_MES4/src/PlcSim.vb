@@ -350,7 +350,7 @@ Partial Public Class PlcSim
         DbCommand_.Open()
         dtMessages = DbCommand_.SqlCommand("SELECT tblSqlQuery.MClass, tblSqlQuery.MNo, tblSqlQuery.Short, tblSqlQuery.Description, tblSqlQuery.SqlString, tblSqlQuery.AnswerParameterList, tblSqlQuery.QueryParameterList  FROM tblSqlQuery ORDER BY tblSqlQuery.MClass, tblSqlQuery.MNo;")
         Dim dtTmp = DbCommand_.SqlCommand("SELECT * FROM tblResource")
-        Dim dtResourceID = DbCommand_.SqlCommand("SELECT * FROM tblErrorCodes ORDER BY ErrorId")
+        Dim dtErrorCodes = DbCommand_.SqlCommand("SELECT * FROM tblErrorCodes ORDER BY ErrorId")
 
         DbCommand_.Close()
         Dim I As Integer = dtMessages.Rows.Count
@@ -367,8 +367,7 @@ Partial Public Class PlcSim
         cbResourceId.DisplayMember = "ResourceName"
         cbResourceId.ValueMember = "ResourceID"
 
-        ' dtResourceID holds the rows of tblErrorCodes.
-        cbErrorCodes.DataSource = dtResourceID
+        cbErrorCodes.DataSource = dtErrorCodes
         cbErrorCodes.DisplayMember = "Short"
         cbErrorCodes.ValueMember = "ErrorID"
 

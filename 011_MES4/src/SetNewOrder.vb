@@ -54,10 +54,10 @@ Public Class SetNewOrder
         ' Writes the current next order number back to Config.xml so the file matches the number
         ' in memory.
         Dim nOrder As Integer = Main.dtConfigONo.Rows(0)("nextONo")
-        Dim k As New dsConfig
-        k.ReadXml("Configuration\Config.xml")
-        k.Tables("ConfigONo").Rows(0)("nextONo") = nOrder
-        k.WriteXml("Configuration\Config.xml")
+        Dim dsConfigONo As New dsConfig
+        dsConfigONo.ReadXml("Configuration\Config.xml")
+        dsConfigONo.Tables("ConfigONo").Rows(0)("nextONo") = nOrder
+        dsConfigONo.WriteXml("Configuration\Config.xml")
 
         ' Tables first, then bindings, then the first position row, which needs both.
         setDatatables()
@@ -738,10 +738,10 @@ Public Class SetNewOrder
                 ' Read before the list is refilled, because changing DataSource changes
                 ' SelectedValue while the old binding still writes to Parameter.
                 Dim intVal As Integer = bsSetStepsParameters.Item(bsSetStepsParameters.Position)("Parameter").ToString
-                Dim QQ As String = bsSetStepsParameters.Item(bsSetStepsParameters.Position)("QuerryChooseParameter").ToString
+                Dim QueryChoose As String = bsSetStepsParameters.Item(bsSetStepsParameters.Position)("QuerryChooseParameter").ToString
                 Dim db As New DbCommand
                 db.Open()
-                Dim dtCombo As DataTable = db.SqlCommand(QQ)
+                Dim dtCombo As DataTable = db.SqlCommand(QueryChoose)
                 db.Close()
                 cbValue.DataSource = dtCombo
                 cbValue.ValueMember = "ValueMember"

@@ -43,7 +43,7 @@ Public Class SetupParameter
 
         wDB_Command.Open()
 
-        Dim wParameterTam As DataTable = wDB_Command.SqlCommand("SELECT * FROM tblParameterTypes")
+        Dim wParameterTypes As DataTable = wDB_Command.SqlCommand("SELECT * FROM tblParameterTypes")
 
         Dim wParameterValueTypes As DataTable = wDB_Command.SqlCommand("SELECT * FROM tblParameterValueTypes")
 
@@ -83,7 +83,7 @@ Public Class SetupParameter
 
         ' The tables are bound after Close, so they must keep their rows without an open
         ' connection.
-        cbType.DataSource = wParameterTam
+        cbType.DataSource = wParameterTypes
         cbType.ValueMember = "Type"
         cbType.DisplayMember = "Description"
         cbType.SelectedValue = getParameterType

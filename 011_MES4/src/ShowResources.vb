@@ -342,10 +342,10 @@ Public Class ShowResources
         strAktPicture = OpenFileDialogPicture.FileName
 
         If strAktPicture > "" Then
-            Dim you As String = System.IO.Path.GetDirectoryName(System.Windows.Forms.Application.ExecutablePath) & "\"
+            Dim pathbin As String = System.IO.Path.GetDirectoryName(System.Windows.Forms.Application.ExecutablePath) & "\"
             ' Paths under the program folder are stored relative, e.g. "<program
             ' folder>\Pictures\a.png" becomes "Pictures\a.png".
-            If strAktPicture.Contains(you) Then strAktPicture = strAktPicture.Replace(you, "")
+            If strAktPicture.Contains(pathbin) Then strAktPicture = strAktPicture.Replace(pathbin, "")
             txtPicture.Text = strAktPicture
         End If
     End Sub

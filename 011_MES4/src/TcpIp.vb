@@ -135,11 +135,11 @@ Public Class TcpIp
         'Endlosthread starten, der in der reto kommt, solage der client verbunden ist
         Try
             While (Client(index).Connected)
-                Dim bax As Integer = index
+                Dim intIndex As Integer = index
                 Try
                     'Buffer erstellen
-                    Dim GetBuffer(Client(bax).ReceiveBufferSize) As Byte
-                    stream(bax).Read(GetBuffer, 0, 2)
+                    Dim GetBuffer(Client(intIndex).ReceiveBufferSize) As Byte
+                    stream(intIndex).Read(GetBuffer, 0, 2)
                     If Not GetBuffer(0) = Nothing Then
                         TcpIPDataPresent = True
                         Dim strData As String
@@ -147,7 +147,7 @@ Public Class TcpIp
 
                         'Daten verarbeiten-----------------------------------------------------------------------------------
                         Dim TcpIpData As New Main.TcpIpStream
-                        TcpIpData.Address = arrVerbindungenTcp(bax) 'IP-Adresse
+                        TcpIpData.Address = arrVerbindungenTcp(intIndex) 'IP-Adresse
 
                         If GetBuffer(0) = 51 And GetBuffer(1) = 51 Then 'Binary Data
 
@@ -161,7 +161,7 @@ Public Class TcpIp
                             TcpIpData.Header = ByteArrHeader
                             TcpIpData.Header(0) = GetBuffer(0)
                             TcpIpData.Header(1) = GetBuffer(1)
-                            ReadAll(stream(bax), GetBuffer, 126)
+                            ReadAll(stream(intIndex), GetBuffer, 126)
 
                             'Header
                             For i = 0 To 125
@@ -187,7 +187,7 @@ Public Class TcpIp
                             'Datenteil einlesen
                             Dim BytArrData(Datalength - 1) As Byte
                             If Datalength > 0 Then
-                                ReadAll(stream(bax), BytArrData, Datalength)
+                                ReadAll(stream(intIndex), BytArrData, Datalength)
                             End If
                             TcpIpData.Data = BytArrData
                             'Data Recieved Event verschicken-----------------------------------------------------------------------------------
@@ -205,18 +205,18 @@ Public Class TcpIp
                             bytarr(0) = 0
                             Dim i As Integer = 0
                             While Not bytarr(0) = 13 'Bis zum Ende der Übertragung= Carrige Return
-                                stream(bax).Read(bytarr, 0, 1)
+                                stream(intIndex).Read(bytarr, 0, 1)
                                 GetBuffer(i + 2) = bytarr(0)
                                 i += 1
                                 Threading.Thread.Sleep(1)
                             End While
 
                             'Text decodieren
-                            Dim nn As String = Encoding.ASCII.GetString(GetBuffer)
+                            Dim strText As String = Encoding.ASCII.GetString(GetBuffer)
 
                             'Nur einfache TCP/ip Kommunikation, und Str
                             TcpIpData.bSimple = True
-                            TcpIpData.strData = nn
+                            TcpIpData.strData = strText
                             'Binäre Daten sind leer
                             Dim barr(127) As Byte
                             TcpIpData.Header = barr
@@ -235,7 +235,7 @@ Public Class TcpIp
                     If Not TcpIPDataPresent Then
                         'Kein senden bei einfacher Kommunikation
                         Dim buffer(0) As Byte
-                        stream(bax).Write(buffer, 0, 1)
+                        stream(intIndex).Write(buffer, 0, 1)
                     End If
 
                     TcpIPDataPresent = False
