@@ -376,8 +376,7 @@ Public Class ShowFinishedOrders
                 ' chart for that order.
                 genTreeView()
                 If tvOrder.Nodes.Count > 0 Then
-                    Dim myNode As TreeNode = tvOrder.Nodes(0)
-                    tvOrder.SelectedNode = myNode
+                    tvOrder.SelectedNode = tvOrder.Nodes(0)
                     tvOrder.Select()
                 End If
             End If
@@ -439,8 +438,7 @@ Public Class ShowFinishedOrders
 
                     genTreeView()
                     If tvOrder.Nodes.Count > 0 Then
-                        Dim myNode As TreeNode = tvOrder.Nodes(0)
-                        tvOrder.SelectedNode = myNode
+                        tvOrder.SelectedNode = tvOrder.Nodes(0)
                         tvOrder.Select()
                     End If
                 End If

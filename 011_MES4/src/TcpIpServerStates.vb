@@ -663,8 +663,7 @@ Public Class TcpIpServerStates
     Public Function GetBits(ByVal arg As Byte) As BitArray
         Dim byteArr(0) As Byte
         byteArr(0) = arg
-        Dim barr As New BitArray(byteArr)
-        Return barr
+        Return New BitArray(byteArr)
     End Function
     ''' <summary>
     ''' Writes to the first slot whose host part equals Address. The port is ignored, so only one
@@ -675,8 +674,7 @@ Public Class TcpIpServerStates
             For i = 0 To arrVerbindungenTcp.Length - 1
                 Dim _Address As String = arrVerbindungenTcp(i).Split(":")(0)
                 If _Address = Address Then
-                    Dim _i As Integer = i
-                    NetSream = Client(_i).GetStream
+                    NetSream = Client(i).GetStream
                     NetSream.Write(SendArr, 0, SendArr.Length)
                     Exit For
                 End If
