@@ -55,11 +55,11 @@ Partial Public Class PlcSim
         ReceivedStream.Data = Data
 
         ' A reply needs at least the full 128-byte header before DataLength can be read.
-        If Data Is Nothing OrElse Data.Length < 128 Then Return
+        If Data Is Nothing OrElse Data.Length < TcpIpPackage.Data Then Return
         Dim AnswerLength As Integer = BitConverter.ToInt16(Data, TcpIpPackage.DataLength)
         ' This keeps the copy loop below inside Data. With 150 bytes received, DataLength may be
         ' at most 22.
-        If AnswerLength < 0 OrElse AnswerLength > Data.Length - 128 Then Return
+        If AnswerLength < 0 OrElse AnswerLength > Data.Length - TcpIpPackage.Data Then Return
 
         Dim Header = New Byte(127) {}
         Dim Answer = New Byte(AnswerLength - 1) {}
@@ -80,7 +80,7 @@ Partial Public Class PlcSim
                 ReceivedStream.Header(i) = Data(i)
             Next
             For i = 0 To AnswerLength - 1
-                ReceivedStream.Data(i) = Data(i + 128)
+                ReceivedStream.Data(i) = Data(i + TcpIpPackage.Data)
             Next
 
             'Seperate Header
@@ -208,7 +208,7 @@ Partial Public Class PlcSim
         Next
 
         ' Data always starts at 128, however many header bytes were written.
-        ByteCount = 128
+        ByteCount = TcpIpPackage.Data
 
         'Build up Data
         If MClass = 101 And MNo <> 03 Then
@@ -310,7 +310,7 @@ Partial Public Class PlcSim
         SendTime = DateTime.Now
 
         ' This cuts the 640-byte buffer down to the header plus DataLength.
-        ReDim Preserve Buffer(128 + DataLength - 1)
+        ReDim Preserve Buffer(TcpIpPackage.Data + DataLength - 1)
 
         Client.Send(Buffer)
 
