@@ -921,8 +921,8 @@ namespace MelbeFen
 
         private static void SetAppConfigValue()
         {
-            Settings.Default.Lang = System.Globalization.CultureInfo.CurrentCulture.Name.ToString();
-            Settings.Default.Lang1 = System.Globalization.CultureInfo.CurrentCulture.Name.ToString();
+            Settings.Default.Lang = System.Globalization.CultureInfo.CurrentCulture.Name;
+            Settings.Default.Lang1 = System.Globalization.CultureInfo.CurrentCulture.Name;
             Settings.Default.Save();
         }
 

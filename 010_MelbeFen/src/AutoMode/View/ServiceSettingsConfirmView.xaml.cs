@@ -32,7 +32,7 @@ namespace MelbeFen.AutoMode.View
         private void VerifyPasswordTxt_TextChanged(object sender, TextChangedEventArgs e)
         {
             // Copies the visible text into the PasswordBox so both fields hold the same password.
-            VerifyPasswordBx.Password = VerifyPasswordTxt.Text.ToString();
+            VerifyPasswordBx.Password = VerifyPasswordTxt.Text;
         }
     }
 }

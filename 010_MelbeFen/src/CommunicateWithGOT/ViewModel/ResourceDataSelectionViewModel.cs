@@ -288,7 +288,7 @@ namespace MelbeFen.CommunicateWithGOT.ViewModel
         {
             // A user check checks only the direct children; deeper levels follow through their own
             // Checked events as their boxes change.
-            if (!(bool)flag)
+            if (!flag)
             {
                 foreach (MenuItem item in ((MenuItem)((CheckBox)e.OriginalSource).DataContext).Items)
                         item.IsReallyChecked = true;
@@ -300,7 +300,7 @@ namespace MelbeFen.CommunicateWithGOT.ViewModel
         {
             // flagTemp is set back to false only on this branch, so after a programmatic uncheck
             // it stays true until a user uncheck clears it.
-            if (!(bool)flagTemp)
+            if (!flagTemp)
             {
                 foreach (MenuItem item in ((MenuItem)((CheckBox)e.OriginalSource).DataContext).Items)
                         item.IsReallyChecked = false;
@@ -390,7 +390,7 @@ namespace MelbeFen.CommunicateWithGOT.ViewModel
                 string[] result = data.Split();
                 foreach (string word in result)
                 {
-                    if (IsResourceFile(word.ToString()))
+                    if (IsResourceFile(word))
                     {
                         // Segment 0 is the drive part and is skipped, because Root already stands
                         // for the drive; e.g. "A:\\X\\y.G2R" gives nodes "X" and "y.G2R" under
@@ -407,7 +407,7 @@ namespace MelbeFen.CommunicateWithGOT.ViewModel
                                 // not found leaves the search at the deepest match, so the node is
                                 // attached there.
                                 MenuItem result2 = FindParent(Root, nodes, i - 1, (int)nodeParameters.NodeIndex);
-                                BuildNewNode(result2, node, nodes[i].ToString(), word);
+                                BuildNewNode(result2, node, nodes[i], word);
                             }
                         }
                     }

@@ -676,7 +676,7 @@ namespace MelbeFen.StatusView.ViewModel
                         }
                         else
                         {
-                            BuildStatusLogTxt(saveFile.FileName.ToString());
+                            BuildStatusLogTxt(saveFile.FileName);
                         }
                     }
                     else
@@ -689,7 +689,7 @@ namespace MelbeFen.StatusView.ViewModel
                         }
                         else
                         {
-                            BuildStatusLogPDF(saveFile.FileName.ToString());
+                            BuildStatusLogPDF(saveFile.FileName);
                         }
                     }
                     // The chosen folder is remembered even when the save was rejected for its
