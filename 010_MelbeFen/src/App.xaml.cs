@@ -182,7 +182,7 @@ namespace MelbeFen
                                 // usable.
                                 int leftLogo = CommonUtilityFunctions.IsLogoExtentionCorrect(Path.GetExtension(Path.GetFileName(ToolSettingsData.Instance.ConfigData.AppSettings.LogoData.LeftLogoPath)), ToolSettingsData.Instance.ConfigData.AppSettings.LogoData.LeftLogoPath);
 
-                                if (leftLogo == 1)
+                                if (leftLogo == (int)ErrMessageTypes.ImageFileCorrupted)
                                 {
                                     InsertLogo = false;
                                 }
@@ -192,7 +192,7 @@ namespace MelbeFen
                             {
                                 int leftCentreLogo = CommonUtilityFunctions.IsLogoExtentionCorrect(Path.GetExtension(Path.GetFileName(ToolSettingsData.Instance.ConfigData.AppSettings.LogoData.CenterLogoPath)),ToolSettingsData.Instance.ConfigData.AppSettings.LogoData.CenterLogoPath);
 
-                                if (leftCentreLogo == 1)
+                                if (leftCentreLogo == (int)ErrMessageTypes.ImageFileCorrupted)
                                 {
                                     InsertLogoCenter = false;
                                 }
@@ -202,7 +202,7 @@ namespace MelbeFen
                             {
                                 int RightLogo = CommonUtilityFunctions.IsLogoExtentionCorrect(Path.GetExtension(Path.GetFileName(ToolSettingsData.Instance.ConfigData.AppSettings.LogoData.RightLogoPath)),ToolSettingsData.Instance.ConfigData.AppSettings.LogoData.RightLogoPath);
 
-                                if (RightLogo == 1)
+                                if (RightLogo == (int)ErrMessageTypes.ImageFileCorrupted)
                                 {
                                     InsertLogoRight = false;
                                 }

@@ -128,7 +128,7 @@ namespace MelbeFen.Behavior
                     {
                         // A result of 1 from the extension check means the file is rejected; every
                         // other result lets the path through.
-                        if (CommonUtilityFunctions.IsLogoExtentionCorrect(Path.GetExtension(fileDialog.FileName), fileDialog.FileName) == 1)
+                        if (CommonUtilityFunctions.IsLogoExtentionCorrect(Path.GetExtension(fileDialog.FileName), fileDialog.FileName) == (int)ErrMessageTypes.ImageFileCorrupted)
                         {
                             MessageBox.Show(Properties.Resources.InvalidCorruptedLogo, Properties.Resources.ToolName, MessageBoxButton.OK, MessageBoxImage.Asterisk);
                         }

@@ -153,19 +153,19 @@ namespace MelbeFen.IOView.ViewModel
                 // other value keeps the flag true. Each flag is only cleared when its own logo is
                 // enabled.
                 if (ToolSettingsData.Instance.ConfigData.AppSettings.LogoData.LeftLogo &&
-                    Utiities.CommonUtilityFunctions.IsLogoExtentionCorrect(Path.GetExtension(Path.GetFileName(ToolSettingsData.Instance.ConfigData.AppSettings.LogoData.LeftLogoPath)), ToolSettingsData.Instance.ConfigData.AppSettings.LogoData.LeftLogoPath) == 1)
+                    Utiities.CommonUtilityFunctions.IsLogoExtentionCorrect(Path.GetExtension(Path.GetFileName(ToolSettingsData.Instance.ConfigData.AppSettings.LogoData.LeftLogoPath)), ToolSettingsData.Instance.ConfigData.AppSettings.LogoData.LeftLogoPath) == (int)ErrMessageTypes.ImageFileCorrupted)
                 {
                     leftLogoExtCorrect = false;
                 }
 
                 if (ToolSettingsData.Instance.ConfigData.AppSettings.LogoData.CenterLogo &&
-                        Utiities.CommonUtilityFunctions.IsLogoExtentionCorrect(Path.GetExtension(Path.GetFileName(ToolSettingsData.Instance.ConfigData.AppSettings.LogoData.CenterLogoPath)), ToolSettingsData.Instance.ConfigData.AppSettings.LogoData.CenterLogoPath) == 1)
+                        Utiities.CommonUtilityFunctions.IsLogoExtentionCorrect(Path.GetExtension(Path.GetFileName(ToolSettingsData.Instance.ConfigData.AppSettings.LogoData.CenterLogoPath)), ToolSettingsData.Instance.ConfigData.AppSettings.LogoData.CenterLogoPath) == (int)ErrMessageTypes.ImageFileCorrupted)
                 {
                     centerLogoExtCorrect = false;
                 }
 
                 if (ToolSettingsData.Instance.ConfigData.AppSettings.LogoData.RightLogo &&
-                        Utiities.CommonUtilityFunctions.IsLogoExtentionCorrect(Path.GetExtension(Path.GetFileName(ToolSettingsData.Instance.ConfigData.AppSettings.LogoData.RightLogoPath)), ToolSettingsData.Instance.ConfigData.AppSettings.LogoData.RightLogoPath) == 1)
+                        Utiities.CommonUtilityFunctions.IsLogoExtentionCorrect(Path.GetExtension(Path.GetFileName(ToolSettingsData.Instance.ConfigData.AppSettings.LogoData.RightLogoPath)), ToolSettingsData.Instance.ConfigData.AppSettings.LogoData.RightLogoPath) == (int)ErrMessageTypes.ImageFileCorrupted)
                 {
                     rightLogoExtCorrect = false;
                 }

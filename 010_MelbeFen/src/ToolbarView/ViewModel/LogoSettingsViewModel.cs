@@ -929,7 +929,7 @@ namespace MelbeFen.ToolbarView.ViewModel
                         // IsLogoExtentionCorrect returning 1 for every checked position with a
                         // non-empty image selects the three-file message. These branches write the
                         // cleared state to the config and return without closing the dialog.
-                        if (LeftLogo && CommonUtilityFunctions.IsLogoExtentionCorrect(Path.GetExtension(Path.GetFileName(LogoSettings.LeftLogoPath)), LogoSettings.LeftLogoPath) == 1 && (ImageForLeft != string.Empty) && CenterLogo && CommonUtilityFunctions.IsLogoExtentionCorrect(Path.GetExtension(Path.GetFileName(LogoSettings.CenterLogoPath)), LogoSettings.CenterLogoPath) == 1 && (ImageForCenter != string.Empty) && RightLogo && CommonUtilityFunctions.IsLogoExtentionCorrect(Path.GetExtension(Path.GetFileName(LogoSettings.RightLogoPath)), LogoSettings.RightLogoPath) == 1 && (ImageForRight != string.Empty))
+                        if (LeftLogo && CommonUtilityFunctions.IsLogoExtentionCorrect(Path.GetExtension(Path.GetFileName(LogoSettings.LeftLogoPath)), LogoSettings.LeftLogoPath) == (int)ErrMessageTypes.ImageFileCorrupted && (ImageForLeft != string.Empty) && CenterLogo && CommonUtilityFunctions.IsLogoExtentionCorrect(Path.GetExtension(Path.GetFileName(LogoSettings.CenterLogoPath)), LogoSettings.CenterLogoPath) == (int)ErrMessageTypes.ImageFileCorrupted && (ImageForCenter != string.Empty) && RightLogo && CommonUtilityFunctions.IsLogoExtentionCorrect(Path.GetExtension(Path.GetFileName(LogoSettings.RightLogoPath)), LogoSettings.RightLogoPath) == (int)ErrMessageTypes.ImageFileCorrupted && (ImageForRight != string.Empty))
                         {
                             dialogService.ShowMessageBox(string.Format(Properties.Resources.InvalidCorruptedLogoFile3, LogoSettings.LeftLogoPath
                             , LogoSettings.CenterLogoPath, LogoSettings.RightLogoPath), MessageTypes.Error);
@@ -950,7 +950,7 @@ namespace MelbeFen.ToolbarView.ViewModel
                             // The same precedence as the no-image checks applies: pairs in the
                             // order left+center, center+right, left+right, then single positions.
                             // The first match is the only one handled.
-                            if (LeftLogo && CommonUtilityFunctions.IsLogoExtentionCorrect(Path.GetExtension(Path.GetFileName(LogoSettings.LeftLogoPath)), LogoSettings.LeftLogoPath) == 1 && (ImageForLeft != string.Empty) && CenterLogo && CommonUtilityFunctions.IsLogoExtentionCorrect(Path.GetExtension(Path.GetFileName(LogoSettings.CenterLogoPath)), LogoSettings.CenterLogoPath) == 1 && (ImageForCenter != string.Empty))
+                            if (LeftLogo && CommonUtilityFunctions.IsLogoExtentionCorrect(Path.GetExtension(Path.GetFileName(LogoSettings.LeftLogoPath)), LogoSettings.LeftLogoPath) == (int)ErrMessageTypes.ImageFileCorrupted && (ImageForLeft != string.Empty) && CenterLogo && CommonUtilityFunctions.IsLogoExtentionCorrect(Path.GetExtension(Path.GetFileName(LogoSettings.CenterLogoPath)), LogoSettings.CenterLogoPath) == (int)ErrMessageTypes.ImageFileCorrupted && (ImageForCenter != string.Empty))
                             {
                                 dialogService.ShowMessageBox(string.Format(Properties.Resources.InvalidCorruptedLogoFile2, LogoSettings.LeftLogoPath
                             , LogoSettings.CenterLogoPath), MessageTypes.Error);
@@ -960,7 +960,7 @@ namespace MelbeFen.ToolbarView.ViewModel
                                 ToolSettingsData.Instance.ConfigData.AppSettings.LogoData.CenterLogoPath = string.Empty;
                                 return;
                             }
-                            else if (CenterLogo && CommonUtilityFunctions.IsLogoExtentionCorrect(Path.GetExtension(Path.GetFileName(LogoSettings.CenterLogoPath)), LogoSettings.CenterLogoPath) == 1 && (ImageForCenter != string.Empty) && RightLogo && CommonUtilityFunctions.IsLogoExtentionCorrect(Path.GetExtension(Path.GetFileName(LogoSettings.RightLogoPath)), LogoSettings.RightLogoPath) == 1 && (ImageForRight != string.Empty))
+                            else if (CenterLogo && CommonUtilityFunctions.IsLogoExtentionCorrect(Path.GetExtension(Path.GetFileName(LogoSettings.CenterLogoPath)), LogoSettings.CenterLogoPath) == (int)ErrMessageTypes.ImageFileCorrupted && (ImageForCenter != string.Empty) && RightLogo && CommonUtilityFunctions.IsLogoExtentionCorrect(Path.GetExtension(Path.GetFileName(LogoSettings.RightLogoPath)), LogoSettings.RightLogoPath) == (int)ErrMessageTypes.ImageFileCorrupted && (ImageForRight != string.Empty))
                             {
                                 dialogService.ShowMessageBox(string.Format(Properties.Resources.InvalidCorruptedLogoFile2, LogoSettings.CenterLogoPath
                             , LogoSettings.RightLogoPath), MessageTypes.Error);
@@ -970,7 +970,7 @@ namespace MelbeFen.ToolbarView.ViewModel
                                 ToolSettingsData.Instance.ConfigData.AppSettings.LogoData.RightLogoPath= string.Empty;
                                 return;
                             }
-                            else if (LeftLogo && CommonUtilityFunctions.IsLogoExtentionCorrect(Path.GetExtension(Path.GetFileName(LogoSettings.LeftLogoPath)), LogoSettings.LeftLogoPath) == 1 && (ImageForLeft != string.Empty) && RightLogo && CommonUtilityFunctions.IsLogoExtentionCorrect(Path.GetExtension(Path.GetFileName(LogoSettings.RightLogoPath)), LogoSettings.RightLogoPath) == 1 && (ImageForRight != string.Empty))
+                            else if (LeftLogo && CommonUtilityFunctions.IsLogoExtentionCorrect(Path.GetExtension(Path.GetFileName(LogoSettings.LeftLogoPath)), LogoSettings.LeftLogoPath) == (int)ErrMessageTypes.ImageFileCorrupted && (ImageForLeft != string.Empty) && RightLogo && CommonUtilityFunctions.IsLogoExtentionCorrect(Path.GetExtension(Path.GetFileName(LogoSettings.RightLogoPath)), LogoSettings.RightLogoPath) == (int)ErrMessageTypes.ImageFileCorrupted && (ImageForRight != string.Empty))
                             {
                                 dialogService.ShowMessageBox(string.Format(Properties.Resources.InvalidCorruptedLogoFile2, LogoSettings.LeftLogoPath
                             , LogoSettings.RightLogoPath), MessageTypes.Error);
@@ -980,7 +980,7 @@ namespace MelbeFen.ToolbarView.ViewModel
                                 ToolSettingsData.Instance.ConfigData.AppSettings.LogoData.RightLogoPath = string.Empty;
                                 return;
                             }
-                            else if (LeftLogo && CommonUtilityFunctions.IsLogoExtentionCorrect(Path.GetExtension(Path.GetFileName(LogoSettings.LeftLogoPath)), LogoSettings.LeftLogoPath) == 1 && (ImageForLeft != string.Empty))
+                            else if (LeftLogo && CommonUtilityFunctions.IsLogoExtentionCorrect(Path.GetExtension(Path.GetFileName(LogoSettings.LeftLogoPath)), LogoSettings.LeftLogoPath) == (int)ErrMessageTypes.ImageFileCorrupted && (ImageForLeft != string.Empty))
                             {
                                 dialogService.ShowMessageBox(string.Format(Properties.Resources.InvalidCorruptedLogoFile1, LogoSettings.LeftLogoPath), MessageTypes.Error);
                                 ToolSettingsData.Instance.ConfigData.AppSettings.LogoData.LeftLogo = false;
@@ -988,7 +988,7 @@ namespace MelbeFen.ToolbarView.ViewModel
                                 return;
                             }
 
-                            else if (CenterLogo && CommonUtilityFunctions.IsLogoExtentionCorrect(Path.GetExtension(Path.GetFileName(LogoSettings.CenterLogoPath)), LogoSettings.CenterLogoPath) == 1 && (ImageForCenter != string.Empty))
+                            else if (CenterLogo && CommonUtilityFunctions.IsLogoExtentionCorrect(Path.GetExtension(Path.GetFileName(LogoSettings.CenterLogoPath)), LogoSettings.CenterLogoPath) == (int)ErrMessageTypes.ImageFileCorrupted && (ImageForCenter != string.Empty))
                             {
                                 dialogService.ShowMessageBox(string.Format(Properties.Resources.InvalidCorruptedLogoFile1, LogoSettings.CenterLogoPath), MessageTypes.Error);
                                 ToolSettingsData.Instance.ConfigData.AppSettings.LogoData.CenterLogo = false;
@@ -996,7 +996,7 @@ namespace MelbeFen.ToolbarView.ViewModel
                                 return;
                             }
 
-                            else if (RightLogo && CommonUtilityFunctions.IsLogoExtentionCorrect(Path.GetExtension(Path.GetFileName(LogoSettings.RightLogoPath)), LogoSettings.RightLogoPath) == 1 && (ImageForRight != string.Empty))
+                            else if (RightLogo && CommonUtilityFunctions.IsLogoExtentionCorrect(Path.GetExtension(Path.GetFileName(LogoSettings.RightLogoPath)), LogoSettings.RightLogoPath) == (int)ErrMessageTypes.ImageFileCorrupted && (ImageForRight != string.Empty))
                             {
                                 dialogService.ShowMessageBox(string.Format(Properties.Resources.InvalidCorruptedLogoFile1, LogoSettings.RightLogoPath), MessageTypes.Error);
                                 ToolSettingsData.Instance.ConfigData.AppSettings.LogoData.RightLogo = false;
