@@ -190,9 +190,9 @@ namespace MelbeFen
 
                             if (ToolSettingsData.Instance.ConfigData.AppSettings.LogoData.CenterLogo)
                             {
-                                int leftCentreLogo = CommonUtilityFunctions.IsLogoExtentionCorrect(Path.GetExtension(Path.GetFileName(ToolSettingsData.Instance.ConfigData.AppSettings.LogoData.CenterLogoPath)),ToolSettingsData.Instance.ConfigData.AppSettings.LogoData.CenterLogoPath);
+                                int centreLogo = CommonUtilityFunctions.IsLogoExtentionCorrect(Path.GetExtension(Path.GetFileName(ToolSettingsData.Instance.ConfigData.AppSettings.LogoData.CenterLogoPath)),ToolSettingsData.Instance.ConfigData.AppSettings.LogoData.CenterLogoPath);
 
-                                if (leftCentreLogo == (int)ErrMessageTypes.ImageFileCorrupted)
+                                if (centreLogo == (int)ErrMessageTypes.ImageFileCorrupted)
                                 {
                                     InsertLogoCenter = false;
                                 }

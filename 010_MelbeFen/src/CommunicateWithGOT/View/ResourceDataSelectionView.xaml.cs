@@ -154,12 +154,12 @@ namespace MelbeFen.CommunicateWithGOT.View
             {
                 // Focus is sent to the first item only when the tree was refreshed and focus came
                 // by Tab from the drive-info button or Shift+Tab from OK.
-                if ((ResourceDataSelectionViewModel.isTreeViewRefreshed1 && isTabPressedFromGDIButton) || (ResourceDataSelectionViewModel.isTreeViewRefreshed1 && isShiftTabPressedFromOKButton))
+                if ((ResourceDataSelectionViewModel.isTreeViewRefreshed && isTabPressedFromGDIButton) || (ResourceDataSelectionViewModel.isTreeViewRefreshed && isShiftTabPressedFromOKButton))
                 {
                     if (trvMenu.Items.Count > 0)
                     {
                        ((TreeViewItem)trvMenu.ItemContainerGenerator.ContainerFromItem(trvMenu.Items[0])).Focus();
-                        ResourceDataSelectionViewModel.isTreeViewRefreshed1 = false;
+                        ResourceDataSelectionViewModel.isTreeViewRefreshed = false;
                         isTabPressedFromGDIButton = false;
                         isShiftTabPressedFromOKButton = false;
                     }
@@ -167,7 +167,7 @@ namespace MelbeFen.CommunicateWithGOT.View
                 }
                 // All three flags are reset on every focus gain, so a stale key flag cannot
                 // redirect a later focus change.
-                ResourceDataSelectionViewModel.isTreeViewRefreshed1 = false;
+                ResourceDataSelectionViewModel.isTreeViewRefreshed = false;
                 isTabPressedFromGDIButton = false;
                 isShiftTabPressedFromOKButton = false;
             }

@@ -76,7 +76,7 @@ namespace MelbeFen.CommunicateWithGOT.ViewModel
         public ICommand TreeViewPreviewKeyDown { get; set; }
 
         public static bool flag = false, flagTemp = false;
-        public static bool isTreeViewRefreshed1 = false;
+        public static bool isTreeViewRefreshed = false;
         public static string ResourceFileStringToCWGVM = string.Empty;
         public static string ResourceFileStringToCWGVMForDuplicacyCheck = string.Empty;
         private ICustomDialogService dialogService;
@@ -181,7 +181,7 @@ namespace MelbeFen.CommunicateWithGOT.ViewModel
                                 // PrepareTree reuses the same Root, which was emptied above, so
                                 // repeated fetches do not merge drives.
                                 trvMenu.Items.Add(PrepareTree(getDriveCommandResult.Item1));
-                                isTreeViewRefreshed1 = true;
+                                isTreeViewRefreshed = true;
                                 // Brings the refreshed tree back to the top; the first
                                 // ScrollViewer found depth-first in the tree's visual children is
                                 // used.
@@ -406,8 +406,8 @@ namespace MelbeFen.CommunicateWithGOT.ViewModel
                                 // Walks down from Root using the earlier path segments; a segment
                                 // not found leaves the search at the deepest match, so the node is
                                 // attached there.
-                                MenuItem result2 = FindParent(Root, nodes, i - 1, (int)nodeParameters.NodeIndex);
-                                BuildNewNode(result2, node, nodes[i], word);
+                                MenuItem parentNode = FindParent(Root, nodes, i - 1, (int)nodeParameters.NodeIndex);
+                                BuildNewNode(parentNode, node, nodes[i], word);
                             }
                         }
                     }

@@ -144,7 +144,7 @@ namespace MelbeFen.ExplorerView.ViewModel
                 MessengerInstance.Register<ExplorerModel>(this, (action) => ReceiveMessage(action));
 
                 //We need this message to be called first
-                MessengerInstance.Register<PropertyChangedMessage<string>>(this, InputFolderPathChanged1);
+                MessengerInstance.Register<PropertyChangedMessage<string>>(this, InputFolderPathChanged);
                 MessengerInstance.Register<PropertyChangedMessage<string>>(this, DeSelectAll);
                 MessengerInstance.Register<PropertyChangedMessage<string>>(this, RefreshDir);
                 MessengerInstance.Register<PropertyChangedMessage<string>>(this, SelectAllFiles);
@@ -619,9 +619,9 @@ namespace MelbeFen.ExplorerView.ViewModel
 
         #endregion
 
-        #region InputFolderPathChanged1
+        #region InputFolderPathChanged
 
-        private void InputFolderPathChanged1(PropertyChangedMessage<string> propertyDetails)
+        private void InputFolderPathChanged(PropertyChangedMessage<string> propertyDetails)
         {
             // A "MoveUp" old value marks navigation to the parent folder, which lists files
             // without output filtering.

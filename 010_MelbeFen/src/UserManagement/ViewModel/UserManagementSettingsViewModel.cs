@@ -372,9 +372,9 @@ namespace MelbeFen.UserManagement.ViewModel
                         }
                         if (!string.IsNullOrEmpty(user))
                         {
-                            DialogService obj1 = new DialogService();
-                            ChangePasswordViewModel changePasswordViewModel = new ChangePasswordViewModel(obj1, UserDto) { UserName = user, UserId = myId };
-                            ((ICustomDialogService)obj1).ShowDialog(typeof(ChangePasswordView), changePasswordViewModel);
+                            DialogService passwordDialogService = new DialogService();
+                            ChangePasswordViewModel changePasswordViewModel = new ChangePasswordViewModel(passwordDialogService, UserDto) { UserName = user, UserId = myId };
+                            ((ICustomDialogService)passwordDialogService).ShowDialog(typeof(ChangePasswordView), changePasswordViewModel);
                             UserDto = changePasswordViewModel.UserMgtUserDto;
                             if (dat.IsFocused)
                             {
@@ -451,8 +451,8 @@ namespace MelbeFen.UserManagement.ViewModel
                     if (UserDto.Count > 0)
                     {
 
-                        var asg = UserDto.Any(x => x.UserGroup == MelbeFen.Properties.Resources.EnumUserGroupAdmin);
-                        if (!asg && EnableUserLogin)
+                        var hasAdminUser = UserDto.Any(x => x.UserGroup == MelbeFen.Properties.Resources.EnumUserGroupAdmin);
+                        if (!hasAdminUser && EnableUserLogin)
                         {
                             dialogService.ShowMessageBox(MelbeFen.Properties.Resources.EnableUserLoginMsg, MessageTypes.Information);
                         }
@@ -745,10 +745,10 @@ namespace MelbeFen.UserManagement.ViewModel
         /// </summary>
         private void OnCheckAllUsers()
         {
-            var aa = UserDto;
+            var previousUsers = UserDto;
             UserDto = new ObservableCollection<Users>();
 
-            foreach (var item in aa)
+            foreach (var item in previousUsers)
             {
                 Users UserCollection = new Users
                 {
@@ -828,10 +828,10 @@ namespace MelbeFen.UserManagement.ViewModel
         /// <param name="obj"></param>
         private void ClearPassword(object obj)
         {
-            var apa = obj as PasswordBox;
+            var passwordBox = obj as PasswordBox;
             if (!EnableUserLogin)
             {
-                apa.Clear();
+                passwordBox.Clear();
                 this.UserName = string.Empty;
                 userGroup = UserGroup.Admin;
 
