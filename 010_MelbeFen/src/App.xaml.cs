@@ -1150,9 +1150,8 @@ namespace MelbeFen
                     // The resource text carries a [HeaderPosition] placeholder, which is replaced
                     // with the localized name of the failing position.
                     var message = MelbeFen.Properties.Resources.MaxHeaderTextInfoMsg.Replace("[HeaderPosition]", position);
-                    var warning = MelbeFen.Properties.Resources.ToolName;
 
-                    if (MessageBox.Show(message, warning, MessageBoxButton.YesNo, MessageBoxImage.Warning) == MessageBoxResult.Yes)
+                    if (MessageBox.Show(message, MelbeFen.Properties.Resources.ToolName, MessageBoxButton.YesNo, MessageBoxImage.Warning) == MessageBoxResult.Yes)
                     {
                         disableHeader();
                     }
@@ -1186,9 +1185,8 @@ namespace MelbeFen
                 if (!isFooterValid)
                 {
                     var message = MelbeFen.Properties.Resources.MaxFooterTextInfoMsg.Replace("[FooterPosition]", position);
-                    var warning = MelbeFen.Properties.Resources.ToolName;
 
-                    if (MessageBox.Show(message, warning, MessageBoxButton.YesNo, MessageBoxImage.Warning) == MessageBoxResult.Yes)
+                    if (MessageBox.Show(message, MelbeFen.Properties.Resources.ToolName, MessageBoxButton.YesNo, MessageBoxImage.Warning) == MessageBoxResult.Yes)
                     {
                         disableFooter();
                     }
@@ -1222,9 +1220,8 @@ namespace MelbeFen
                 if (!isHeaderValid)
                 {
                     var message = MelbeFen.Properties.Resources.MaxHeaderTextLinesInfoMsg.Replace("[HeaderPosition]", position);
-                    var warning = MelbeFen.Properties.Resources.ToolName;
 
-                    if (MessageBox.Show(message, warning, MessageBoxButton.YesNo, MessageBoxImage.Warning) == MessageBoxResult.Yes)
+                    if (MessageBox.Show(message, MelbeFen.Properties.Resources.ToolName, MessageBoxButton.YesNo, MessageBoxImage.Warning) == MessageBoxResult.Yes)
                     {
                         disableHeader();
                     }
@@ -1258,9 +1255,8 @@ namespace MelbeFen
                 if (!isFooterValid)
                 {
                     var message = MelbeFen.Properties.Resources.MaxFooterTextLinesInfoMsg.Replace("[FooterPosition]", position);
-                    var warning = MelbeFen.Properties.Resources.ToolName;
 
-                    if (MessageBox.Show(message, warning, MessageBoxButton.YesNo, MessageBoxImage.Warning) == MessageBoxResult.Yes)
+                    if (MessageBox.Show(message, MelbeFen.Properties.Resources.ToolName, MessageBoxButton.YesNo, MessageBoxImage.Warning) == MessageBoxResult.Yes)
                     {
                         disableFooter();
                     }
@@ -1294,9 +1290,8 @@ namespace MelbeFen
                 if (!isHeaderValid)
                 {
                     var message = MelbeFen.Properties.Resources.MaxHeaderTextPerLineInfoMsg.Replace("[HeaderPosition]", position);
-                    var warning = MelbeFen.Properties.Resources.ToolName;
 
-                    if (MessageBox.Show(message, warning, MessageBoxButton.YesNo, MessageBoxImage.Warning) == MessageBoxResult.Yes)
+                    if (MessageBox.Show(message, MelbeFen.Properties.Resources.ToolName, MessageBoxButton.YesNo, MessageBoxImage.Warning) == MessageBoxResult.Yes)
                     {
                         disableHeader();
                     }
@@ -1330,9 +1325,8 @@ namespace MelbeFen
                 if (!isFooterValid)
                 {
                     var message = MelbeFen.Properties.Resources.MaxFooterTextPerLineInfoMsg.Replace("[FooterPosition]", position);
-                    var warning = MelbeFen.Properties.Resources.ToolName;
 
-                    if (MessageBox.Show(message, warning, MessageBoxButton.YesNo, MessageBoxImage.Warning) == MessageBoxResult.Yes)
+                    if (MessageBox.Show(message, MelbeFen.Properties.Resources.ToolName, MessageBoxButton.YesNo, MessageBoxImage.Warning) == MessageBoxResult.Yes)
                     {
                         disableFooter();
                     }
@@ -1365,9 +1359,8 @@ namespace MelbeFen
                 if (!isHeaderValid)
                 {
                     var message = MelbeFen.Properties.Resources.InvalidHeaderTextInfoMsg.Replace("[HeaderPosition]", position);
-                    var warning = MelbeFen.Properties.Resources.ToolName;
 
-                    if (MessageBox.Show(message, warning, MessageBoxButton.YesNo, MessageBoxImage.Warning) == MessageBoxResult.Yes)
+                    if (MessageBox.Show(message, MelbeFen.Properties.Resources.ToolName, MessageBoxButton.YesNo, MessageBoxImage.Warning) == MessageBoxResult.Yes)
                     {
                         disableHeader();
                     }
@@ -1401,9 +1394,8 @@ namespace MelbeFen
                 if (!isFooterValid)
                 {
                     var message = MelbeFen.Properties.Resources.InvalidFooterTextInfoMsg.Replace("[FooterPosition]", position);
-                    var warning = MelbeFen.Properties.Resources.ToolName;
 
-                    if (MessageBox.Show(message, warning, MessageBoxButton.YesNo, MessageBoxImage.Warning) == MessageBoxResult.Yes)
+                    if (MessageBox.Show(message, MelbeFen.Properties.Resources.ToolName, MessageBoxButton.YesNo, MessageBoxImage.Warning) == MessageBoxResult.Yes)
                     {
                         disableFooter();
                     }

@@ -344,9 +344,8 @@ namespace MelbeFen.UserManagement.ViewModel
                 {
 
                     ObservableCollection<Users> myData = (dat.DataContext as UserManagementSettingsViewModel).UserDto;
-                    var v = myData.Where(x => x.IsChecked).ToList().Count;
 
-                    if (v > 1)
+                    if (myData.Where(x => x.IsChecked).ToList().Count > 1)
                     {
                         dialogService.ShowMessageBox(MelbeFen.Properties.Resources.SingleUserSelectionMessage, MessageTypes.Warning);
                       
