@@ -339,7 +339,7 @@ namespace MelbeFen.UserManagement.ViewModel
             try
             {
                 var dat = obj as DataGrid;
-                int intx = dat.SelectedIndex;
+                int selectedRowIndex = dat.SelectedIndex;
                 if (dat != null)
                 {
 
@@ -377,7 +377,7 @@ namespace MelbeFen.UserManagement.ViewModel
                             UserDto = changePasswordViewModel.UserMgtUserDto;
                             if (dat.IsFocused)
                             {
-                                dat.SelectedIndex = intx;
+                                dat.SelectedIndex = selectedRowIndex;
                                 Messenger.Default.Send("focus", "FocusGrid");
                             }
                         }
