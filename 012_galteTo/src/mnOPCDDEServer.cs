@@ -423,7 +423,7 @@ namespace galteTo
             base.Register();
 
             // Bit 1 of the log level enables register and unregister messages.
-            if (((int)m_clOutPutLog.LogLevel & 1) > 0)
+            if ((m_clOutPutLog.LogLevel & 1) > 0)
             {
                 m_clOutPutLog.WriteLogLine(1, Properties.Resources.MESS_DDESERVER_REGISTER);
             }
@@ -434,7 +434,7 @@ namespace galteTo
         {
             base.Unregister();
 
-            if (((int)m_clOutPutLog.LogLevel & 1) > 0)
+            if ((m_clOutPutLog.LogLevel & 1) > 0)
             {
                 m_clOutPutLog.WriteLogLine(1, Properties.Resources.MESS_DDESERVER_UNREGISTER);
             }
@@ -467,7 +467,7 @@ namespace galteTo
             }
 
             // Bit 8 of the log level enables per-conversation and error messages.
-            if (((int)m_clOutPutLog.LogLevel & 8) > 0)
+            if ((m_clOutPutLog.LogLevel & 8) > 0)
             {
                 m_clOutPutLog.WriteLogLine(8, Properties.Resources.MESS_DDESERVER_ONCONNECT, conversation.Handle.ToString());
             }
@@ -489,7 +489,7 @@ namespace galteTo
                 }
             }
 
-            if (((int)m_clOutPutLog.LogLevel & 8) > 0)
+            if ((m_clOutPutLog.LogLevel & 8) > 0)
             {
                 m_clOutPutLog.WriteLogLine(8, Properties.Resources.MESS_DDESERVER_ONDISCONNECT, conversation.Handle.ToString());
             }
@@ -508,7 +508,7 @@ namespace galteTo
 
         protected override ExecuteResult OnExecute(DdeConversation conversation, string command)
         {
-            if (((int)m_clOutPutLog.LogLevel & 8) > 0)
+            if ((m_clOutPutLog.LogLevel & 8) > 0)
             {
                 m_clOutPutLog.WriteLogLine(8, "[mnOPCDDEServer][OnExecute] - No Method");
             }
@@ -680,7 +680,7 @@ namespace galteTo
             }
             catch (Exception ex)
             {
-                if (((int)m_clOutPutLog.LogLevel & 8) > 0)
+                if ((m_clOutPutLog.LogLevel & 8) > 0)
                 {
                     m_clOutPutLog.WriteLogLine(8, "[mnOPCDDEServer][OnPoke]/[FATAL_ERR] - {0}", ex.Message);
                 }
@@ -721,7 +721,7 @@ namespace galteTo
             }
             catch (Exception ex)
             {
-                if (((int)m_clOutPutLog.LogLevel & 8) > 0)
+                if ((m_clOutPutLog.LogLevel & 8) > 0)
                 {
                     m_clOutPutLog.WriteLogLine(8, "[mnOPCDDEServer][WriteValue]/[FATAL_ERR] - {0}", ex.Message);
                 }
@@ -770,7 +770,7 @@ namespace galteTo
             }
             catch (Exception ex)
             {
-                if (((int)m_clOutPutLog.LogLevel & 8) > 0)
+                if ((m_clOutPutLog.LogLevel & 8) > 0)
                 {
                     m_clOutPutLog.WriteLogLine(8, "[mnOPCDDEServer][UAServerReadAttribute]/[FATAL_ERR] - {0}", ex.Message);
                 }
@@ -801,14 +801,14 @@ namespace galteTo
                             {
                                 // Any non-zero number is true, e.g. 0.5 gives true.
                                 bool nullnum = (BitConverter.ToDouble(dataList[j].byData, 0) == 0) ? false : true;
-                                Value[j] = (bool)nullnum;
+                                Value[j] = nullnum;
                             }
                             else
                             {
                                 // Text must parse as "True" or "False" in any case, otherwise it
                                 // throws and nothing is written.
                                 bool stValue = Convert.ToBoolean(Encoding.ASCII.GetString(dataList[j].byData));
-                                Value[j] = (bool)stValue;
+                                Value[j] = stValue;
                             }
                         }
 
@@ -833,7 +833,7 @@ namespace galteTo
                                 string stValue = Encoding.ASCII.GetString(dataList[j].byData);
                                 // Text is parsed with the current culture; out-of-range text
                                 // throws instead of wrapping.
-                                Value[j] = (sbyte)Convert.ToSByte(stValue);
+                                Value[j] = Convert.ToSByte(stValue);
                             }
                         }
 
@@ -852,7 +852,7 @@ namespace galteTo
                             else
                             {
                                 string stValue = Encoding.ASCII.GetString(dataList[j].byData);
-                                Value[j] = (byte)Convert.ToByte(stValue);
+                                Value[j] = Convert.ToByte(stValue);
                             }
                         }
 
@@ -871,7 +871,7 @@ namespace galteTo
                             else
                             {
                                 string stValue = Encoding.ASCII.GetString(dataList[j].byData);
-                                Value[j] = (Int16)Convert.ToInt16(stValue);
+                                Value[j] = Convert.ToInt16(stValue);
                             }
                         }
 
@@ -890,7 +890,7 @@ namespace galteTo
                             else
                             {
                                 string stValue = Encoding.ASCII.GetString(dataList[j].byData);
-                                Value[j] = (UInt16)Convert.ToUInt16(stValue);
+                                Value[j] = Convert.ToUInt16(stValue);
                             }
                         }
 
@@ -909,7 +909,7 @@ namespace galteTo
                             else
                             {
                                 string stValue = Encoding.ASCII.GetString(dataList[j].byData);
-                                Value[j] = (Int32)Convert.ToInt32(stValue);
+                                Value[j] = Convert.ToInt32(stValue);
                             }
                         }
 
@@ -928,7 +928,7 @@ namespace galteTo
                             else
                             {
                                 string stValue = Encoding.ASCII.GetString(dataList[j].byData);
-                                Value[j] = (UInt32)Convert.ToUInt32(stValue);
+                                Value[j] = Convert.ToUInt32(stValue);
                             }
                         }
 
@@ -947,7 +947,7 @@ namespace galteTo
                             else
                             {
                                 string stValue = Encoding.ASCII.GetString(dataList[j].byData);
-                                Value[j] = (Int64)Convert.ToInt64(stValue);
+                                Value[j] = Convert.ToInt64(stValue);
                             }
                         }
 
@@ -966,7 +966,7 @@ namespace galteTo
                             else
                             {
                                 string stValue = Encoding.ASCII.GetString(dataList[j].byData);
-                                Value[j] = (UInt64)Convert.ToUInt64(stValue);
+                                Value[j] = Convert.ToUInt64(stValue);
                             }
                         }
 
@@ -985,7 +985,7 @@ namespace galteTo
                             else
                             {
                                 string stValue = Encoding.ASCII.GetString(dataList[j].byData);
-                                Value[j] = (float)Convert.ToSingle(stValue);
+                                Value[j] = Convert.ToSingle(stValue);
                             }
                         }
 
@@ -999,12 +999,12 @@ namespace galteTo
                             if (dataList[j].inFormat == DDE_POKE_FORMAT.NUM)
                             {
                                 double dblValue = BitConverter.ToDouble(dataList[j].byData, 0);
-                                Value[j] = (double)(dblValue);
+                                Value[j] = dblValue;
                             }
                             else
                             {
                                 string stValue = Encoding.ASCII.GetString(dataList[j].byData);
-                                Value[j] = (double)Convert.ToDouble(stValue);
+                                Value[j] = Convert.ToDouble(stValue);
                             }
                         }
 
@@ -1025,7 +1025,7 @@ namespace galteTo
                             else
                             {
                                 string stValue = Encoding.ASCII.GetString(dataList[j].byData);
-                                Value[j] = (DateTime)Convert.ToDateTime(stValue);
+                                Value[j] = Convert.ToDateTime(stValue);
                             }
                         }
 
@@ -1064,12 +1064,12 @@ namespace galteTo
                         if (dataList[0].inFormat == DDE_POKE_FORMAT.NUM)
                         {
                             bool nullnum = (BitConverter.ToDouble(byData, 0) == 0) ? false : true;
-                            Value = (bool)nullnum;
+                            Value = nullnum;
                         }
                         else
                         {
                             bool stValue = Convert.ToBoolean(Encoding.ASCII.GetString(byData));
-                            Value = (bool)stValue;
+                            Value = stValue;
                         }
 
                         return new VariableNode { Value = Value };
@@ -1087,7 +1087,7 @@ namespace galteTo
                         else
                         {
                             string stValue = Encoding.ASCII.GetString(byData);
-                            Value = (sbyte)Convert.ToSByte(stValue);
+                            Value = Convert.ToSByte(stValue);
                         }
 
                         return new VariableNode { Value = Value };
@@ -1104,7 +1104,7 @@ namespace galteTo
                         else
                         {
                             string stValue = Encoding.ASCII.GetString(byData);
-                            Value = (byte)Convert.ToByte(stValue);
+                            Value = Convert.ToByte(stValue);
                         }
 
                         return new VariableNode { Value = Value };
@@ -1121,7 +1121,7 @@ namespace galteTo
                         else
                         {
                             string stValue = Encoding.ASCII.GetString(byData);
-                            Value = (Int16)Convert.ToInt16(stValue);
+                            Value = Convert.ToInt16(stValue);
                         }
 
                         return new VariableNode { Value = Value };
@@ -1138,7 +1138,7 @@ namespace galteTo
                         else
                         {
                             string stValue = Encoding.ASCII.GetString(byData);
-                            Value = (UInt16)Convert.ToUInt16(stValue);
+                            Value = Convert.ToUInt16(stValue);
                         }
 
                         return new VariableNode { Value = Value };
@@ -1155,7 +1155,7 @@ namespace galteTo
                         else
                         {
                             string stValue = Encoding.ASCII.GetString(byData);
-                            Value = (Int32)Convert.ToInt32(stValue);
+                            Value = Convert.ToInt32(stValue);
                         }
 
                         return new VariableNode { Value = Value };
@@ -1172,7 +1172,7 @@ namespace galteTo
                         else
                         {
                             string stValue = Encoding.ASCII.GetString(byData);
-                            Value = (UInt32)Convert.ToUInt32(stValue);
+                            Value = Convert.ToUInt32(stValue);
                         }
 
                         return new VariableNode { Value = Value };
@@ -1189,7 +1189,7 @@ namespace galteTo
                         else
                         {
                             string stValue = Encoding.ASCII.GetString(byData);
-                            Value = (Int64)Convert.ToInt64(stValue);
+                            Value = Convert.ToInt64(stValue);
                         }
 
                         return new VariableNode { Value = Value };
@@ -1206,7 +1206,7 @@ namespace galteTo
                         else
                         {
                             string stValue = Encoding.ASCII.GetString(byData);
-                            Value = (UInt64)Convert.ToUInt64(stValue);
+                            Value = Convert.ToUInt64(stValue);
                         }
 
                         return new VariableNode { Value = Value };
@@ -1223,7 +1223,7 @@ namespace galteTo
                         else
                         {
                             string stValue = Encoding.ASCII.GetString(byData);
-                            Value = (float)Convert.ToSingle(stValue);
+                            Value = Convert.ToSingle(stValue);
                         }
 
                         return new VariableNode { Value = Value };
@@ -1235,12 +1235,12 @@ namespace galteTo
                         if (dataList[0].inFormat == DDE_POKE_FORMAT.NUM)
                         {
                             double dblValue = BitConverter.ToDouble(byData, 0);
-                            Value = (double)(dblValue);
+                            Value = dblValue;
                         }
                         else
                         {
                             string stValue = Encoding.ASCII.GetString(byData);
-                            Value = (double)Convert.ToDouble(stValue);
+                            Value = Convert.ToDouble(stValue);
                         }
 
                         return new VariableNode { Value = Value };
@@ -1258,7 +1258,7 @@ namespace galteTo
                         else
                         {
                             string stValue = Encoding.ASCII.GetString(byData);
-                            Value = (DateTime)Convert.ToDateTime(stValue);
+                            Value = Convert.ToDateTime(stValue);
                         }
 
                         return new VariableNode { Value = Value };
@@ -1284,7 +1284,7 @@ namespace galteTo
             }
             catch (Exception ex)
             {
-                if (((int)m_clOutPutLog.LogLevel & 8) > 0)
+                if ((m_clOutPutLog.LogLevel & 8) > 0)
                 {
                     m_clOutPutLog.WriteLogLine(8, "[mnOPCDDEServer][GetNode]/[FATAL_ERR] - {0}", ex.Message);
                 }
