@@ -549,19 +549,19 @@ namespace galteTo {
 
             // Later tests overwrite earlier ones, so the highest set bit names the line. Mode 5 is
             // logged as ERROR.
-            if ((inMode & 1) != 0) {
+            if ((inMode & Common.CDefine.MN_LOGLEVEL_INFO) != 0) {
                 stMess = "INFORMATION";
             }
 
-            if ((inMode & 2) != 0) {
+            if ((inMode & Common.CDefine.MN_LOGLEVEL_OPRTN) != 0) {
                 stMess = "OPERATION";
             }
 
-            if ((inMode & 4) != 0) {
+            if ((inMode & Common.CDefine.MN_LOGLEVEL_ERROR) != 0) {
                 stMess = "ERROR";
             }
 
-            if ((inMode & 8) != 0) {
+            if ((inMode & Common.CDefine.MN_LOGLEVEL_DEBUG) != 0) {
                 stMess = "DEBUG";
             }
             return stMess;

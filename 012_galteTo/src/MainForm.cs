@@ -56,9 +56,9 @@ namespace galteTo
             {
                 // Bit 4 of LogLevel gates this message; bit 8 gates the state and error lines
                 // elsewhere in this form.
-                if ((m_clOutPutLog.LogLevel & 4) != 0)
+                if ((m_clOutPutLog.LogLevel & CDefine.MN_LOGLEVEL_ERROR) != 0)
                 {
-                    m_clOutPutLog.WriteLogLine(4, Resources.MESS_CANNOT_OUTPUT_LOGFILE, System.Array.Empty<object>());
+                    m_clOutPutLog.WriteLogLine(CDefine.MN_LOGLEVEL_ERROR, Resources.MESS_CANNOT_OUTPUT_LOGFILE, System.Array.Empty<object>());
                 }
             }
 
@@ -584,9 +584,9 @@ namespace galteTo
                             // DDE items after a disconnect.
                             m_bAutoConSessionF = false;
 
-                            if ((m_clOutPutLog.LogLevel & 8) != 0)
+                            if ((m_clOutPutLog.LogLevel & CDefine.MN_LOGLEVEL_DEBUG) != 0)
                             {
-                                m_clOutPutLog.WriteLogLine(8,
+                                m_clOutPutLog.WriteLogLine(CDefine.MN_LOGLEVEL_DEBUG,
                                     "[mnOPCDDEServer][State] - DisConnected", System.Array.Empty<object>());
                             }
 
@@ -615,9 +615,9 @@ namespace galteTo
                             // controls have the session, so SetDDEData can subscribe items.
                             m_bAutoConSessionF = true;
 
-                            if ((m_clOutPutLog.LogLevel & 8) != 0)
+                            if ((m_clOutPutLog.LogLevel & CDefine.MN_LOGLEVEL_DEBUG) != 0)
                             {
-                                m_clOutPutLog.WriteLogLine(8, "[mnOPCDDEServer][State] - Connected to " + m_Session.EndpointDescription.EndpointUrl, System.Array.Empty<object>());
+                                m_clOutPutLog.WriteLogLine(CDefine.MN_LOGLEVEL_DEBUG, "[mnOPCDDEServer][State] - Connected to " + m_Session.EndpointDescription.EndpointUrl, System.Array.Empty<object>());
                             }
                             break;
                         }
@@ -626,9 +626,9 @@ namespace galteTo
                             this.StatusLabel.Text = Resources.MESS_WATCHDOG_TIMEDOUT;
                             this.StatusLabel.Image = Resources.warning;
 
-                            if ((m_clOutPutLog.LogLevel & 8) != 0)
+                            if ((m_clOutPutLog.LogLevel & CDefine.MN_LOGLEVEL_DEBUG) != 0)
                             {
-                                m_clOutPutLog.WriteLogLine(8, "[mnOPCDDEServer][State] - Watchdog timed out", System.Array.Empty<object>());
+                                m_clOutPutLog.WriteLogLine(CDefine.MN_LOGLEVEL_DEBUG, "[mnOPCDDEServer][State] - Watchdog timed out", System.Array.Empty<object>());
                             }
                             break;
                         }
@@ -637,9 +637,9 @@ namespace galteTo
                             this.StatusLabel.Text = Resources.MESS_TRYING_TO_RECONNECT;
                             this.StatusLabel.Image = Resources.warning;
 
-                            if ((m_clOutPutLog.LogLevel & 8) != 0)
+                            if ((m_clOutPutLog.LogLevel & CDefine.MN_LOGLEVEL_DEBUG) != 0)
                             {
-                                m_clOutPutLog.WriteLogLine(8, "[mnOPCDDEServer][State] - Trying to reconnect", System.Array.Empty<object>());
+                                m_clOutPutLog.WriteLogLine(CDefine.MN_LOGLEVEL_DEBUG, "[mnOPCDDEServer][State] - Trying to reconnect", System.Array.Empty<object>());
                             }
                             break;
                         }
@@ -648,9 +648,9 @@ namespace galteTo
                             this.StatusLabel.Text = Resources.MESS_SERVER_IS_SHUTTING_DOWN;
                             this.StatusLabel.Image = Resources.warning;
 
-                            if ((m_clOutPutLog.LogLevel & 8) != 0)
+                            if ((m_clOutPutLog.LogLevel & CDefine.MN_LOGLEVEL_DEBUG) != 0)
                             {
-                                m_clOutPutLog.WriteLogLine(8, "[mnOPCDDEServer][State] - Server is shutting down", System.Array.Empty<object>());
+                                m_clOutPutLog.WriteLogLine(CDefine.MN_LOGLEVEL_DEBUG, "[mnOPCDDEServer][State] - Server is shutting down", System.Array.Empty<object>());
                             }
                             break;
                         }
@@ -659,9 +659,9 @@ namespace galteTo
                             this.StatusLabel.Text = Resources.MESS_SERVER_HAS_SHUT_DOWN;
                             this.StatusLabel.Image = Resources.warning;
 
-                            if ((m_clOutPutLog.LogLevel & 8) != 0)
+                            if ((m_clOutPutLog.LogLevel & CDefine.MN_LOGLEVEL_DEBUG) != 0)
                             {
-                                m_clOutPutLog.WriteLogLine(8, "[mnOPCDDEServer][State] - Server has shut down", System.Array.Empty<object>());
+                                m_clOutPutLog.WriteLogLine(CDefine.MN_LOGLEVEL_DEBUG, "[mnOPCDDEServer][State] - Server has shut down", System.Array.Empty<object>());
                             }
                             break;
                         }
@@ -671,9 +671,9 @@ namespace galteTo
                             this.StatusLabel.Image = Resources.success;
                             clearFields = true;
 
-                            if ((m_clOutPutLog.LogLevel & 8) != 0)
+                            if ((m_clOutPutLog.LogLevel & CDefine.MN_LOGLEVEL_DEBUG) != 0)
                             {
-                                m_clOutPutLog.WriteLogLine(8, "[mnOPCDDEServer][State] - A new Session was created", System.Array.Empty<object>());
+                                m_clOutPutLog.WriteLogLine(CDefine.MN_LOGLEVEL_DEBUG, "[mnOPCDDEServer][State] - A new Session was created", System.Array.Empty<object>());
                             }
                             break;
                         }
@@ -999,9 +999,9 @@ namespace galteTo
             }
             catch (Exception excp)
             {
-                if ((m_clOutPutLog.LogLevel & 8) != 0)
+                if ((m_clOutPutLog.LogLevel & CDefine.MN_LOGLEVEL_DEBUG) != 0)
                 {
-                    m_clOutPutLog.WriteLogLine(8, "[mnOPCDDEServer][LoadData]/[FATAL_ERR] - {0}", new object[] { excp.Message });
+                    m_clOutPutLog.WriteLogLine(CDefine.MN_LOGLEVEL_DEBUG, "[mnOPCDDEServer][LoadData]/[FATAL_ERR] - {0}", new object[] { excp.Message });
                 }
                 return false;
             }
@@ -1159,9 +1159,9 @@ namespace galteTo
             catch (Exception excp)
             {
                 Cursor.Current = Cursors.Default;
-                if ((m_clOutPutLog.LogLevel & 8) != 0)
+                if ((m_clOutPutLog.LogLevel & CDefine.MN_LOGLEVEL_DEBUG) != 0)
                 {
-                    m_clOutPutLog.WriteLogLine(8, "[mnOPCDDEServer][SetDDEData]/[FATAL_ERR] - {0}", new object[] { excp.Message });
+                    m_clOutPutLog.WriteLogLine(CDefine.MN_LOGLEVEL_DEBUG, "[mnOPCDDEServer][SetDDEData]/[FATAL_ERR] - {0}", new object[] { excp.Message });
                 }
             }
         }
@@ -1242,9 +1242,9 @@ namespace galteTo
             }
             catch (Exception excp)
             {
-                if ((m_clOutPutLog.LogLevel & 8) != 0)
+                if ((m_clOutPutLog.LogLevel & CDefine.MN_LOGLEVEL_DEBUG) != 0)
                 {
-                    m_clOutPutLog.WriteLogLine(8, "[mnOPCDDEServer][SaveDDeSettings]/[FATAL_ERR] - {0}", new object[] { excp.Message });
+                    m_clOutPutLog.WriteLogLine(CDefine.MN_LOGLEVEL_DEBUG, "[mnOPCDDEServer][SaveDDeSettings]/[FATAL_ERR] - {0}", new object[] { excp.Message });
                 }
                 return false;
             }

@@ -668,9 +668,9 @@ namespace galteTo
             {
                 IsItemDrag = false;
 
-                if ((m_clOutPutLog.LogLevel & 8) != 0)
+                if ((m_clOutPutLog.LogLevel & Common.CDefine.MN_LOGLEVEL_DEBUG) != 0)
                 {
-                    m_clOutPutLog.WriteLogLine(8, "[mnOPCDDEServer][MonitoredItems_ItemDrag] - {0}", ex.Message);
+                    m_clOutPutLog.WriteLogLine(Common.CDefine.MN_LOGLEVEL_DEBUG, "[mnOPCDDEServer][MonitoredItems_ItemDrag] - {0}", ex.Message);
                 }
             }
         }
@@ -838,9 +838,9 @@ namespace galteTo
             }
             catch (Exception ex)
             {
-                if ((m_clOutPutLog.LogLevel & 8) != 0)
+                if ((m_clOutPutLog.LogLevel & Common.CDefine.MN_LOGLEVEL_DEBUG) != 0)
                 {
-                    m_clOutPutLog.WriteLogLine(8, "[mnOPCDDEServer][fnMakeArrayString] - {0}", ex.Message);
+                    m_clOutPutLog.WriteLogLine(Common.CDefine.MN_LOGLEVEL_DEBUG, "[mnOPCDDEServer][fnMakeArrayString] - {0}", ex.Message);
                 }
 
                 return "";

@@ -423,9 +423,9 @@ namespace galteTo
             base.Register();
 
             // Bit 1 of the log level enables register and unregister messages.
-            if ((m_clOutPutLog.LogLevel & 1) > 0)
+            if ((m_clOutPutLog.LogLevel & Common.CDefine.MN_LOGLEVEL_INFO) > 0)
             {
-                m_clOutPutLog.WriteLogLine(1, Properties.Resources.MESS_DDESERVER_REGISTER);
+                m_clOutPutLog.WriteLogLine(Common.CDefine.MN_LOGLEVEL_INFO, Properties.Resources.MESS_DDESERVER_REGISTER);
             }
 
         }
@@ -434,9 +434,9 @@ namespace galteTo
         {
             base.Unregister();
 
-            if ((m_clOutPutLog.LogLevel & 1) > 0)
+            if ((m_clOutPutLog.LogLevel & Common.CDefine.MN_LOGLEVEL_INFO) > 0)
             {
-                m_clOutPutLog.WriteLogLine(1, Properties.Resources.MESS_DDESERVER_UNREGISTER);
+                m_clOutPutLog.WriteLogLine(Common.CDefine.MN_LOGLEVEL_INFO, Properties.Resources.MESS_DDESERVER_UNREGISTER);
             }
         }
 
@@ -467,9 +467,9 @@ namespace galteTo
             }
 
             // Bit 8 of the log level enables per-conversation and error messages.
-            if ((m_clOutPutLog.LogLevel & 8) > 0)
+            if ((m_clOutPutLog.LogLevel & Common.CDefine.MN_LOGLEVEL_DEBUG) > 0)
             {
-                m_clOutPutLog.WriteLogLine(8, Properties.Resources.MESS_DDESERVER_ONCONNECT, conversation.Handle.ToString());
+                m_clOutPutLog.WriteLogLine(Common.CDefine.MN_LOGLEVEL_DEBUG, Properties.Resources.MESS_DDESERVER_ONCONNECT, conversation.Handle.ToString());
             }
         }
 
@@ -489,9 +489,9 @@ namespace galteTo
                 }
             }
 
-            if ((m_clOutPutLog.LogLevel & 8) > 0)
+            if ((m_clOutPutLog.LogLevel & Common.CDefine.MN_LOGLEVEL_DEBUG) > 0)
             {
-                m_clOutPutLog.WriteLogLine(8, Properties.Resources.MESS_DDESERVER_ONDISCONNECT, conversation.Handle.ToString());
+                m_clOutPutLog.WriteLogLine(Common.CDefine.MN_LOGLEVEL_DEBUG, Properties.Resources.MESS_DDESERVER_ONDISCONNECT, conversation.Handle.ToString());
             }
         }
 
@@ -508,9 +508,9 @@ namespace galteTo
 
         protected override ExecuteResult OnExecute(DdeConversation conversation, string command)
         {
-            if ((m_clOutPutLog.LogLevel & 8) > 0)
+            if ((m_clOutPutLog.LogLevel & Common.CDefine.MN_LOGLEVEL_DEBUG) > 0)
             {
-                m_clOutPutLog.WriteLogLine(8, "[mnOPCDDEServer][OnExecute] - No Method");
+                m_clOutPutLog.WriteLogLine(Common.CDefine.MN_LOGLEVEL_DEBUG, "[mnOPCDDEServer][OnExecute] - No Method");
             }
 
             return ExecuteResult.Processed;
@@ -680,9 +680,9 @@ namespace galteTo
             }
             catch (Exception ex)
             {
-                if ((m_clOutPutLog.LogLevel & 8) > 0)
+                if ((m_clOutPutLog.LogLevel & Common.CDefine.MN_LOGLEVEL_DEBUG) > 0)
                 {
-                    m_clOutPutLog.WriteLogLine(8, "[mnOPCDDEServer][OnPoke]/[FATAL_ERR] - {0}", ex.Message);
+                    m_clOutPutLog.WriteLogLine(Common.CDefine.MN_LOGLEVEL_DEBUG, "[mnOPCDDEServer][OnPoke]/[FATAL_ERR] - {0}", ex.Message);
                 }
 
                 
@@ -721,9 +721,9 @@ namespace galteTo
             }
             catch (Exception ex)
             {
-                if ((m_clOutPutLog.LogLevel & 8) > 0)
+                if ((m_clOutPutLog.LogLevel & Common.CDefine.MN_LOGLEVEL_DEBUG) > 0)
                 {
-                    m_clOutPutLog.WriteLogLine(8, "[mnOPCDDEServer][WriteValue]/[FATAL_ERR] - {0}", ex.Message);
+                    m_clOutPutLog.WriteLogLine(Common.CDefine.MN_LOGLEVEL_DEBUG, "[mnOPCDDEServer][WriteValue]/[FATAL_ERR] - {0}", ex.Message);
                 }
             }
         }
@@ -770,9 +770,9 @@ namespace galteTo
             }
             catch (Exception ex)
             {
-                if ((m_clOutPutLog.LogLevel & 8) > 0)
+                if ((m_clOutPutLog.LogLevel & Common.CDefine.MN_LOGLEVEL_DEBUG) > 0)
                 {
-                    m_clOutPutLog.WriteLogLine(8, "[mnOPCDDEServer][UAServerReadAttribute]/[FATAL_ERR] - {0}", ex.Message);
+                    m_clOutPutLog.WriteLogLine(Common.CDefine.MN_LOGLEVEL_DEBUG, "[mnOPCDDEServer][UAServerReadAttribute]/[FATAL_ERR] - {0}", ex.Message);
                 }
                 return false;
             }
@@ -1284,9 +1284,9 @@ namespace galteTo
             }
             catch (Exception ex)
             {
-                if ((m_clOutPutLog.LogLevel & 8) > 0)
+                if ((m_clOutPutLog.LogLevel & Common.CDefine.MN_LOGLEVEL_DEBUG) > 0)
                 {
-                    m_clOutPutLog.WriteLogLine(8, "[mnOPCDDEServer][GetNode]/[FATAL_ERR] - {0}", ex.Message);
+                    m_clOutPutLog.WriteLogLine(Common.CDefine.MN_LOGLEVEL_DEBUG, "[mnOPCDDEServer][GetNode]/[FATAL_ERR] - {0}", ex.Message);
                 }
                 return null;
             }
