@@ -651,8 +651,7 @@ namespace galteTo {
             string stMess = m_endpoint.Server.ApplicationName.Text;
 
             stMess += " [";
-            char splitChar = '#';
-            string[] infos = m_endpoint.SecurityPolicyUri.Split(splitChar);
+            string[] infos = m_endpoint.SecurityPolicyUri.Split('#');
 
             // This is the text after the first '#' in the policy URI, so a policy ending in #None
             // shows None. A URI with no '#' throws IndexOutOfRangeException.

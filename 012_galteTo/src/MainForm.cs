@@ -955,8 +955,7 @@ namespace galteTo
                         // FindString matches by prefix; when no endpoint matches it returns -1,
                         // Text stays empty and no connection is made.
                         UrlCB.SelectedIndex = (-1);
-                        int inPos = UrlCB.FindString(ep);
-                        UrlCB.SelectedIndex = inPos;
+                        UrlCB.SelectedIndex = UrlCB.FindString(ep);
 
                         if (UrlCB.Text.Length > 0)
                         {
@@ -988,8 +987,7 @@ namespace galteTo
                                 {
                                     m_tokenSource = new System.Threading.CancellationTokenSource();
                                 }
-                                System.Threading.CancellationToken m_cancelToken = m_tokenSource.Token;
-                                fnAutoConnectTask(m_cancelToken);
+                                fnAutoConnectTask(m_tokenSource.Token);
                             }
                         }
                     }

@@ -118,13 +118,11 @@ namespace galteTo
                                 {
                                     // Environment variables are expanded before a relative path
                                     // resolves against the current working directory.
-                                    String stLogPath = Environment.ExpandEnvironmentVariables(stValue);
-                                    m_options.stOptLogPath = System.IO.Path.GetFullPath(stLogPath);
+                                    m_options.stOptLogPath = System.IO.Path.GetFullPath(Environment.ExpandEnvironmentVariables(stValue));
                                 }
                                 else if (stParameter.Equals(M_DDECFGXMLFPATH))
                                 {
-                                    String stLogPath = Environment.ExpandEnvironmentVariables(stValue);
-                                    m_options.stOptDPath = System.IO.Path.GetFullPath(stLogPath);
+                                    m_options.stOptDPath = System.IO.Path.GetFullPath(Environment.ExpandEnvironmentVariables(stValue));
                                 }
                             }
                         }
