@@ -29,7 +29,7 @@ namespace galteTo
         private const string CLNDDE_CONFIGINFO_NAME = "ClnDdeConfigInfo.xml";
         public string m_stClnDdeCfgFilePath = @"";
 
-        delegate void delegate1();
+        delegate void AutoConStartHandler();
 
 
         #endregion
@@ -1037,7 +1037,7 @@ namespace galteTo
                                 // Invoke, not BeginInvoke, so AutoConStart runs on the UI thread
                                 // and finishes before this background loop breaks and clears
                                 // m_bTaskIsWorked.
-                                this.Invoke(new delegate1(AutoConStart));
+                                this.Invoke(new AutoConStartHandler(AutoConStart));
                                 break;
                             }
                             else
@@ -1209,20 +1209,20 @@ namespace galteTo
                 m_CClnDdeConfigMgr.cClnDdeConfig.DdeSetting.Add(clSetData);
 
 
-                foreach (var m_CDdeGroupDatas in m_DDESvr.CDdeGroupDatas)
+                foreach (var groupEntry in m_DDESvr.CDdeGroupDatas)
                 {
 
                     CDdeGroup cCDdeGroupData = new CDdeGroup();
 
-                    CDdeGroupData clCDdeGroupData = m_CDdeGroupDatas.Value;
+                    CDdeGroupData clCDdeGroupData = groupEntry.Value;
                     cCDdeGroupData.DdeHeader = clCDdeGroupData.DdeHeaderID;
                     cCDdeGroupData.VarNodeID = clCDdeGroupData.VarNodeId;
 
-                    foreach (var m_CDDEDatas in clCDdeGroupData.CDDEDatas)
+                    foreach (var dataEntry in clCDdeGroupData.CDDEDatas)
                     {
                         CDdeData cCDdeData = new CDdeData();
 
-                        CDDEData clCDDEData = m_CDDEDatas.Value;
+                        CDDEData clCDDEData = dataEntry.Value;
                         cCDdeData.DdeId = clCDDEData.DdeID;
                         cCDdeData.TagNodeID = clCDDEData.NodeID;
                         cCDdeGroupData.DdeData.Add(cCDdeData);
