@@ -514,9 +514,7 @@ namespace normeVan
 				cDlg1.SelectedPath = LogOutDirTextBox.Text;
 				cDlg1.Description = Properties.Resources.CFG_MESS_SELECT_OUTPUTLOG_FOLDER;
 				if (cDlg1.ShowDialog() == System.Windows.Forms.DialogResult.OK) {
-					string  stPath;
-					stPath = cDlg1.SelectedPath;
-					LogOutDirTextBox.Text = stPath;
+					LogOutDirTextBox.Text = cDlg1.SelectedPath;
 				}
 			}
 			catch (System.Exception ex)
