@@ -267,7 +267,7 @@ namespace NormeTra.UaClient.Controls
 
                 // 0 is CertificateStatus.Unknown, so a certificate that no store holds is still
                 // added.
-                if (currentStatus != 0 && currentStatus != status)
+                if (currentStatus != CertificateStatus.Unknown && currentStatus != status)
                 {
                     return;
                 }
@@ -348,7 +348,7 @@ namespace NormeTra.UaClient.Controls
 
                     // A row only gets Unknown just before Delete removes it, so 0 here means no
                     // row has been seen yet.
-                    if (status == 0)
+                    if (status == CertificateStatus.Unknown)
                     {
                         status = newStatus;
                         isCertificateAuthority = ((ICertificate)rowView.Row[7]).IsCertificateAuthority;
@@ -458,7 +458,7 @@ namespace NormeTra.UaClient.Controls
 
                 // A certificate already in a store is moved, which also updates its row. A new one
                 // gets a grid row from AddCertificate and is then added to its store.
-                if (GetCertificateStatus(certificate.Thumbprint) != 0)
+                if (GetCertificateStatus(certificate.Thumbprint) != CertificateStatus.Unknown)
                 {
                     MoveCertificate(certificate, status);
                 }
