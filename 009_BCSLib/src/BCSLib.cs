@@ -81,7 +81,7 @@ namespace BCSLib
 			// A container that does not offer this interface makes FindConnectionPoint fail, so
 			// Init throws and no sink is advised.
 			m_ConnectionPointContainer.FindConnectionPoint(ref tmp_Guid, out tmp) ;
-			m_ConnectionPoint = (System.Runtime.InteropServices.ComTypes.IConnectionPoint) (tmp);
+			m_ConnectionPoint = tmp;
 			m_aEventSinkHelpers = new ArrayList();
 		}
 
@@ -313,7 +313,7 @@ namespace BCSLib
 			Guid tmp_Guid =  new Guid( new byte[] { 0xB5, 0x28, 0x74, 0xBE, 0x55, 0xE2, 0xD4, 0x11, 0xB2, 0x61, 0x00, 0x60, 0x08, 0x91, 0x06, 0xDF } );
 
 			m_ConnectionPointContainer.FindConnectionPoint(ref tmp_Guid, out tmp) ;
-			m_ConnectionPoint = (System.Runtime.InteropServices.ComTypes.IConnectionPoint) (tmp);
+			m_ConnectionPoint = tmp;
 			m_aEventSinkHelpers = new ArrayList();
 		}
 
