@@ -151,8 +151,7 @@ namespace Mileria.IndustrialCloud.Dialog
                 }
 
                 // Get Tenant List only Authorized correct
-                var s = await this.GetRootFolderListAsync(ApplicationEnvironment.GetInstance().BlobFolderPath).ConfigureAwait(false);
-                var rootItems = s;
+                var rootItems = await this.GetRootFolderListAsync(ApplicationEnvironment.GetInstance().BlobFolderPath).ConfigureAwait(false);
 
                 // DataContext is set only after RootItems is replaced, so the tree binding reads
                 // the loaded collection. If loading returned null, the empty collection built in
