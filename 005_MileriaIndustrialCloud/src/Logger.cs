@@ -49,11 +49,11 @@ namespace Mileria.IndustrialCloud
                 var stackFrame = new StackFrame(1, false);
                 if ((stackFrame != null) && (stackFrame.GetMethod() != null))
                 {
-                    var methodOwnerType = stackFrame.GetMethod();
+                    var callerMethod = stackFrame.GetMethod();
 
-                    if ((methodOwnerType != null) && (methodOwnerType.DeclaringType != null) && (methodOwnerType.DeclaringType.FullName != null))
+                    if ((callerMethod != null) && (callerMethod.DeclaringType != null) && (callerMethod.DeclaringType.FullName != null))
                     {
-                        className = methodOwnerType.DeclaringType.FullName;
+                        className = callerMethod.DeclaringType.FullName;
                     }
                 }
                 WriteLog("===> Entering", LogType.Information);
