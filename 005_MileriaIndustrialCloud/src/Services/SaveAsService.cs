@@ -10,8 +10,7 @@ namespace Mileria.IndustrialCloud.Services
         /// </summary>
         public static string GetFilePath()
         {
-            ApplicationEnvironment environment = ApplicationEnvironment.GetInstance();
-            return environment.OperationArgs[0];
+            return ApplicationEnvironment.GetInstance().OperationArgs[0];
         }
     }
 }

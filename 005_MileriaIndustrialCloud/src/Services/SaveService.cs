@@ -12,8 +12,7 @@ namespace Mileria.IndustrialCloud.Services
         /// </summary>
         public static string GetFilePath()
         {
-            ApplicationEnvironment environment = ApplicationEnvironment.GetInstance();
-            return environment.OperationArgs[0];
+            return ApplicationEnvironment.GetInstance().OperationArgs[0];
         }
 
         /// <summary>
@@ -21,8 +20,7 @@ namespace Mileria.IndustrialCloud.Services
         /// </summary>
         public static string GetBlobPath()
         {
-            ApplicationEnvironment environment = ApplicationEnvironment.GetInstance();
-            return environment.OperationArgs[1];
+            return ApplicationEnvironment.GetInstance().OperationArgs[1];
         }
 
         /// <summary>
@@ -32,8 +30,7 @@ namespace Mileria.IndustrialCloud.Services
         /// </summary>
         public static DateTime GetModifiedDate()
         {
-            ApplicationEnvironment environment = ApplicationEnvironment.GetInstance();
-            return DateTime.ParseExact(environment.OperationArgs[2], "yyyy-MM-ddTHH:mm:ss.fffffffZ", System.Globalization.CultureInfo.InvariantCulture, System.Globalization.DateTimeStyles.AdjustToUniversal | System.Globalization.DateTimeStyles.AssumeUniversal);
+            return DateTime.ParseExact(ApplicationEnvironment.GetInstance().OperationArgs[2], "yyyy-MM-ddTHH:mm:ss.fffffffZ", System.Globalization.CultureInfo.InvariantCulture, System.Globalization.DateTimeStyles.AdjustToUniversal | System.Globalization.DateTimeStyles.AssumeUniversal);
         }
 
         /// <summary>

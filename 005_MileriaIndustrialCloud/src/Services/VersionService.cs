@@ -9,8 +9,7 @@ namespace Mileria.IndustrialCloud.Services
         /// </summary>
         public static string GetFileBlobPath()
         {
-            ApplicationEnvironment environment = ApplicationEnvironment.GetInstance();
-            return environment.OperationArgs[0];
+            return ApplicationEnvironment.GetInstance().OperationArgs[0];
         }
 
     }
