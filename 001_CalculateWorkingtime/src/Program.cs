@@ -13,7 +13,7 @@ namespace CalculateWorkingtime
             string[] cmds = Environment.GetCommandLineArgs();
             if (cmds.Length > 1)
             {
-                string wpno = cmds[1].ToString();
+                string wpno = cmds[1];
                 int wpnoNumber;
                 if (!int.TryParse(wpno, out wpnoNumber))
                 {
