@@ -11,8 +11,8 @@ namespace getPicture
             // arguments.
             if (command_args.Length > 2)
             {
-                string url = command_args[1].ToString();
-                string path = command_args[2].ToString();
+                string url = command_args[1];
+                string path = command_args[2];
                 using (System.Net.WebClient webcli = new System.Net.WebClient())
                 {
                     webcli.DownloadFile(url, path);
