@@ -422,7 +422,7 @@ namespace OpcUaSimApi.OpcUa
                 // Not an array node. This is the simple case.
                 return 0;
             }
-            if (valueRank >= 2)
+            if (valueRank >= ValueRanks.TwoDimensions)
             {
                 // Data of more than 1 dimension is not supported.
                 Logger?.LogWarningMessage(nameof(OpcUaConnection) + "." + nameof(GetArrayLength), $"Node {nodeId} has array data of ValueRank {valueRank}, which is not supported.");
@@ -507,7 +507,7 @@ namespace OpcUaSimApi.OpcUa
         {
             // the data type can be any default OPC UA data type or a custom data type from an XML file
             var sourceType = TypeUtils.GetBuiltInType(Cache.GetAttribute<NodeId>(nodeId, Attributes.DataType, null));
-            int valueRank = Cache.GetAttribute<int>(nodeId, Attributes.ValueRank, 1);
+            int valueRank = Cache.GetAttribute<int>(nodeId, Attributes.ValueRank, ValueRanks.OneDimension);
             if (!ValueRanks.IsValid(valueRank, ValueRanks.Scalar))
             {
                 // Non-scalar type found. Abort.
