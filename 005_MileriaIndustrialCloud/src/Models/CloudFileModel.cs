@@ -11,10 +11,9 @@ namespace Mileria.IndustrialCloud.Models
     class CloudFileModel : CloudFileBaseModel
     {
         /// <summary>
-        /// Despite its name, this returns the name without its extension, for example "plan" for
-        /// "plan.gx3".
+        /// The name without its extension, for example "plan" for "plan.gx3".
         /// </summary>
-        public string FileNameWithExtension => System.IO.Path.GetFileNameWithoutExtension(FileName);
+        public string FileNameWithoutExtension => System.IO.Path.GetFileNameWithoutExtension(FileName);
         public string Extension => System.IO.Path.GetExtension(FileName);
 
         public override ImageSource Icon
