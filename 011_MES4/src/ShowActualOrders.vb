@@ -315,13 +315,13 @@ Public Class ShowActualOrders
                 ' Yellow-green (state 10, running) allows finishing or resetting the step but not
                 ' starting it. Yellow (state 1) allows starting and resetting the position. Both
                 ' need rights of at least 2.
-                If tvOrder.SelectedNode.BackColor = Color.YellowGreen And Main.ActualUserRights >= 2 Then
+                If tvOrder.SelectedNode.BackColor = Color.YellowGreen And Main.ActualUserRights >= UserRights.Schreiben Then
                     ResetOrderToolStripMenuItem.Enabled = True
                     FinishStepToolStripMenuItem.Enabled = True
                     FinishStepWithErrorToolStripMenuItem.Enabled = True
                     StartStepToolStripMenuItem.Enabled = False
                     ResetPositionToolStripMenuItem.Enabled = True
-                ElseIf tvOrder.SelectedNode.BackColor = Color.Yellow And Main.ActualUserRights >= 2 Then
+                ElseIf tvOrder.SelectedNode.BackColor = Color.Yellow And Main.ActualUserRights >= UserRights.Schreiben Then
                     ResetPositionToolStripMenuItem.Enabled = True
                     StartStepToolStripMenuItem.Enabled = True
                     ResetOrderToolStripMenuItem.Enabled = False
@@ -330,10 +330,10 @@ Public Class ShowActualOrders
                 Else
                     ' With rights of at least 2, any other colour keeps Start available for
                     ' positions but hides it for orders.
-                    If tvOrder.SelectedNode.Parent Is Nothing And Main.ActualUserRights >= 2 Then
+                    If tvOrder.SelectedNode.Parent Is Nothing And Main.ActualUserRights >= UserRights.Schreiben Then
                         StartStepToolStripMenuItem.Enabled = False
                         StartStepToolStripMenuItem.Visible = False
-                    ElseIf Not tvOrder.SelectedNode.Parent Is Nothing And Main.ActualUserRights >= 2 Then
+                    ElseIf Not tvOrder.SelectedNode.Parent Is Nothing And Main.ActualUserRights >= UserRights.Schreiben Then
                         StartStepToolStripMenuItem.Visible = True
                         StartStepToolStripMenuItem.Enabled = True
                     End If
@@ -462,24 +462,24 @@ Public Class ShowActualOrders
     Private Sub ShowActualOrders_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
         ' Disable function cause user has no rights
         Select Case Main.ActualUserRights
-            Case 0 ' no rights
+            Case UserRights.Kein_Zugriff ' no rights
                 DisableComponents()
                 StartStepToolStripMenuItem.Enabled = False
                 ResetOrderToolStripMenuItem.Enabled = False
                 FinishStepToolStripMenuItem.Enabled = False
                 FinishStepWithErrorToolStripMenuItem.Enabled = False
-            Case 1 ' restricted rights
+            Case UserRights.Lesen ' restricted rights
                 EnableComponents()
                 StartStepToolStripMenuItem.Enabled = False
                 ResetOrderToolStripMenuItem.Enabled = False
                 FinishStepToolStripMenuItem.Enabled = False
                 FinishStepWithErrorToolStripMenuItem.Enabled = False
-            Case 2 ' Operator
+            Case UserRights.Schreiben ' Operator
                 EnableComponents()
                 FinishStepToolStripMenuItem.Enabled = True
                 ResetOrderToolStripMenuItem.Enabled = True
                 FinishStepWithErrorToolStripMenuItem.Enabled = True
-            Case 3 ' Administrator
+            Case UserRights.Admin ' Administrator
                 EnableComponents()
                 ResetOrderToolStripMenuItem.Enabled = True
                 FinishStepToolStripMenuItem.Enabled = True

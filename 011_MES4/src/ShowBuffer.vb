@@ -45,13 +45,13 @@ Public Class ShowBuffer
 
         ' Rights values outside 0 to 3 leave the controls as set in the designer.
         Select Case Main.ActualUserRights
-            Case 0
+            Case UserRights.Kein_Zugriff
                 DisableComponents()
-            Case 1
+            Case UserRights.Lesen
                 EnableComponents()
-            Case 2
+            Case UserRights.Schreiben
                 EnableComponents()
-            Case 3
+            Case UserRights.Admin
                 EnableComponents()
         End Select
 

@@ -17,11 +17,11 @@ Public Class ShowOperations
         Select Case Main.ActualUserRights
             ' Rights 0 and 1 are read-only and 2 and 3 may add. Delete and Edit are enabled only
             ' later in AfterSelect, once an operation is chosen.
-            Case 0, 1
+            Case UserRights.Kein_Zugriff, UserRights.Lesen
                 bttAddOperation.Enabled = False
                 bttDelOperation.Enabled = False
                 bttEdit.Enabled = False
-            Case 2, 3
+            Case UserRights.Schreiben, UserRights.Admin
                 bttAddOperation.Enabled = True
         End Select
     End Sub
@@ -102,13 +102,13 @@ Public Class ShowOperations
                 End With
             Next
             'Buttons für Edit anpassen
-            If (tvOperations.SelectedNode.Parent.Name = 1 And Main.ActualUserRights >= 2) Then
+            If (tvOperations.SelectedNode.Parent.Name = 1 And Main.ActualUserRights >= UserRights.Schreiben) Then
                 Select Case Main.ActualUserRights
-                    Case 0, 1
+                    Case UserRights.Kein_Zugriff, UserRights.Lesen
                         bttAddOperation.Enabled = False
                         bttDelOperation.Enabled = False
                         bttEdit.Enabled = False
-                    Case 2, 3
+                    Case UserRights.Schreiben, UserRights.Admin
                         bttAddOperation.Enabled = True
                         bttDelOperation.Enabled = True
                         bttEdit.Enabled = True

@@ -9,9 +9,9 @@ Public Class ShowPNoGroups
 
         ' Rights 2 and 3 may change groups; 0 and 1 are read-only.
         Select Case ActualUserRights
-            Case 2, 3
+            Case UserRights.Schreiben, UserRights.Admin
                 bttAddPart.Enabled = True
-            Case 1, 0
+            Case UserRights.Lesen, UserRights.Kein_Zugriff
                 bttAddPart.Enabled = False
                 bttDelPart.Enabled = False
                 bttEdit.Enabled = False
@@ -46,7 +46,7 @@ Public Class ShowPNoGroups
     Private Sub lvGroups_SelectedIndexChanged(sender As Object, e As EventArgs) Handles lvGroups.SelectedIndexChanged
         Try
             Select Case ActualUserRights
-                Case 2, 3
+                Case UserRights.Schreiben, UserRights.Admin
                     bttEdit.Enabled = lvGroups.SelectedItems.Count > 0
                     bttDelPart.Enabled = True
             End Select

@@ -41,11 +41,11 @@ Public Class ShowParts
     'User Konfigurieren
     Private Sub ConfigUser()
         Select Case Main.ActualUserRights
-            Case 0, 1
+            Case UserRights.Kein_Zugriff, UserRights.Lesen
                 bttDelPart.Enabled = False
                 bttAddPart.Enabled = False
                 bttEdit.Enabled = False
-            Case 2, 3
+            Case UserRights.Schreiben, UserRights.Admin
                 bttAddPart.Enabled = True
             Case Else
         End Select
@@ -134,11 +134,11 @@ Public Class ShowParts
             ' Rights 0 and 1 are read-only, 2 and 3 may add, edit and delete; any other value
             ' leaves the buttons as they are.
             Select Case Main.ActualUserRights
-                Case 0, 1
+                Case UserRights.Kein_Zugriff, UserRights.Lesen
                     bttDelPart.Enabled = False
                     bttAddPart.Enabled = False
                     bttEdit.Enabled = False
-                Case 2, 3
+                Case UserRights.Schreiben, UserRights.Admin
                     bttDelPart.Enabled = True
                     bttAddPart.Enabled = True
                     bttEdit.Enabled = True
@@ -153,11 +153,11 @@ Public Class ShowParts
             pbPart.ImageLocation = Nothing
             cbBasePallet.SelectedValue = 0
             Select Case Main.ActualUserRights
-                Case 0, 1
+                Case UserRights.Kein_Zugriff, UserRights.Lesen
                     bttDelPart.Enabled = False
                     bttAddPart.Enabled = False
                     bttEdit.Enabled = False
-                Case 2, 3
+                Case UserRights.Schreiben, UserRights.Admin
                     bttDelPart.Enabled = False
                     bttAddPart.Enabled = True
                     bttEdit.Enabled = False

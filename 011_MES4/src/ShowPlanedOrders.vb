@@ -332,13 +332,13 @@ Public Class ShowPlanedOrders
         ' Rights 0 disables the editing controls and 1 to 3 enable them; any other value leaves
         ' them as the designer set them.
         Select Case Main.ActualUserRights
-            Case 0
+            Case UserRights.Kein_Zugriff
                 DisableComponents()
-            Case 1
+            Case UserRights.Lesen
                 EnableComponents()
-            Case 2
+            Case UserRights.Schreiben
                 EnableComponents()
-            Case 3
+            Case UserRights.Admin
                 EnableComponents()
             Case Else
 

@@ -41,12 +41,12 @@ Public Class ShowResources
         genTreeview()
 
         Select Case Main.ActualUserRights
-            Case 0, 1
+            Case UserRights.Kein_Zugriff, UserRights.Lesen
                 bttAddResource.Enabled = False
                 bttDelResource.Enabled = False
                 bttEdit.Enabled = False
 
-            Case 2, 3
+            Case UserRights.Schreiben, UserRights.Admin
                 bttAddResource.Enabled = True
 
 
@@ -133,12 +133,12 @@ Public Class ShowResources
         End If
 
         Select Case Main.ActualUserRights
-            Case 0, 1
+            Case UserRights.Kein_Zugriff, UserRights.Lesen
                 bttAddResource.Enabled = False
                 bttDelResource.Enabled = False
                 bttEdit.Enabled = False
 
-            Case 2, 3
+            Case UserRights.Schreiben, UserRights.Admin
                 bttAddResource.Enabled = True
                 bttDelResource.Enabled = True
                 bttEdit.Enabled = True

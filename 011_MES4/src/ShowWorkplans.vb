@@ -35,11 +35,11 @@ Public Class ShowWorkplans
         DbCmd.Close()
 
         Select Case ActualUserRights
-            Case 0, 1
+            Case UserRights.Kein_Zugriff, UserRights.Lesen
                 bttAddWorkplan.Enabled = False
                 bttDelWorkplan.Enabled = False
                 bttEdit.Enabled = False
-            Case 2, 3
+            Case UserRights.Schreiben, UserRights.Admin
                 bttAddWorkplan.Enabled = True
         End Select
 
@@ -272,11 +272,11 @@ Public Class ShowWorkplans
             loadWorkplanData(lvWorkplan.SelectedItems(0).Text)
 
             Select Case ActualUserRights
-                Case 0, 1
+                Case UserRights.Kein_Zugriff, UserRights.Lesen
                     bttAddWorkplan.Enabled = False
                     bttDelWorkplan.Enabled = False
                     bttEdit.Enabled = False
-                Case 2, 3
+                Case UserRights.Schreiben, UserRights.Admin
                     bttAddWorkplan.Enabled = True
                     bttDelWorkplan.Enabled = True
                     bttEdit.Enabled = True
