@@ -182,7 +182,7 @@ namespace MelbeFen
                                 // usable.
                                 int leftLogo = CommonUtilityFunctions.IsLogoExtentionCorrect(Path.GetExtension(Path.GetFileName(ToolSettingsData.Instance.ConfigData.AppSettings.LogoData.LeftLogoPath)), ToolSettingsData.Instance.ConfigData.AppSettings.LogoData.LeftLogoPath);
 
-                                if (leftLogo == 1)
+                                if (leftLogo == (int)ErrMessageTypes.ImageFileCorrupted)
                                 {
                                     InsertLogo = false;
                                 }
@@ -190,9 +190,9 @@ namespace MelbeFen
 
                             if (ToolSettingsData.Instance.ConfigData.AppSettings.LogoData.CenterLogo)
                             {
-                                int leftCentreLogo = CommonUtilityFunctions.IsLogoExtentionCorrect(Path.GetExtension(Path.GetFileName(ToolSettingsData.Instance.ConfigData.AppSettings.LogoData.CenterLogoPath)),ToolSettingsData.Instance.ConfigData.AppSettings.LogoData.CenterLogoPath);
+                                int centreLogo = CommonUtilityFunctions.IsLogoExtentionCorrect(Path.GetExtension(Path.GetFileName(ToolSettingsData.Instance.ConfigData.AppSettings.LogoData.CenterLogoPath)),ToolSettingsData.Instance.ConfigData.AppSettings.LogoData.CenterLogoPath);
 
-                                if (leftCentreLogo == 1)
+                                if (centreLogo == (int)ErrMessageTypes.ImageFileCorrupted)
                                 {
                                     InsertLogoCenter = false;
                                 }
@@ -202,7 +202,7 @@ namespace MelbeFen
                             {
                                 int RightLogo = CommonUtilityFunctions.IsLogoExtentionCorrect(Path.GetExtension(Path.GetFileName(ToolSettingsData.Instance.ConfigData.AppSettings.LogoData.RightLogoPath)),ToolSettingsData.Instance.ConfigData.AppSettings.LogoData.RightLogoPath);
 
-                                if (RightLogo == 1)
+                                if (RightLogo == (int)ErrMessageTypes.ImageFileCorrupted)
                                 {
                                     InsertLogoRight = false;
                                 }
@@ -921,8 +921,8 @@ namespace MelbeFen
 
         private static void SetAppConfigValue()
         {
-            Settings.Default.Lang = System.Globalization.CultureInfo.CurrentCulture.Name.ToString();
-            Settings.Default.Lang1 = System.Globalization.CultureInfo.CurrentCulture.Name.ToString();
+            Settings.Default.Lang = System.Globalization.CultureInfo.CurrentCulture.Name;
+            Settings.Default.Lang1 = System.Globalization.CultureInfo.CurrentCulture.Name;
             Settings.Default.Save();
         }
 
@@ -1150,9 +1150,8 @@ namespace MelbeFen
                     // The resource text carries a [HeaderPosition] placeholder, which is replaced
                     // with the localized name of the failing position.
                     var message = MelbeFen.Properties.Resources.MaxHeaderTextInfoMsg.Replace("[HeaderPosition]", position);
-                    var warning = MelbeFen.Properties.Resources.ToolName;
 
-                    if (MessageBox.Show(message, warning, MessageBoxButton.YesNo, MessageBoxImage.Warning) == MessageBoxResult.Yes)
+                    if (MessageBox.Show(message, MelbeFen.Properties.Resources.ToolName, MessageBoxButton.YesNo, MessageBoxImage.Warning) == MessageBoxResult.Yes)
                     {
                         disableHeader();
                     }
@@ -1186,9 +1185,8 @@ namespace MelbeFen
                 if (!isFooterValid)
                 {
                     var message = MelbeFen.Properties.Resources.MaxFooterTextInfoMsg.Replace("[FooterPosition]", position);
-                    var warning = MelbeFen.Properties.Resources.ToolName;
 
-                    if (MessageBox.Show(message, warning, MessageBoxButton.YesNo, MessageBoxImage.Warning) == MessageBoxResult.Yes)
+                    if (MessageBox.Show(message, MelbeFen.Properties.Resources.ToolName, MessageBoxButton.YesNo, MessageBoxImage.Warning) == MessageBoxResult.Yes)
                     {
                         disableFooter();
                     }
@@ -1222,9 +1220,8 @@ namespace MelbeFen
                 if (!isHeaderValid)
                 {
                     var message = MelbeFen.Properties.Resources.MaxHeaderTextLinesInfoMsg.Replace("[HeaderPosition]", position);
-                    var warning = MelbeFen.Properties.Resources.ToolName;
 
-                    if (MessageBox.Show(message, warning, MessageBoxButton.YesNo, MessageBoxImage.Warning) == MessageBoxResult.Yes)
+                    if (MessageBox.Show(message, MelbeFen.Properties.Resources.ToolName, MessageBoxButton.YesNo, MessageBoxImage.Warning) == MessageBoxResult.Yes)
                     {
                         disableHeader();
                     }
@@ -1258,9 +1255,8 @@ namespace MelbeFen
                 if (!isFooterValid)
                 {
                     var message = MelbeFen.Properties.Resources.MaxFooterTextLinesInfoMsg.Replace("[FooterPosition]", position);
-                    var warning = MelbeFen.Properties.Resources.ToolName;
 
-                    if (MessageBox.Show(message, warning, MessageBoxButton.YesNo, MessageBoxImage.Warning) == MessageBoxResult.Yes)
+                    if (MessageBox.Show(message, MelbeFen.Properties.Resources.ToolName, MessageBoxButton.YesNo, MessageBoxImage.Warning) == MessageBoxResult.Yes)
                     {
                         disableFooter();
                     }
@@ -1294,9 +1290,8 @@ namespace MelbeFen
                 if (!isHeaderValid)
                 {
                     var message = MelbeFen.Properties.Resources.MaxHeaderTextPerLineInfoMsg.Replace("[HeaderPosition]", position);
-                    var warning = MelbeFen.Properties.Resources.ToolName;
 
-                    if (MessageBox.Show(message, warning, MessageBoxButton.YesNo, MessageBoxImage.Warning) == MessageBoxResult.Yes)
+                    if (MessageBox.Show(message, MelbeFen.Properties.Resources.ToolName, MessageBoxButton.YesNo, MessageBoxImage.Warning) == MessageBoxResult.Yes)
                     {
                         disableHeader();
                     }
@@ -1330,9 +1325,8 @@ namespace MelbeFen
                 if (!isFooterValid)
                 {
                     var message = MelbeFen.Properties.Resources.MaxFooterTextPerLineInfoMsg.Replace("[FooterPosition]", position);
-                    var warning = MelbeFen.Properties.Resources.ToolName;
 
-                    if (MessageBox.Show(message, warning, MessageBoxButton.YesNo, MessageBoxImage.Warning) == MessageBoxResult.Yes)
+                    if (MessageBox.Show(message, MelbeFen.Properties.Resources.ToolName, MessageBoxButton.YesNo, MessageBoxImage.Warning) == MessageBoxResult.Yes)
                     {
                         disableFooter();
                     }
@@ -1365,9 +1359,8 @@ namespace MelbeFen
                 if (!isHeaderValid)
                 {
                     var message = MelbeFen.Properties.Resources.InvalidHeaderTextInfoMsg.Replace("[HeaderPosition]", position);
-                    var warning = MelbeFen.Properties.Resources.ToolName;
 
-                    if (MessageBox.Show(message, warning, MessageBoxButton.YesNo, MessageBoxImage.Warning) == MessageBoxResult.Yes)
+                    if (MessageBox.Show(message, MelbeFen.Properties.Resources.ToolName, MessageBoxButton.YesNo, MessageBoxImage.Warning) == MessageBoxResult.Yes)
                     {
                         disableHeader();
                     }
@@ -1401,9 +1394,8 @@ namespace MelbeFen
                 if (!isFooterValid)
                 {
                     var message = MelbeFen.Properties.Resources.InvalidFooterTextInfoMsg.Replace("[FooterPosition]", position);
-                    var warning = MelbeFen.Properties.Resources.ToolName;
 
-                    if (MessageBox.Show(message, warning, MessageBoxButton.YesNo, MessageBoxImage.Warning) == MessageBoxResult.Yes)
+                    if (MessageBox.Show(message, MelbeFen.Properties.Resources.ToolName, MessageBoxButton.YesNo, MessageBoxImage.Warning) == MessageBoxResult.Yes)
                     {
                         disableFooter();
                     }

@@ -148,11 +148,11 @@ Public Class ConfigSql
         dtAnswer = pc.SqlCommand("SELECT tblSqlQueryParameterList.* FROM tblSqlQueryParameterList;")
 
         pc.Close()
-        cbAnswer.DataSource = dtRequest
+        cbAnswer.DataSource = dtAnswer
         cbAnswer.DisplayMember = "ParameterListName"
         cbAnswer.ValueMember = "ParameterListID"
 
-        cbRequest.DataSource = dtAnswer
+        cbRequest.DataSource = dtRequest
         cbRequest.DisplayMember = "ParameterListName"
         cbRequest.ValueMember = "ParameterListID"
 
@@ -238,7 +238,7 @@ Public Class ConfigSql
     Private Sub bttSave_Click(sender As Object, e As EventArgs) Handles bttSave.Click
         Dim sTemp As String = ""
 
-        If txtEditor.Text.ToString <> "" Then
+        If txtEditor.Text <> "" Then
             sTemp = Replace(txtEditor.Text, vbNewLine, " ")
             ' This is a single pass: four spaces become two, not one.
             sTemp = sTemp.Replace("  ", " ")

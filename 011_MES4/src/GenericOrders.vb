@@ -147,18 +147,16 @@ Public Class GenericOrders
 
     End Sub
     Private Sub ConfigUser()
-        Dim currentRights As Integer
-        currentRights = Main.ActualUserRights
 
         ' Rights 0 and 1 are read only, and 2 and 3 may add, edit and delete. Any other value
         ' changes nothing, so the buttons keep their designer state.
-        Select Case currentRights
-            Case 0, 1
+        Select Case Main.ActualUserRights
+            Case UserRights.Kein_Zugriff, UserRights.Lesen
                 bttDelOrder.Enabled = False
                 bttAddOrder.Enabled = False
                 bttEdit.Enabled = False
 
-            Case 2, 3
+            Case UserRights.Schreiben, UserRights.Admin
                 bttDelOrder.Enabled = True
                 bttAddOrder.Enabled = True
                 bttEdit.Enabled = True
@@ -182,8 +180,8 @@ Public Class GenericOrders
             ' The key of an order node is the order ID as text.
             SelectAutoOrder(CInt(tvAutoOrders.SelectedNode.Name))
             disableDisplay()
-            bttEdit.Enabled = Main.ActualUserRights >= 2
-            bttDelOrder.Enabled = Main.ActualUserRights >= 2
+            bttEdit.Enabled = Main.ActualUserRights >= UserRights.Schreiben
+            bttDelOrder.Enabled = Main.ActualUserRights >= UserRights.Schreiben
         End If
 
 
@@ -383,9 +381,9 @@ Public Class GenericOrders
         Dim LowLimit As Integer
         ' Text that is not a whole number raises an InvalidCastException here, before anything is
         ' written.
-        LowLimit = txtLowLimit.Text.ToString
+        LowLimit = txtLowLimit.Text
         Dim HighLimit As Integer
-        HighLimit = txtHighLimit.Text.ToString
+        HighLimit = txtHighLimit.Text
         Dim MClass As Integer
         MClass = cbMClass.SelectedValue
         Dim MNo As Integer
@@ -460,9 +458,9 @@ Public Class GenericOrders
             ' the fields again.
             If tvNode.Name = AutoOrderType Then
                 tvNode.Expand()
-                For Each parentNode As TreeNode In tvNode.Nodes
-                    If parentNode.Name = ID Then
-                        tvAutoOrders.SelectedNode = parentNode
+                For Each orderNode As TreeNode In tvNode.Nodes
+                    If orderNode.Name = ID Then
+                        tvAutoOrders.SelectedNode = orderNode
                     End If
                 Next
             End If

@@ -56,8 +56,7 @@ Public Class MeasuredCharts
             cbPart.SelectedIndex = 0
             ' Defaults the window to the last two hours.
             Me.dtEnd.Text = Now
-            Dim myNow As Date = Now
-            Me.dtStart.Text = myNow.AddHours(-2)
+            Me.dtStart.Text = Now.AddHours(-2)
         Catch ex As Exception
 
         End Try
@@ -68,10 +67,10 @@ Public Class MeasuredCharts
     Private Sub cbPart_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cbPart.SelectedIndexChanged
         Try
             pbPNo.Image = newilmagelist.Images(cbPart.SelectedValue.ToString)
-            Dim dvNSemis As New BindingSource
-            dvNSemis.DataSource = dtCharts
-            dvNSemis.Filter = "PNo = " & cbPart.SelectedValue.ToString
-            cbChart.DataSource = dvNSemis
+            Dim bsCharts As New BindingSource
+            bsCharts.DataSource = dtCharts
+            bsCharts.Filter = "PNo = " & cbPart.SelectedValue.ToString
+            cbChart.DataSource = bsCharts
             cbChart.ValueMember = "ChartNo"
             cbChart.DisplayMember = "Description"
 

@@ -41,12 +41,12 @@ Public Class ShowResources
         genTreeview()
 
         Select Case Main.ActualUserRights
-            Case 0, 1
+            Case UserRights.Kein_Zugriff, UserRights.Lesen
                 bttAddResource.Enabled = False
                 bttDelResource.Enabled = False
                 bttEdit.Enabled = False
 
-            Case 2, 3
+            Case UserRights.Schreiben, UserRights.Admin
                 bttAddResource.Enabled = True
 
 
@@ -133,12 +133,12 @@ Public Class ShowResources
         End If
 
         Select Case Main.ActualUserRights
-            Case 0, 1
+            Case UserRights.Kein_Zugriff, UserRights.Lesen
                 bttAddResource.Enabled = False
                 bttDelResource.Enabled = False
                 bttEdit.Enabled = False
 
-            Case 2, 3
+            Case UserRights.Schreiben, UserRights.Admin
                 bttAddResource.Enabled = True
                 bttDelResource.Enabled = True
                 bttEdit.Enabled = True
@@ -342,10 +342,10 @@ Public Class ShowResources
         strAktPicture = OpenFileDialogPicture.FileName
 
         If strAktPicture > "" Then
-            Dim you As String = System.IO.Path.GetDirectoryName(System.Windows.Forms.Application.ExecutablePath) & "\"
+            Dim pathbin As String = System.IO.Path.GetDirectoryName(System.Windows.Forms.Application.ExecutablePath) & "\"
             ' Paths under the program folder are stored relative, e.g. "<program
             ' folder>\Pictures\a.png" becomes "Pictures\a.png".
-            If strAktPicture.Contains(you) Then strAktPicture = strAktPicture.Replace(you, "")
+            If strAktPicture.Contains(pathbin) Then strAktPicture = strAktPicture.Replace(pathbin, "")
             txtPicture.Text = strAktPicture
         End If
     End Sub

@@ -339,14 +339,13 @@ namespace MelbeFen.UserManagement.ViewModel
             try
             {
                 var dat = obj as DataGrid;
-                int intx = dat.SelectedIndex;
+                int selectedRowIndex = dat.SelectedIndex;
                 if (dat != null)
                 {
 
                     ObservableCollection<Users> myData = (dat.DataContext as UserManagementSettingsViewModel).UserDto;
-                    var v = myData.Where(x => x.IsChecked).ToList().Count;
 
-                    if (v > 1)
+                    if (myData.Where(x => x.IsChecked).ToList().Count > 1)
                     {
                         dialogService.ShowMessageBox(MelbeFen.Properties.Resources.SingleUserSelectionMessage, MessageTypes.Warning);
                       
@@ -372,13 +371,13 @@ namespace MelbeFen.UserManagement.ViewModel
                         }
                         if (!string.IsNullOrEmpty(user))
                         {
-                            DialogService obj1 = new DialogService();
-                            ChangePasswordViewModel changePasswordViewModel = new ChangePasswordViewModel(obj1, UserDto) { UserName = user, UserId = myId };
-                            ((ICustomDialogService)obj1).ShowDialog(typeof(ChangePasswordView), changePasswordViewModel);
+                            DialogService passwordDialogService = new DialogService();
+                            ChangePasswordViewModel changePasswordViewModel = new ChangePasswordViewModel(passwordDialogService, UserDto) { UserName = user, UserId = myId };
+                            ((ICustomDialogService)passwordDialogService).ShowDialog(typeof(ChangePasswordView), changePasswordViewModel);
                             UserDto = changePasswordViewModel.UserMgtUserDto;
                             if (dat.IsFocused)
                             {
-                                dat.SelectedIndex = intx;
+                                dat.SelectedIndex = selectedRowIndex;
                                 Messenger.Default.Send("focus", "FocusGrid");
                             }
                         }
@@ -451,8 +450,8 @@ namespace MelbeFen.UserManagement.ViewModel
                     if (UserDto.Count > 0)
                     {
 
-                        var asg = UserDto.Any(x => x.UserGroup == MelbeFen.Properties.Resources.EnumUserGroupAdmin);
-                        if (!asg && EnableUserLogin)
+                        var hasAdminUser = UserDto.Any(x => x.UserGroup == MelbeFen.Properties.Resources.EnumUserGroupAdmin);
+                        if (!hasAdminUser && EnableUserLogin)
                         {
                             dialogService.ShowMessageBox(MelbeFen.Properties.Resources.EnableUserLoginMsg, MessageTypes.Information);
                         }
@@ -745,10 +744,10 @@ namespace MelbeFen.UserManagement.ViewModel
         /// </summary>
         private void OnCheckAllUsers()
         {
-            var aa = UserDto;
+            var previousUsers = UserDto;
             UserDto = new ObservableCollection<Users>();
 
-            foreach (var item in aa)
+            foreach (var item in previousUsers)
             {
                 Users UserCollection = new Users
                 {
@@ -828,10 +827,10 @@ namespace MelbeFen.UserManagement.ViewModel
         /// <param name="obj"></param>
         private void ClearPassword(object obj)
         {
-            var apa = obj as PasswordBox;
+            var passwordBox = obj as PasswordBox;
             if (!EnableUserLogin)
             {
-                apa.Clear();
+                passwordBox.Clear();
                 this.UserName = string.Empty;
                 userGroup = UserGroup.Admin;
 
