@@ -78,13 +78,7 @@ Public Class BufferWatchWindow
                 ' A part missing from tblParts gives a DBNull picture through the LEFT JOIN, whose
                 ' ToString is empty, so it gets the default image.
                 If (mRow.Item("Picture").ToString <> "") Then
-                    Dim img As Image
-                    ' A lost or unreadable picture file shows the default image as well.
-                    Try
-                        img = Image.FromFile(CStr(mRow.Item("Picture")))
-                    Catch ex As Exception
-                        img = Image.FromFile("Pictures/Default/empty.png")
-                    End Try
+                    Dim img As Image = Tools.PictureOrDefault(CStr(mRow.Item("Picture")))
                     dgvBuffer.Rows.Item(CounterRow).Cells("MyImageColumn").Value = img
                 Else
                     Dim img As Image = Image.FromFile("Pictures/Default/empty.png")
@@ -145,13 +139,7 @@ Public Class BufferWatchWindow
             Dim CounterRow As Integer = 0
             For Each mRow As DataRow In dtBuffer.Rows
                 If (mRow.Item("Picture").ToString <> "") Then
-                    Dim img As Image
-                    ' A lost or unreadable picture file shows the default image as well.
-                    Try
-                        img = Image.FromFile(CStr(mRow.Item("Picture")))
-                    Catch ex As Exception
-                        img = Image.FromFile("Pictures/Default/empty.png")
-                    End Try
+                    Dim img As Image = Tools.PictureOrDefault(CStr(mRow.Item("Picture")))
                     ' The query returns eleven columns (0 to 10), so the appended image column is
                     ' index 11; adding a column to the query shifts it.
                     dgvBuffer.Rows.Item(CounterRow).Cells(11).Value = img

@@ -221,13 +221,7 @@ Public Class ShowBuffer
                 ' Positions without a part picture show the default image. Its path is relative to
                 ' the working directory.
                 If DataRow.Item("Picture").ToString <> "" Then
-                    Dim icon As Image
-                    ' A lost or unreadable picture file shows the default image as well.
-                    Try
-                        icon = Image.FromFile(DataRow.Item("Picture"))
-                    Catch ex As Exception
-                        icon = Image.FromFile("Pictures/Default/empty.png")
-                    End Try
+                    Dim icon As Image = Tools.PictureOrDefault(DataRow.Item("Picture"))
                     dgvBuffer.Rows(i).Cells(11).Value = icon
                 Else
                     Dim icon As Image = Image.FromFile("Pictures/Default/empty.png")
@@ -289,13 +283,7 @@ Public Class ShowBuffer
 
             For Each DataRow As DataRow In dtResBuffer.Rows
                 If DataRow.Item("Picture").ToString <> "" Then
-                    Dim icon As Image
-                    ' A lost or unreadable picture file shows the default image as well.
-                    Try
-                        icon = Image.FromFile(DataRow.Item("Picture"))
-                    Catch ex As Exception
-                        icon = Image.FromFile("Pictures/Default/empty.png")
-                    End Try
+                    Dim icon As Image = Tools.PictureOrDefault(DataRow.Item("Picture"))
                     dgvBuffer.Rows(i).Cells(12).Value = icon
                 Else
                     Dim icon As Image = Image.FromFile("Pictures/Default/empty.png")

@@ -63,6 +63,17 @@ Public Class Tools
     End Function
 
     ''' <summary>
+    ''' Loads a part picture; a lost or unreadable picture file gives the default image instead.
+    ''' </summary>
+    Public Shared Function PictureOrDefault(ByVal FileName As String) As Image
+        Try
+            Return Image.FromFile(FileName)
+        Catch ex As Exception
+            Return Image.FromFile("Pictures/Default/empty.png")
+        End Try
+    End Function
+
+    ''' <summary>
     ''' The first line becomes the column names and every later line becomes a row. All values stay
     ''' strings.
     ''' </summary>
