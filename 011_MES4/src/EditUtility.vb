@@ -66,7 +66,10 @@ Public Class EditUtility
             End If
 
         Catch ex As Exception
-
+            If dtProducts Is Nothing Then
+                MsgBox("The part list could not be loaded: " & ex.Message)
+                bttOk.Enabled = False
+            End If
         End Try
 
         cm.Close()
