@@ -57,6 +57,7 @@ Public Class EditUtilityAllPos
 
             pbPart.ImageLocation = drP(0)("Picture")
         Catch ex As Exception
+            MsgBox(ex.Message)
         End Try
         CON.Close()
     End Sub
@@ -79,9 +80,12 @@ Public Class EditUtilityAllPos
     Private Sub bttOk_Click(sender As Object, e As EventArgs) Handles bttOk.Click
         Dim CON As New DbCommand
         CON.Open()
-        ' Overwrites every position of the box and clears the order link.
-        CON.SqlCommand("UPDATE tblBoxPos SET PNo = " & cbPart.SelectedValue & ", ONo = 0, OPos = 0 WHERE BoxPNo = " & getUtilityPNo & " AND BoxId = " & getUtilityId)
-        CON.Close()
+        Try
+            ' Overwrites every position of the box and clears the order link.
+            CON.SqlCommand("UPDATE tblBoxPos SET PNo = " & cbPart.SelectedValue & ", ONo = 0, OPos = 0 WHERE BoxPNo = " & getUtilityPNo & " AND BoxId = " & getUtilityId)
+        Finally
+            CON.Close()
+        End Try
         Me.Close()
     End Sub
 

@@ -170,7 +170,8 @@ Public Class BufferTests
                           RightClickRow(Utilities.dgvUtility, Function(r) CInt(r.Cells("BoxID").Value) = 2)
                           Utilities.FillToolStripMenuItem.PerformClick()
                       End Sub)
-                Assert.Empty(W.Boxes)
+                ' Only the dialog's load reports that the box has no positions to read.
+                Assert.Single(W.Boxes)
             End Using
         Finally
             Sql("DELETE FROM tblBox WHERE BoxPNo = 91 AND BoxID = 2")
