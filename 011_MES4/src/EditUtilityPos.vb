@@ -49,12 +49,13 @@ Public Class EditUtilityPos
             cbPart.SelectedValue = getPNo
             Dim drP() As DataRow = dtProducts.Select("PNo =" & getPNo)
             txtPos.Text = getUtilityPos
-            If drP(0)("Picture").ToString = "" Then
+            If drP.Length = 0 OrElse drP(0)("Picture").ToString = "" Then
                 pbPart.ImageLocation = Nothing
             Else
                 pbPart.ImageLocation = drP(0)("Picture")
             End If
         Catch ex As Exception
+            MessageBox.Show(ex.Message)
         End Try
         CON.Close()
     End Sub
@@ -79,8 +80,11 @@ Public Class EditUtilityPos
         Dim CON As New DbCommand
         CON.Open()
         ' Changes only this one position and clears its order link.
-        CON.SqlCommand("UPDATE tblBoxPos SET PNo = " & cbPart.SelectedValue & ", ONo = 0, OPos = 0 WHERE BoxPos = " & getUtilityPos & " AND BoxPNo = " & getUtilityPNo & " AND BoxId = " & getUtilityId)
-        CON.Close()
+        Try
+            CON.SqlCommand("UPDATE tblBoxPos SET PNo = " & cbPart.SelectedValue & ", ONo = 0, OPos = 0 WHERE BoxPos = " & getUtilityPos & " AND BoxPNo = " & getUtilityPNo & " AND BoxId = " & getUtilityId)
+        Finally
+            CON.Close()
+        End Try
         Me.Close()
     End Sub
 
