@@ -73,75 +73,80 @@ Public Class PlanningOrders
 
     Private Sub ChkTimesAndWrite()
 
+        bsOrderPos.EndEdit()
+
         Dim db As New DbCommand
         db.Open()
+        Try
 
-        For Each i As DataRow In dtOrderPos.Rows
+            For Each i As DataRow In dtOrderPos.Rows
 
-            Dim ONo As Integer = i("ONo")
-            Dim OPos As Integer = i("OPos")
-            Dim ePlanedStart As Date = i("PlanedStart")
-            Dim ePlanedEnd As Date = i("PlanedEnd")
+                Dim ONo As Integer = i("ONo")
+                Dim OPos As Integer = i("OPos")
+                Dim ePlanedStart As Date = i("PlanedStart")
+                Dim ePlanedEnd As Date = i("PlanedEnd")
 
-            Dim PlanedDuration = ePlanedEnd - ePlanedStart
+                Dim PlanedDuration = ePlanedEnd - ePlanedStart
 
-            ' Access date literal in month/day/year order with # delimiters, built by hand so it
-            ' does not follow the current culture. The year has two digits and seconds are the
-            ' finest unit.
-            Dim PlanedStartString As String = "#" & (ePlanedStart.ToString("MM")) & "/" & _
-                                              ePlanedStart.ToString("dd") & "/" & _
-                                              ePlanedStart.ToString("yy") & " " & _
-                                              ePlanedStart.ToString("HH:mm:ss") & "#"
+                ' Access date literal in month/day/year order with # delimiters, built by hand so it
+                ' does not follow the current culture. The year has two digits and seconds are the
+                ' finest unit.
+                Dim PlanedStartString As String = "#" & (ePlanedStart.ToString("MM")) & "/" & _
+                                                  ePlanedStart.ToString("dd") & "/" & _
+                                                  ePlanedStart.ToString("yy") & " " & _
+                                                  ePlanedStart.ToString("HH:mm:ss") & "#"
 
-            ' Returns a row only when the stored start differs from the edited one, so positions
-            ' the planner did not move are skipped.
-            Dim strSQL As String = "SELECT PlanedStart FROM tblOrderPos WHERE ONo = " & ONo & " AND OPos = " & OPos & " AND PlanedStart <> " & PlanedStartString
+                ' Returns a row only when the stored start differs from the edited one, so positions
+                ' the planner did not move are skipped.
+                Dim strSQL As String = "SELECT PlanedStart FROM tblOrderPos WHERE ONo = " & ONo & " AND OPos = " & OPos & " AND PlanedStart <> " & PlanedStartString
 
-            Dim dt As DataTable = db.SqlCommand(strSQL)
+                Dim dt As DataTable = db.SqlCommand(strSQL)
 
-            If dt.Rows.Count > 0 Then
+                If dt.Rows.Count > 0 Then
 
-                Dim ePlanedStart_DB As Date = dt(0).Item("PlanedStart")
-                Dim Diffrence As TimeSpan = ePlanedStart - ePlanedStart_DB
-                ' Shift in whole seconds. A start moved from 08:00 to 09:30 gives 5400, which is
-                ' added to both start and end so the duration is kept.
-                Dim int_diff As Integer = CInt(Diffrence.TotalSeconds)
+                    Dim ePlanedStart_DB As Date = dt(0).Item("PlanedStart")
+                    Dim Diffrence As TimeSpan = ePlanedStart - ePlanedStart_DB
+                    ' Shift in whole seconds. A start moved from 08:00 to 09:30 gives 5400, which is
+                    ' added to both start and end so the duration is kept.
+                    Dim int_diff As Integer = CInt(Diffrence.TotalSeconds)
 
-                ' Moves the position and every sub-position whose MainOPos points to it.
-                db.SqlCommand("UPDATE tblOrderPos SET PlanedStart = DateAdd('s'," & int_diff & " , PlanedStart )," & _
-                              " PlanedEnd = DateAdd('s'," & int_diff & " , PlanedEnd ) WHERE ONo = " & ONo & " AND (OPos = " & OPos & " OR MainOPos =" & OPos & ") ")
-
-                db.SqlCommand("UPDATE tblStep SET PlanedStart = DateAdd('s'," & int_diff & " , PlanedStart )," & _
-                              " PlanedEnd = DateAdd('s'," & int_diff & " , PlanedEnd ) WHERE ONo = " & ONo & " AND OPos = " & OPos)
-
-                Dim dtSub As DataTable = db.SqlCommand("SELECT tblOrderPos.OPos" & _
-                       " FROM tblOrderPos" & _
-                       " WHERE (((tblOrderPos.MainOPos) = " & OPos & ") AND ((tblOrderPos.ONo) = " & ONo & "));")
-
-                ' Steps of each sub-position get the same shift as the top-level position.
-                For Each j As DataRow In dtSub.Rows
+                    ' Moves the position and every sub-position whose MainOPos points to it.
+                    db.SqlCommand("UPDATE tblOrderPos SET PlanedStart = DateAdd('s'," & int_diff & " , PlanedStart )," & _
+                                  " PlanedEnd = DateAdd('s'," & int_diff & " , PlanedEnd ) WHERE ONo = " & ONo & " AND (OPos = " & OPos & " OR MainOPos =" & OPos & ") ")
 
                     db.SqlCommand("UPDATE tblStep SET PlanedStart = DateAdd('s'," & int_diff & " , PlanedStart )," & _
-                                  " PlanedEnd = DateAdd('s'," & int_diff & " , PlanedEnd ) WHERE ONo = " & ONo & _
-                                  " AND OPos = " & j("OPos"))
+                                  " PlanedEnd = DateAdd('s'," & int_diff & " , PlanedEnd ) WHERE ONo = " & ONo & " AND OPos = " & OPos)
 
-                Next
+                    Dim dtSub As DataTable = db.SqlCommand("SELECT tblOrderPos.OPos" & _
+                           " FROM tblOrderPos" & _
+                           " WHERE (((tblOrderPos.MainOPos) = " & OPos & ") AND ((tblOrderPos.ONo) = " & ONo & "));")
+
+                    ' Steps of each sub-position get the same shift as the top-level position.
+                    For Each j As DataRow In dtSub.Rows
+
+                        db.SqlCommand("UPDATE tblStep SET PlanedStart = DateAdd('s'," & int_diff & " , PlanedStart )," & _
+                                      " PlanedEnd = DateAdd('s'," & int_diff & " , PlanedEnd ) WHERE ONo = " & ONo & _
+                                      " AND OPos = " & j("OPos"))
+
+                    Next
 
 
-                ' The order's dates come from the edited in-memory rows, which hold only top-level
-                ' positions. Index 0 always exists because the current row has this ONo.
-                Dim dvStart As DataRow() = dtOrderPos.Select("ONo = " & ONo, "PlanedStart ASC")
-                Dim dvEnd As DataRow() = dtOrderPos.Select("ONo = " & ONo, "PlanedEnd DESC")
+                    ' The order's dates come from the edited in-memory rows, which hold only top-level
+                    ' positions. Index 0 always exists because the current row has this ONo.
+                    Dim dvStart As DataRow() = dtOrderPos.Select("ONo = " & ONo, "PlanedStart ASC")
+                    Dim dvEnd As DataRow() = dtOrderPos.Select("ONo = " & ONo, "PlanedEnd DESC")
 
-                db.SqlCommand("UPDATE tblOrder SET PlanedStart = '" & dvStart(0)("PlanedStart") & _
-                              "', PlanedEnd = '" & dvEnd(0)("PlanedEnd") & "' WHERE ONo = " & ONo)
+                    db.SqlCommand("UPDATE tblOrder SET PlanedStart = '" & dvStart(0)("PlanedStart") & _
+                                  "', PlanedEnd = '" & dvEnd(0)("PlanedEnd") & "' WHERE ONo = " & ONo)
 
 
-            End If
+                End If
 
-        Next
+            Next
 
-        db.Close()
+        Finally
+            db.Close()
+        End Try
 
         ' Set even when no row was changed.
         bDBChanges = True
