@@ -336,6 +336,8 @@ Public Class ShowActualOrders
                     ElseIf Not tvOrder.SelectedNode.Parent Is Nothing And Main.ActualUserRights >= UserRights.Schreiben Then
                         StartStepToolStripMenuItem.Visible = True
                         StartStepToolStripMenuItem.Enabled = True
+                    Else
+                        StartStepToolStripMenuItem.Enabled = False
                     End If
                     ResetOrderToolStripMenuItem.Enabled = False
                     FinishStepToolStripMenuItem.Enabled = False
@@ -726,8 +728,8 @@ Public Class ShowActualOrders
     End Sub
 
     Private Sub StartStep(ByVal iONo As Integer, ByVal iOPos As Integer)
+        Dim dbCmd As New DbCommand
         Try
-            Dim dbCmd As New DbCommand
             dbCmd.Open()
             ' Marks the position as running (State 10).
             dbCmd.SqlCommand("UPDATE tblOrderPos SET tblOrderPos.State = 10, tblOrderPos.Start = IIf([tblOrderPos]![State]=0,NOW(), tblOrderPos.Start) WHERE tblOrderPos.ONo=" & iONo & " AND tblOrderPos.OPos=" & iOPos & ";")
@@ -755,6 +757,8 @@ Public Class ShowActualOrders
             End If
         Catch ex As Exception
             MsgBox("Error: Message Task started" & vbNewLine & ex.Message)
+        Finally
+            dbCmd.Close()
         End Try
 
     End Sub
