@@ -85,170 +85,173 @@ Public Class ShowFinishedOrders
         ' This freezes tree redraw during the rebuild. It is released by LockWindowUpdate(0) at
         ' the end, and the two calls must stay paired.
         LockWindowUpdate(tvOrder.Handle)
-        tvOrder.Nodes.Clear()
-        'Order-Ebene : Start
-        For i As Integer = 0 To dtOrder.Rows.Count - 1
-            Dim MyTreeNodeText As String = "ONo: " & dtOrder.Rows(i).Item("ONo") & " | Customer: " & dtOrder.Rows(i).Item("Company") & " | Start: " & dtOrder.Rows(i).Item("Start") & " | End: " & dtOrder.Rows(i).Item("End")
-            Dim MyTreeNodeKeyName As String = dtOrder.Rows(i).Item("ONo").ToString()
-            ' The key is ONo so the tree can be indexed by order number later. ProdOrder must
-            ' already be in the image list added at load.
-            Dim myTreeNode As TreeNode = tvOrder.Nodes.Add(MyTreeNodeKeyName, MyTreeNodeText, "ProdOrder", "ProdOrder")
+        Try
+            tvOrder.Nodes.Clear()
+            'Order-Ebene : Start
+            For i As Integer = 0 To dtOrder.Rows.Count - 1
+                Dim MyTreeNodeText As String = "ONo: " & dtOrder.Rows(i).Item("ONo") & " | Customer: " & dtOrder.Rows(i).Item("Company") & " | Start: " & dtOrder.Rows(i).Item("Start") & " | End: " & dtOrder.Rows(i).Item("End")
+                Dim MyTreeNodeKeyName As String = dtOrder.Rows(i).Item("ONo").ToString()
+                ' The key is ONo so the tree can be indexed by order number later. ProdOrder must
+                ' already be in the image list added at load.
+                Dim myTreeNode As TreeNode = tvOrder.Nodes.Add(MyTreeNodeKeyName, MyTreeNodeText, "ProdOrder", "ProdOrder")
 
-            ' The state colours are 0 none, 1 or 10 yellow, 99 red and 100 blue, and any other
-            ' state keeps the default. The same mapping is repeated for both position levels and
-            ' must be kept in step.
-            Select Case dtOrder.Rows(i).Item("State")
-                Case 0
-                    myTreeNode.BackColor = Nothing
-                Case 1, 10
-                    myTreeNode.BackColor = Color.Yellow
-                Case 99
-                    myTreeNode.BackColor = Color.Red
-                Case 100
-                    myTreeNode.BackColor = Color.FromArgb(0, 145, 220)
-                Case Else
-            End Select
-
-            If dtOrder.Rows(i).Item("Enabled") Then
-                myTreeNode.ForeColor = Color.Black
-            Else
-                myTreeNode.ForeColor = Color.FromArgb(0, 145, 220)
-            End If
-        Next
-        'Order-Ebene : End
-
-        'OrderPos-Ebene Ebenen : Start
-
-        'Ebene 1
-        For Each i As TreeNode In tvOrder.Nodes
-            ' Level 1 is every position with MainOPos = 0 in this order, in ascending OPos.
-            Dim ParentOrderSort() As DataRow = dtOrderPos.Select("MainOPos = 0 AND ONo =" & i.Name.ToString(), "OPos ASC")
-            For j As Integer = 0 To ParentOrderSort.Length - 1
-                ' The INNER JOIN on tblWorkPlanDef in the position query means at least one row
-                ' exists here for each WPNo.
-                Dim dtWorkPlanDefSort() As DataRow = dtWorkPlanDef.Select("WPNo= " & ParentOrderSort(j).Item("WPNo"))
-                Dim MyOPos As Integer = ParentOrderSort(j).Item("OPos")
-                Dim ParentOrderStateSort() As DataRow = dtOrderPos.Select("OPos =" & MyOPos.ToString())
-                Dim PictureName As String = ""
-                Dim MyTreeNodeText As String
-
-                ' Type 5 uses the Service icon and the work plan short text, types 3 and 4 use the
-                ' part picture with the work plan text, and all others use the part description.
-                ' The order node's icon is overwritten on every pass, so the last level-1 position
-                ' decides it.
-                Select Case dtWorkPlanDefSort(0).Item("Type")
-                    Case 5
-                        i.ImageKey = "Service"
-                        i.SelectedImageKey = "Service"
-                        PictureName = "Service"
-                        MyTreeNodeText = ParentOrderSort(j).Item("WPNoDesc")
-                    Case 4
-                        i.ImageKey = "ProdOrder"
-                        i.SelectedImageKey = "ProdOrder"
-                        PictureName = ParentOrderSort(j).Item("PNo").ToString()
-                        MyTreeNodeText = ParentOrderSort(j).Item("WPNoDesc")
-                    Case 3
-                        i.ImageKey = "ProdOrder"
-                        i.SelectedImageKey = "ProdOrder"
-                        PictureName = ParentOrderSort(j).Item("PNo").ToString()
-                        MyTreeNodeText = ParentOrderSort(j).Item("WPNoDesc")
-                    Case Else
-                        i.ImageKey = "ProdOrder"
-                        i.SelectedImageKey = "ProdOrder"
-                        PictureName = ParentOrderSort(j).Item("PNo").ToString()
-                        MyTreeNodeText = ParentOrderSort(j).Item("PNoDesc")
-                End Select
-
-                Dim MyTreeNodeText2 As String = "OPos: " & ParentOrderSort(j).Item("OPos") & " | Order: " & MyTreeNodeText & " | Start: " & ParentOrderSort(j).Item("Start") & " | End: " & ParentOrderSort(j).Item("End") & " | State: " & ParentOrderSort(j).Item("StateShort")
-
-                Dim MyTreeNodeKeyName As String = ParentOrderSort(j).Item("OPos")
-                Dim mySubTreeNode As TreeNode = i.Nodes.Add(MyTreeNodeKeyName, MyTreeNodeText2, PictureName, PictureName)
-
-                Select Case ParentOrderSort(j).Item("State")
+                ' The state colours are 0 none, 1 or 10 yellow, 99 red and 100 blue, and any other
+                ' state keeps the default. The same mapping is repeated for both position levels and
+                ' must be kept in step.
+                Select Case dtOrder.Rows(i).Item("State")
                     Case 0
-                        mySubTreeNode.BackColor = Nothing
+                        myTreeNode.BackColor = Nothing
                     Case 1, 10
-                        mySubTreeNode.BackColor = Color.Yellow
+                        myTreeNode.BackColor = Color.Yellow
                     Case 99
-                        mySubTreeNode.BackColor = Color.Red
+                        myTreeNode.BackColor = Color.Red
                     Case 100
-                        mySubTreeNode.BackColor = Color.FromArgb(0, 145, 220)
+                        myTreeNode.BackColor = Color.FromArgb(0, 145, 220)
                     Case Else
                 End Select
 
-                ' The Error flag overrides the state colour with red, on level 1 only.
-                If ParentOrderSort(j).Item("Error") Then
-                    mySubTreeNode.BackColor = Color.Red
+                If dtOrder.Rows(i).Item("Enabled") Then
+                    myTreeNode.ForeColor = Color.Black
+                Else
+                    myTreeNode.ForeColor = Color.FromArgb(0, 145, 220)
                 End If
-
-                ' Positions copy the order's text colour, so a disabled order shows blue text down
-                ' its whole branch.
-                mySubTreeNode.ForeColor = mySubTreeNode.Parent.ForeColor
             Next
-        Next
+            'Order-Ebene : End
 
-        'Ebene 2
-        For Each i As TreeNode In tvOrder.Nodes
-            For Each ii As TreeNode In i.Nodes
-                ' Level 2 is every position whose MainOPos is the level-1 node's OPos, within the
-                ' same order.
-                Dim ParentOrderSort() As DataRow = dtOrderPos.Select("MainOPos = " & ii.Name.ToString & " AND ONo =" & i.Name.ToString(), "OPos ASC")
+            'OrderPos-Ebene Ebenen : Start
 
-                If ParentOrderSort.Length > 0 Then
-                    For j As Integer = 0 To ParentOrderSort.Length - 1
-                        Dim dtWorkPlanDefSort() As DataRow = dtWorkPlanDef.Select("WPNo= " & ParentOrderSort(j).Item("WPNo"))
+            'Ebene 1
+            For Each i As TreeNode In tvOrder.Nodes
+                ' Level 1 is every position with MainOPos = 0 in this order, in ascending OPos.
+                Dim ParentOrderSort() As DataRow = dtOrderPos.Select("MainOPos = 0 AND ONo =" & i.Name.ToString(), "OPos ASC")
+                For j As Integer = 0 To ParentOrderSort.Length - 1
+                    ' The INNER JOIN on tblWorkPlanDef in the position query means at least one row
+                    ' exists here for each WPNo.
+                    Dim dtWorkPlanDefSort() As DataRow = dtWorkPlanDef.Select("WPNo= " & ParentOrderSort(j).Item("WPNo"))
+                    Dim MyOPos As Integer = ParentOrderSort(j).Item("OPos")
+                    Dim ParentOrderStateSort() As DataRow = dtOrderPos.Select("OPos =" & MyOPos.ToString())
+                    Dim PictureName As String = ""
+                    Dim MyTreeNodeText As String
 
-                        Dim MyOPos As Integer = ParentOrderSort(j).Item("OPos")
-                        Dim ParentOrderStateSort() As DataRow = dtOrderPos.Select("MainOPos =" & MyOPos.ToString())
+                    ' Type 5 uses the Service icon and the work plan short text, types 3 and 4 use the
+                    ' part picture with the work plan text, and all others use the part description.
+                    ' The order node's icon is overwritten on every pass, so the last level-1 position
+                    ' decides it.
+                    Select Case dtWorkPlanDefSort(0).Item("Type")
+                        Case 5
+                            i.ImageKey = "Service"
+                            i.SelectedImageKey = "Service"
+                            PictureName = "Service"
+                            MyTreeNodeText = ParentOrderSort(j).Item("WPNoDesc")
+                        Case 4
+                            i.ImageKey = "ProdOrder"
+                            i.SelectedImageKey = "ProdOrder"
+                            PictureName = ParentOrderSort(j).Item("PNo").ToString()
+                            MyTreeNodeText = ParentOrderSort(j).Item("WPNoDesc")
+                        Case 3
+                            i.ImageKey = "ProdOrder"
+                            i.SelectedImageKey = "ProdOrder"
+                            PictureName = ParentOrderSort(j).Item("PNo").ToString()
+                            MyTreeNodeText = ParentOrderSort(j).Item("WPNoDesc")
+                        Case Else
+                            i.ImageKey = "ProdOrder"
+                            i.SelectedImageKey = "ProdOrder"
+                            PictureName = ParentOrderSort(j).Item("PNo").ToString()
+                            MyTreeNodeText = ParentOrderSort(j).Item("PNoDesc")
+                    End Select
 
-                        ' The pallet number shown is OPos minus MainOPos times 100, so a
-                        ' sub-position with MainOPos 3 and OPos 305 is listed as 5.
-                        Dim MainOPos = ParentOrderSort(j).Item("MainOPos") * 100
-                        Dim MyTreeNodeText2 As String = "Pallette OPos.: " & ParentOrderSort(j).Item("OPos") - MainOPos & " | Order: " & ParentOrderSort(j).Item("PNoDesc") & " | Start: " & ParentOrderSort(j).Item("Start") & " | End: " & ParentOrderSort(j).Item("End") & " | State: " & ParentOrderSort(j).Item("StateShort") & " | Resource: " & ParentOrderSort(j).Item("ResourceName")
-                        Dim MyTreeNodeKeyName As String = ParentOrderSort(j).Item("OPos")
+                    Dim MyTreeNodeText2 As String = "OPos: " & ParentOrderSort(j).Item("OPos") & " | Order: " & MyTreeNodeText & " | Start: " & ParentOrderSort(j).Item("Start") & " | End: " & ParentOrderSort(j).Item("End") & " | State: " & ParentOrderSort(j).Item("StateShort")
 
-                        Dim PictureName As String = ParentOrderSort(j).Item("PNo").ToString()
-                        Dim mySubTreeNode As TreeNode = ii.Nodes.Add(MyTreeNodeKeyName, MyTreeNodeText2, PictureName, PictureName)
+                    Dim MyTreeNodeKeyName As String = ParentOrderSort(j).Item("OPos")
+                    Dim mySubTreeNode As TreeNode = i.Nodes.Add(MyTreeNodeKeyName, MyTreeNodeText2, PictureName, PictureName)
 
-                        Select Case ParentOrderSort(j).Item("State")
-                            Case 0
-                                mySubTreeNode.BackColor = Nothing
-                            Case 1, 10
-                                mySubTreeNode.BackColor = Color.Yellow
-                            Case 99
-                                mySubTreeNode.BackColor = Color.Red
-                            Case 100
-                                mySubTreeNode.BackColor = Color.FromArgb(0, 145, 220)
-                            Case Else
-                        End Select
+                    Select Case ParentOrderSort(j).Item("State")
+                        Case 0
+                            mySubTreeNode.BackColor = Nothing
+                        Case 1, 10
+                            mySubTreeNode.BackColor = Color.Yellow
+                        Case 99
+                            mySubTreeNode.BackColor = Color.Red
+                        Case 100
+                            mySubTreeNode.BackColor = Color.FromArgb(0, 145, 220)
+                        Case Else
+                    End Select
 
-                        mySubTreeNode.ForeColor = mySubTreeNode.Parent.ForeColor
-                    Next
-                End If
+                    ' The Error flag overrides the state colour with red, on level 1 only.
+                    If ParentOrderSort(j).Item("Error") Then
+                        mySubTreeNode.BackColor = Color.Red
+                    End If
 
+                    ' Positions copy the order's text colour, so a disabled order shows blue text down
+                    ' its whole branch.
+                    mySubTreeNode.ForeColor = mySubTreeNode.Parent.ForeColor
+                Next
             Next
-        Next
-        'OrderPos-Ebene Ebenen : End
 
-        For i As Integer = 0 To datArray.Count - 1
-            ' An order that has left the range yields no node, and the exception is swallowed so
-            ' the remaining orders still expand.
-            Try
-                tvOrder.Nodes(datArray(i)).expand()
-            Catch ex As Exception
+            'Ebene 2
+            For Each i As TreeNode In tvOrder.Nodes
+                For Each ii As TreeNode In i.Nodes
+                    ' Level 2 is every position whose MainOPos is the level-1 node's OPos, within the
+                    ' same order.
+                    Dim ParentOrderSort() As DataRow = dtOrderPos.Select("MainOPos = " & ii.Name.ToString & " AND ONo =" & i.Name.ToString(), "OPos ASC")
 
-            End Try
-        Next
+                    If ParentOrderSort.Length > 0 Then
+                        For j As Integer = 0 To ParentOrderSort.Length - 1
+                            Dim dtWorkPlanDefSort() As DataRow = dtWorkPlanDef.Select("WPNo= " & ParentOrderSort(j).Item("WPNo"))
 
-        For i As Integer = 0 To dt.Rows.Count - 1
-            Try
-                tvOrder.Nodes(dt.Rows(i).Item("ONo")).Nodes(dt.Rows(i).Item("OPos")).expand()
-            Catch ex As Exception
+                            Dim MyOPos As Integer = ParentOrderSort(j).Item("OPos")
+                            Dim ParentOrderStateSort() As DataRow = dtOrderPos.Select("MainOPos =" & MyOPos.ToString())
 
-            End Try
-        Next
+                            ' The pallet number shown is OPos minus MainOPos times 100, so a
+                            ' sub-position with MainOPos 3 and OPos 305 is listed as 5.
+                            Dim MainOPos = ParentOrderSort(j).Item("MainOPos") * 100
+                            Dim MyTreeNodeText2 As String = "Pallette OPos.: " & ParentOrderSort(j).Item("OPos") - MainOPos & " | Order: " & ParentOrderSort(j).Item("PNoDesc") & " | Start: " & ParentOrderSort(j).Item("Start") & " | End: " & ParentOrderSort(j).Item("End") & " | State: " & ParentOrderSort(j).Item("StateShort") & " | Resource: " & ParentOrderSort(j).Item("ResourceName")
+                            Dim MyTreeNodeKeyName As String = ParentOrderSort(j).Item("OPos")
 
-        LockWindowUpdate(0)
+                            Dim PictureName As String = ParentOrderSort(j).Item("PNo").ToString()
+                            Dim mySubTreeNode As TreeNode = ii.Nodes.Add(MyTreeNodeKeyName, MyTreeNodeText2, PictureName, PictureName)
+
+                            Select Case ParentOrderSort(j).Item("State")
+                                Case 0
+                                    mySubTreeNode.BackColor = Nothing
+                                Case 1, 10
+                                    mySubTreeNode.BackColor = Color.Yellow
+                                Case 99
+                                    mySubTreeNode.BackColor = Color.Red
+                                Case 100
+                                    mySubTreeNode.BackColor = Color.FromArgb(0, 145, 220)
+                                Case Else
+                            End Select
+
+                            mySubTreeNode.ForeColor = mySubTreeNode.Parent.ForeColor
+                        Next
+                    End If
+
+                Next
+            Next
+            'OrderPos-Ebene Ebenen : End
+
+            For i As Integer = 0 To datArray.Count - 1
+                ' An order that has left the range yields no node, and the exception is swallowed so
+                ' the remaining orders still expand.
+                Try
+                    tvOrder.Nodes(datArray(i)).expand()
+                Catch ex As Exception
+
+                End Try
+            Next
+
+            For i As Integer = 0 To dt.Rows.Count - 1
+                Try
+                    tvOrder.Nodes(dt.Rows(i).Item("ONo")).Nodes(dt.Rows(i).Item("OPos")).expand()
+                Catch ex As Exception
+
+                End Try
+            Next
+
+        Finally
+            LockWindowUpdate(0)
+        End Try
     End Sub
 
     Private Sub ShowPlanedOrders_Load(sender As System.Object, e As System.EventArgs) Handles MyBase.Load
