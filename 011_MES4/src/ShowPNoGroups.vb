@@ -55,18 +55,21 @@ Public Class ShowPNoGroups
 
             Dim IdOfGroup As Integer
             ' SelectedIndexChanged also fires when the selection is cleared; SelectedItems(0) then
-            ' throws, and the empty Catch leaves the grid as it was.
+            ' throws, and the Catch leaves the grid as it was.
             IdOfGroup = lvGroups.SelectedItems(0).Text
             drPNoGroup = dtPNoGroup.Select("Zone = " & IdOfGroup)
 
             Call FillDgvPNoGroup(drPNoGroup)
 
         Catch ex As Exception
-
+            If lvGroups.SelectedItems.Count > 0 Then MessageBox.Show(ex.Message)
         End Try
     End Sub
     Private Sub FillDgvPNoGroup(ByVal Data() As DataRow)
         'fills the group details to the datagridview
+        For Each row As DataGridViewRow In dgvGroupDetails.Rows
+            If TypeOf row.Cells(2).Value Is Image Then CType(row.Cells(2).Value, Image).Dispose()
+        Next
         dgvGroupDetails.Rows.Clear()
         Dim Tools As New Tools
         For Each dr As DataRow In Data
@@ -74,7 +77,8 @@ Public Class ShowPNoGroups
             If dr.Item("Picture").ToString = "" Then
                 dgvGroupDetails.Rows.Add(
                 {
-                    dr.Item("PNo")
+                    dr.Item("PNo"),
+                    dr.Item("Description")
                 })
             Else
                 Dim imgStream As Image = Image.FromFile(dr.Item("Picture"))
@@ -82,6 +86,7 @@ Public Class ShowPNoGroups
                 Dim TmpPicture As Image
                 ' Scaled to 40 px high so it fits the 42 px row template.
                 TmpPicture = Tools.PicResizeByHeight(imgStream, 40)
+                imgStream.Dispose()
 
                 dgvGroupDetails.Rows.Add(
                 {
@@ -188,21 +193,23 @@ Public Class ShowPNoGroups
         ' Doubles single quotes so the name stays inside the SQL string literal.
         Dim SafeDesc As String = Replace(NewPNoGroupDesc, "'", "''")
         PNoGroup.Open()
+        Try
+            If drGroup.Count = 0 Then
+                PNoGroup.SqlCommand("INSERT INTO tblPNoGroupDef(Id, Description) VALUES(" & NewPNoGroupId & ", '" & SafeDesc & "')")
+            Else
+                PNoGroup.SqlCommand("UPDATE tblPNOGroupDef SET Description='" & SafeDesc & "' WHERE Id = " & NewPNoGroupId)
+            End If
 
-        If drGroup.Count = 0 Then
-            PNoGroup.SqlCommand("INSERT INTO tblPNoGroupDef(Id, Description) VALUES(" & NewPNoGroupId & ", '" & SafeDesc & "')")
-        Else
-            PNoGroup.SqlCommand("UPDATE tblPNOGroupDef SET Description='" & SafeDesc & "' WHERE Id = " & NewPNoGroupId)
-        End If
+            ' Saving replaces all members with the grid rows, so an empty grid leaves the group
+            ' without parts.
+            PNoGroup.SqlCommand("DELETE * FROM tblPNoGroup WHERE Id=" & NewPNoGroupId)
 
-        ' Saving replaces all members with the grid rows, so an empty grid leaves the group
-        ' without parts.
-        PNoGroup.SqlCommand("DELETE * FROM tblPNoGroup WHERE Id=" & NewPNoGroupId)
-
-        For Each row As DataGridViewRow In dgvGroupDetails.Rows
-            PNoGroup.SqlCommand("INSERT INTO tblPNoGroup(Id, PNo) VALUES(" & NewPNoGroupId & ", " & row.Cells(0).Value & ")")
-        Next
-        PNoGroup.Close()
+            For Each row As DataGridViewRow In dgvGroupDetails.Rows
+                PNoGroup.SqlCommand("INSERT INTO tblPNoGroup(Id, PNo) VALUES(" & NewPNoGroupId & ", " & row.Cells(0).Value & ")")
+            Next
+        Finally
+            PNoGroup.Close()
+        End Try
         ' Reloads so the saved group is in dtPNoGroupType and a later save updates it instead of
         ' inserting.
         Call loadData()
