@@ -218,7 +218,9 @@ Public Class ShowParts
 
     Private Sub bttPicture_Click(sender As System.Object, e As System.EventArgs) Handles bttPicture.Click
         OpenFileDialogPicture.InitialDirectory = Application.StartupPath + "\Pictures"
-        OpenFileDialogPicture.ShowDialog()
+        If OpenFileDialogPicture.ShowDialog() <> Windows.Forms.DialogResult.OK Then
+            Exit Sub
+        End If
         Dim filepath As String = OpenFileDialogPicture.FileName
         If filepath > "" Then
             ' A file picked below the program folder is stored relative to it, e.g.
@@ -292,6 +294,12 @@ Public Class ShowParts
         ' Reloading replaces the tree, so the saved part is found again by type and PNo. Selecting
         ' it raises AfterSelect, which reloads the fields and leaves edit mode.
         genTreeView() 'TreeView reinladen
+        cbBasePallet.DataSource = (dtPallets)
+        cbBasePallet.ValueMember = "PNo"
+        cbBasePallet.DisplayMember = "Description"
+        cbDispositionType.DataSource = (dtMrpType)
+        cbDispositionType.ValueMember = "ID"
+        cbDispositionType.DisplayMember = "Description"
 
         'Nach erfolgreichem speichern den Knoten wieder anwählen
         For Each tNode As TreeNode In tvParts.Nodes
@@ -418,6 +426,7 @@ Public Class ShowParts
             Catch ex As Exception
             End Try
         End If
+        EnableFunctions()
     End Sub
 
     Private Sub bttDelPart_Click(sender As System.Object, e As System.EventArgs) Handles bttDelPart.Click
@@ -478,6 +487,12 @@ Public Class ShowParts
         cbWorkPlan.DataSource = dtWorkPlans
         cbWorkPlan.ValueMember = "WPNo"
         cbWorkPlan.DisplayMember = "DisplayMember"
+        cbBasePallet.DataSource = (dtPallets)
+        cbBasePallet.ValueMember = "PNo"
+        cbBasePallet.DisplayMember = "Description"
+        cbDispositionType.DataSource = (dtMrpType)
+        cbDispositionType.ValueMember = "ID"
+        cbDispositionType.DisplayMember = "Description"
         'First Part is Selected
         tvParts.SelectedNode = tvParts.Nodes(0)
         tvParts.Select()
