@@ -260,7 +260,7 @@ Public Class ShowWorkplans
             cbType.DisplayMember = "Description"
 
             'Tabelle mit Produkten
-            Dim dtPNo As DataTable = DbCmd.SqlCommand("SELECT *, PNo & ' | ' & Description AS Displaymember FROM tblParts WHERE Type <20 or Type >= 11 ORDER BY PNo")
+            Dim dtPNo As DataTable = DbCmd.SqlCommand("SELECT *, PNo & ' | ' & Description AS Displaymember FROM tblParts WHERE Type <20 or Type = 99 ORDER BY PNo")
             cbPNo.DataBindings.Clear()
             cbPNo.DataSource = dtPNo
             cbPNo.ValueMember = "PNo"
@@ -497,7 +497,7 @@ Public Class ShowWorkplans
         bsActWp.EndEdit()
         bsActWpStepsParameter.EndEdit()
 
-        If txtDescription.Text = "" Then
+        If txtWpDescription.Text = "" Then
             MessageBox.Show("Please enter a work plan description.", "Error", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
             Exit Sub
         End If
@@ -594,7 +594,7 @@ Public Class ShowWorkplans
             Try
                 If DbCmd.SqlCommand("INSERT INTO tblStepDef(WPNo, StepNo,Description, OpNo, NextStepNo, FirstStep, ErrorStepNo, NewPNo, OpNoType, ResourceID, TransportTime, ErrorStep, SqlWrite) VALUES(" & txtWPNo.Text & ", " & stepsrow.Item("StepNo") & ", '" & Replace(stepsrow.Item("Description").ToString, "'", "''") & "', " & stepsrow.Item("OpNo") & ", " & stepsrow.Item("NextStepNo") & ", " & stepsrow.Item("FirstStep") & ", " & stepsrow.Item("ErrorStepNo") & ", " & stepsrow.Item("NewPNo") & ", " & NewPartToCreate & ", " & stepsrow.Item("ResourceID") & ", " & stepsrow.Item("TransportTime") & ", " & stepsrow.Item("ErrorStep") & ", '" & Replace(stepsrow.Item("SqlWrite").ToString, "'", "''") & "')") Is Nothing Then NotSaved &= ", step " & stepsrow.Item("StepNo")
             Catch ex As Exception
-
+                ' A step deleted in the grid stays in Rows as a deleted row; reading it throws, so it is skipped.
             End Try
         Next
 
@@ -614,6 +614,7 @@ Public Class ShowWorkplans
             Try
                 If DbCmd.SqlCommand("INSERT INTO tblStepParameterDef(WPNo, StepNo, ParameterNo, Parameter, ParameterType, QueryChooseParameter) VALUES(" & txtWPNo.Text & ", " & Parameterrow.Item("StepNo") & ", " & Parameterrow.Item("ParameterNo") & ", " & Parameterrow.Item("Parameter") & ", " & Parameterrow.Item("ParameterType") & ", '" & QueryString & "')") Is Nothing Then NotSaved &= ", parameter " & Parameterrow.Item("ParameterNo") & " of step " & Parameterrow.Item("StepNo")
             Catch ex As Exception
+                ' A deleted parameter row throws here as well and is skipped.
             End Try
 
         Next
@@ -754,6 +755,8 @@ Public Class ShowWorkplans
 
         DbCmd.Close()
 
+        bEdit = True
+
         Try
             'Parametertyp feststellen
             If OldWPNo > 0 Then
@@ -770,7 +773,6 @@ Public Class ShowWorkplans
                 End If
             End If
 
-            bEdit = True
         Catch ex As Exception
 
         End Try
@@ -985,7 +987,7 @@ Public Class ShowWorkplans
         'Nummer aus lv extrahieren, weil Feld mit 0 leergelasen sein kann
         Dim delWPNo As Integer = lvWorkplan.SelectedItems(0).Text
 
-        Dim note As DialogResult = MessageBox.Show("Are you sure you want to delete the work plan with Number " & txtWPNo.Text & "?", "Delete?", MessageBoxButtons.OKCancel, MessageBoxIcon.Warning)
+        Dim note As DialogResult = MessageBox.Show("Are you sure you want to delete the work plan with Number " & delWPNo & "?", "Delete?", MessageBoxButtons.OKCancel, MessageBoxIcon.Warning)
 
         If note = Windows.Forms.DialogResult.Cancel Then
             Exit Sub
@@ -1010,7 +1012,7 @@ Public Class ShowWorkplans
         'teste, ob Step bereits Parameter hat
         If txtStepNo.Text <> "" And cbOperation.SelectedValue IsNot Nothing Then
 
-            If bEdit Then
+            If bEdit And txtStepNo.Focused Then
 
                 Dim dgvParameters As DataRow()
 
@@ -1021,6 +1023,7 @@ Public Class ShowWorkplans
                 Next
 
             End If
+            oldStepNo = txtStepNo.Text
 
             bsActWpStepsParameter.Filter = "StepNo =" & txtStepNo.Text & " AND OpNo =" & cbOperation.SelectedValue & " AND ParameterTypeOld = 2"
             bsActWpStepsParameter.Sort = "ParameterNo"

@@ -188,6 +188,7 @@ Public Class WorkplanTests
                           Plans.bttAddWorkplan.PerformClick()
                           Plans.txtWPNo.Text = "9078"
                           Plans.txtWpShort.Text = "New"
+                          Plans.txtWpDescription.Text = "New plan"
                           CType(Plans.dgvSteps.DataSource, BindingSource).Current("NextStepNo") = 0
                           Plans.bttSave.PerformClick()
                           Plans.lvWorkplan.Items.Cast(Of ListViewItem).First(Function(i) i.Text = "9078").Selected = True
@@ -233,6 +234,59 @@ Public Class WorkplanTests
             Sql("DELETE FROM tblStepParameterDef WHERE WPNo = 9093")
             Sql("DELETE FROM tblStepDef WHERE WPNo = 9093")
             Sql("DELETE FROM tblWorkPlanDef WHERE WPNo = 9093")
+        End Try
+    End Sub
+    ''' <summary>In plan 9046 step 10 is typed over as 15 and step 20 is deleted: saved, step 15 keeps the parameter and step 20 is gone.</summary>
+    <Fact>
+    Public Sub RenumberedStepKeepsItsParametersAndDeletedStepIsGone()
+        Sql("INSERT INTO tblWorkPlanDef (WPNo, Description, Type, Short, PictureNo, PNo) VALUES (9046, 'Test plan', 1, 'Test', 0, 0)")
+        Sql("INSERT INTO tblStepDef (WPNo, StepNo, Description, OpNo, NextStepNo, FirstStep, ErrorStepNo, NewPNo, OpNoType, ResourceID, TransportTime, ErrorStep) VALUES (9046, 10, 'Drill', 510, 0, True, 0, 0, 1, 2, 0, False), (9046, 20, 'Feed', 210, 0, False, 0, 0, 1, 1, 0, False)")
+        Sql("INSERT INTO tblStepParameterDef (WPNo, StepNo, ParameterNo, Parameter, ParameterType) VALUES (9046, 10, 1, 10, 2)")
+        Try
+            Using W As New MainWindow
+                W.OpenNode("WorkPlans")
+                W.Run(Sub()
+                          Dim Plans As MES4.ShowWorkplans = MES4.My.MyProject.Forms.ShowWorkplans
+                          Plans.lvWorkplan.Items.Cast(Of ListViewItem).First(Function(i) i.Text = "9046").Selected = True
+                          Plans.bttEdit.PerformClick()
+                          Dim Steps As BindingSource = CType(Plans.dgvSteps.DataSource, BindingSource)
+                          Steps.Position = Steps.Find("StepNo", 10)
+                          Plans.txtStepNo.Focus()
+                          Plans.txtStepNo.Text = "15"
+                          Plans.dgvSteps.Focus()
+                          Steps.Current("StepNo") = 15
+                          Steps.Position = Steps.Find("StepNo", 20)
+                          Plans.bttDelStep.PerformClick()
+                          Plans.bttSave.PerformClick()
+                      End Sub)
+                Assert.Empty(W.Boxes)
+            End Using
+            Assert.Equal(15, Sql("SELECT StepNo FROM tblStepDef WHERE WPNo = 9046").Rows.Cast(Of DataRow).Single()("StepNo"))
+            Assert.Equal(15, Sql("SELECT StepNo FROM tblStepParameterDef WHERE WPNo = 9046").Rows.Cast(Of DataRow).Single()("StepNo"))
+        Finally
+            Sql("DELETE FROM tblStepParameterDef WHERE WPNo = 9046")
+            Sql("DELETE FROM tblStepDef WHERE WPNo = 9046")
+            Sql("DELETE FROM tblWorkPlanDef WHERE WPNo = 9046")
+        End Try
+    End Sub
+    ''' <summary>Delete, pressed after starting a new plan while plan 9047 is selected, asks for the plan it deletes.</summary>
+    <Fact>
+    Public Sub DeleteAsksForTheSelectedPlan()
+        Sql("INSERT INTO tblWorkPlanDef (WPNo, Description, Type, Short, PictureNo, PNo) VALUES (9047, 'Test plan', 1, 'Test', 0, 0)")
+        Try
+            Using W As New MainWindow
+                W.OpenNode("WorkPlans")
+                W.Run(Sub()
+                          Dim Plans As MES4.ShowWorkplans = MES4.My.MyProject.Forms.ShowWorkplans
+                          Plans.lvWorkplan.Items.Cast(Of ListViewItem).First(Function(i) i.Text = "9047").Selected = True
+                          Plans.bttAddWorkplan.PerformClick()
+                          Plans.bttDelWorkplan.PerformClick()
+                      End Sub)
+                Assert.Equal({"Are you sure you want to delete the work plan with Number 9047?"}, W.Boxes)
+            End Using
+            Assert.Equal(0, Sql("SELECT WPNo FROM tblWorkPlanDef WHERE WPNo = 9047").Rows.Count)
+        Finally
+            Sql("DELETE FROM tblWorkPlanDef WHERE WPNo = 9047")
         End Try
     End Sub
 End Class
