@@ -26,6 +26,7 @@ Public Class TcpIpClient
     Public Shared Event DataReceived(sender As Object, e As EventArgs, Data() As Byte)
 
     Public Function Connect2Server(ip As String, port As Integer) As Boolean
+        If client IsNot Nothing Then client.Close()
         client = New TcpClient
         Try
 
@@ -44,6 +45,7 @@ Public Class TcpIpClient
             End If
         Catch ex As Exception
             MsgBox(ex.Message)
+            client.Close()
             Connect2Server = False
         End Try
 
@@ -66,6 +68,7 @@ Public Class TcpIpClient
             NetStream.Write(sendArr, 0, sendArr.Length)
         Catch ex As Exception
             MsgBox("Schreiben nicht möglich" & vbNewLine & ex.Message)
+            Exit Sub
         End Try
         NetStream = client.GetStream()
         ' result(1399) gives 1400 bytes. Read blocks until data arrives and may fill fewer,
