@@ -84,37 +84,38 @@ Public Class Tools
 
         ' Encoding.Default is the machine's ANSI code page, so the file must be written in that
         ' same code page.
-        Dim tmp_datei As IO.StreamReader = My.Computer.FileSystem.OpenTextFileReader(FileName, System.Text.Encoding.Default)
-        ' True until the first line has been consumed as the header.
-        Dim columnsAdded As Boolean = True
+        Using tmp_datei As IO.StreamReader = My.Computer.FileSystem.OpenTextFileReader(FileName, System.Text.Encoding.Default)
+            ' True until the first line has been consumed as the header.
+            Dim columnsAdded As Boolean = True
 
-        ' An empty file returns a table with no columns and no rows.
-        While tmp_datei.Peek > -1
-            If columnsAdded Then
-                Temp_Line = tmp_datei.ReadLine.Split(Spliter)
+            ' An empty file returns a table with no columns and no rows.
+            While tmp_datei.Peek > -1
+                If columnsAdded Then
+                    Temp_Line = tmp_datei.ReadLine.Split(Spliter)
 
-                For count As Integer = 0 To Temp_Line.Count - 1
-                    ' A repeated header name throws DuplicateNameException. An empty name gets an
-                    ' automatic name such as Column1.
-                    Temp_DT.Columns.Add(Temp_Line(count))
-                Next
-                columnsAdded = False
+                    For count As Integer = 0 To Temp_Line.Count - 1
+                        ' A repeated header name throws DuplicateNameException. An empty name gets an
+                        ' automatic name such as Column1.
+                        Temp_DT.Columns.Add(Temp_Line(count))
+                    Next
+                    columnsAdded = False
 
-            Else
-                Temp_Line = tmp_datei.ReadLine.Split(Spliter)
+                Else
+                    Temp_Line = tmp_datei.ReadLine.Split(Spliter)
 
-                Dim dr As DataRow = Temp_DT.NewRow
-                ' A line with more fields than there are columns throws ArgumentException. A
-                ' shorter line leaves the remaining columns at their default.
-                dr.ItemArray = Temp_Line
-                Temp_DT.Rows.Add(dr)
+                    Dim dr As DataRow = Temp_DT.NewRow
+                    ' A line with more fields than there are columns throws ArgumentException. A
+                    ' shorter line leaves the remaining columns at their default.
+                    dr.ItemArray = Temp_Line
+                    Temp_DT.Rows.Add(dr)
 
-            End If
+                End If
 
-            ' This waits at least 1 ms per line, so a 10,000-line file takes at least ten seconds.
-            Thread.Sleep(1)
+                ' This waits at least 1 ms per line, so a 10,000-line file takes at least ten seconds.
+                Thread.Sleep(1)
 
-        End While
+            End While
+        End Using
         Return Temp_DT
     End Function
 
