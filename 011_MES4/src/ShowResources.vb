@@ -338,7 +338,9 @@ Public Class ShowResources
     Private Sub bttPicture_Click(sender As System.Object, e As System.EventArgs) Handles bttPicture.Click
         Dim strAktPicture As String
         OpenFileDialogPicture.InitialDirectory = Application.StartupPath & "\Pictures"
-        OpenFileDialogPicture.ShowDialog()
+        If OpenFileDialogPicture.ShowDialog() <> Windows.Forms.DialogResult.OK Then
+            Exit Sub
+        End If
         strAktPicture = OpenFileDialogPicture.FileName
 
         If strAktPicture > "" Then
