@@ -318,7 +318,7 @@ Public Class ShowOrderDetails
             LockWindowUpdate(0)
 
         Catch ex As System.Exception
-
+            LockWindowUpdate(0)
         End Try
 
     End Sub
