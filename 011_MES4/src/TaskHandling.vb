@@ -120,9 +120,7 @@ Public Class TaskHandling
                     End If
                     Dim StepList As New ArrayList
                     For i = 0 To dataRowCommands.Length - 1
-                        Dim a As Integer
-                        a = CInt(dataRowCommands(i).Item("Parameter"))
-                        StepList.Add(a)
+                        StepList.Add(CInt(dataRowCommands(i).Item("Parameter")))
                     Next
                     ' The step needs at least three parameters, taken in ParameterNo order. The
                     ' third one locates the sub-position.
@@ -188,9 +186,7 @@ Public Class TaskHandling
                     dataRowCommands = dt.Select("ONo = " & ONo & "AND OPos = " & OPos & "AND OpNo = " & OpNo, "ParameterNo")
                     Dim StepList As New ArrayList
                     For i = 0 To dataRowCommands.Length - 1
-                        Dim a As Integer
-                        a = CInt(dataRowCommands(i).Item("Parameter"))
-                        StepList.Add(a)
+                        StepList.Add(CInt(dataRowCommands(i).Item("Parameter")))
                     Next
                     ' Sub-position number is OPos * 100 plus the first parameter, for example OPos
                     ' 3 and parameter 1 give OPos 301.
@@ -304,9 +300,7 @@ Public Class TaskHandling
                         dataRowCommands = dt.Select("ONo = " & ONo & "AND OPos = " & OPos & "AND OpNo = " & OpNo, "ParameterNo")
                         Dim StepList As New ArrayList
                         For i = 0 To dataRowCommands.Length - 1
-                            Dim a As Integer
-                            a = CInt(dataRowCommands(i).Item("Parameter"))
-                            StepList.Add(a)
+                            StepList.Add(CInt(dataRowCommands(i).Item("Parameter")))
                         Next
 
 
