@@ -183,8 +183,6 @@ Partial Public Class Fifo
                                             Dim buffer1 As Byte() = Nothing
                                             Dim sData As String = Nothing
                                             Try
-                                                Dim x As String
-                                                x = headerRow("ParameterName").ToString
                                                 sData = dt.Rows(0).Item(headerRow("ParameterName")).ToString
                                                 Select Case headerRow("Type")
                                                     Case 1 '"Boolean;2"
