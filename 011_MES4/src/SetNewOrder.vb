@@ -1246,11 +1246,11 @@ Public Class SetNewOrder
                 dgvFillPicture()
 
                 If Not bWorking Then
-                    Dim x As Boolean = False
+                    Dim waitCursorKept As Boolean = False
 
                     ' Keeps a wait cursor that was already set by a caller.
                     If Cursor.Current = Cursors.WaitCursor Then
-                        x = True
+                        waitCursorKept = True
                     Else
                         Cursor.Current = Cursors.WaitCursor
                     End If
@@ -1258,7 +1258,7 @@ Public Class SetNewOrder
                     CreateSubOrder()
                     CalcultatTimes()
 
-                    If x = False Then Cursor.Current = Cursors.Default
+                    If waitCursorKept = False Then Cursor.Current = Cursors.Default
 
                 End If
 

@@ -241,9 +241,9 @@ Public Class ShowPlanedOrders
                         ' minus MainOPos times 100. For example, MainOPos 2 and OPos 203 show as
                         ' 3. Because & binds looser than -, the subtraction happens before the
                         ' text is joined.
-                        Dim a = staticSubParameters(k).Item("MainOPos") * 100
+                        Dim mainOPosBase = staticSubParameters(k).Item("MainOPos") * 100
 
-                        text2 = "Pallette OPos.: " & staticSubParameters(k).Item("OPos") - a & " | Order: " & staticSubParameters(k).Item("PNoDesc") & " | Start: " & staticSubParameters(k).Item("Start") & " | End: " & staticSubParameters(k).Item("End") & " | State: " & staticSubParameters(k).Item("StateShort") & " | Resource: " & staticSubParameters(k).Item("ResourceName")
+                        text2 = "Pallette OPos.: " & staticSubParameters(k).Item("OPos") - mainOPosBase & " | Order: " & staticSubParameters(k).Item("PNoDesc") & " | Start: " & staticSubParameters(k).Item("Start") & " | End: " & staticSubParameters(k).Item("End") & " | State: " & staticSubParameters(k).Item("StateShort") & " | Resource: " & staticSubParameters(k).Item("ResourceName")
                         key2 = staticSubParameters(k).Item("OPos")
 
                         Dim TextPNo As String = staticSubParameters(k).Item("PNo").ToString

@@ -70,9 +70,9 @@ Public Class ShowWpDiagram
 
                     If ndr.Count = 0 Then Exit Sub
                     Tp = Tp + (2 * height)
-                    Dim a As Integer = Lt + (width / 2)
+                    Dim arrowX As Integer = Lt + (width / 2)
 
-                    g.DrawLine(arrow, a, Tp - height, a, Tp)
+                    g.DrawLine(arrow, arrowX, Tp - height, arrowX, Tp)
                     g.DrawRectangle(BorderColor, Lt, Tp, width, height)
 
                     nextStep = ndr(0).Item("NextStepNo")
