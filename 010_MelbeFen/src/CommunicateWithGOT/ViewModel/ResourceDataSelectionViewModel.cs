@@ -75,7 +75,7 @@ namespace MelbeFen.CommunicateWithGOT.ViewModel
 
         public ICommand TreeViewPreviewKeyDown { get; set; }
 
-        public static bool flag = false, flagTemp = false;
+        public static bool parentCheckInProgress = false, parentUncheckInProgress = false;
         public static bool isTreeViewRefreshed = false;
         public static string ResourceFileStringToCWGVM = string.Empty;
         public static string ResourceFileStringToCWGVMForDuplicacyCheck = string.Empty;
@@ -265,7 +265,7 @@ namespace MelbeFen.CommunicateWithGOT.ViewModel
                     {
                         // Marks that the next Unchecked event comes from this code, so the handler
                         // must not clear the parent's children.
-                        flagTemp = true;
+                        parentUncheckInProgress = true;
                         temp.Parent.IsReallyChecked = false;
                     }
                 }
@@ -276,10 +276,10 @@ namespace MelbeFen.CommunicateWithGOT.ViewModel
                 {
                     // Suppresses the Checked handler while ancestors are checked, so checking a
                     // child does not check all its siblings.
-                    flag = true;
+                    parentCheckInProgress = true;
                     temp.Parent.IsReallyChecked = true;
                     CheckIfChecked(temp.Parent);
-                    flag = false;
+                    parentCheckInProgress = false;
                 }
             }
         }
@@ -288,23 +288,23 @@ namespace MelbeFen.CommunicateWithGOT.ViewModel
         {
             // A user check checks only the direct children; deeper levels follow through their own
             // Checked events as their boxes change.
-            if (!flag)
+            if (!parentCheckInProgress)
             {
                 foreach (MenuItem item in ((MenuItem)((CheckBox)e.OriginalSource).DataContext).Items)
                         item.IsReallyChecked = true;
-                flag = false;
+                parentCheckInProgress = false;
             }
         }
 
         private void OnCheckBoxUnchecked(RoutedEventArgs e)
         {
-            // flagTemp is set back to false only on this branch, so after a programmatic uncheck
-            // it stays true until a user uncheck clears it.
-            if (!flagTemp)
+            // parentUncheckInProgress is set back to false only on this branch, so after a
+            // programmatic uncheck it stays true until a user uncheck clears it.
+            if (!parentUncheckInProgress)
             {
                 foreach (MenuItem item in ((MenuItem)((CheckBox)e.OriginalSource).DataContext).Items)
                         item.IsReallyChecked = false;
-                flagTemp = false;
+                parentUncheckInProgress = false;
             }
             else
             {
@@ -400,7 +400,7 @@ namespace MelbeFen.CommunicateWithGOT.ViewModel
                         for (int i = 0; i < nodes.Length; i++)
                         {
                             MenuItem node = new MenuItem();
-                            flag = false;
+                            parentCheckInProgress = false;
                             if (i != 0)
                             {
                                 // Walks down from Root using the earlier path segments; a segment
