@@ -30,12 +30,6 @@ Public Class ShowParts
         cbWorkPlan.DataSource = dtWorkPlans
         cbWorkPlan.ValueMember = "WPNo"
         cbWorkPlan.DisplayMember = "DisplayMember"
-        cbBasePallet.DataSource = (dtPallets)
-        cbBasePallet.ValueMember = "PNo"
-        cbBasePallet.DisplayMember = "Description"
-        cbDispositionType.DataSource = (dtMrpType)
-        cbDispositionType.ValueMember = "ID"
-        cbDispositionType.DisplayMember = "Description"
     End Sub
 
     'User Konfigurieren
@@ -68,6 +62,13 @@ Public Class ShowParts
         dtPNoGrpDef = myDBCommand.SqlCommand("SELECT * FROM tblPNoGroupDef WHERE ID > 0")
         dtPNoGrp = myDBCommand.SqlCommand("SELECT * FROM tblPNoGroup")
         myDBCommand.Close()
+        ' Each reload makes new tables, so the boxes that show them are pointed at them again.
+        cbBasePallet.DataSource = (dtPallets)
+        cbBasePallet.ValueMember = "PNo"
+        cbBasePallet.DisplayMember = "Description"
+        cbDispositionType.DataSource = (dtMrpType)
+        cbDispositionType.ValueMember = "ID"
+        cbDispositionType.DisplayMember = "Description"
 
         'löschen des TreeView um ein doppeltes aufbauen zu verhindern
         tvParts.Nodes.Clear()
@@ -294,12 +295,6 @@ Public Class ShowParts
         ' Reloading replaces the tree, so the saved part is found again by type and PNo. Selecting
         ' it raises AfterSelect, which reloads the fields and leaves edit mode.
         genTreeView() 'TreeView reinladen
-        cbBasePallet.DataSource = (dtPallets)
-        cbBasePallet.ValueMember = "PNo"
-        cbBasePallet.DisplayMember = "Description"
-        cbDispositionType.DataSource = (dtMrpType)
-        cbDispositionType.ValueMember = "ID"
-        cbDispositionType.DisplayMember = "Description"
 
         'Nach erfolgreichem speichern den Knoten wieder anwählen
         For Each tNode As TreeNode In tvParts.Nodes
@@ -487,12 +482,6 @@ Public Class ShowParts
         cbWorkPlan.DataSource = dtWorkPlans
         cbWorkPlan.ValueMember = "WPNo"
         cbWorkPlan.DisplayMember = "DisplayMember"
-        cbBasePallet.DataSource = (dtPallets)
-        cbBasePallet.ValueMember = "PNo"
-        cbBasePallet.DisplayMember = "Description"
-        cbDispositionType.DataSource = (dtMrpType)
-        cbDispositionType.ValueMember = "ID"
-        cbDispositionType.DisplayMember = "Description"
         'First Part is Selected
         tvParts.SelectedNode = tvParts.Nodes(0)
         tvParts.Select()
