@@ -236,6 +236,7 @@ Public Class WorkplanTests
             Sql("DELETE FROM tblWorkPlanDef WHERE WPNo = 9093")
         End Try
     End Sub
+
     ''' <summary>In plan 9046 step 10 is typed over as 15 and step 20 is deleted: saved, step 15 keeps the parameter and step 20 is gone.</summary>
     <Fact>
     Public Sub RenumberedStepKeepsItsParametersAndDeletedStepIsGone()
@@ -269,6 +270,7 @@ Public Class WorkplanTests
             Sql("DELETE FROM tblWorkPlanDef WHERE WPNo = 9046")
         End Try
     End Sub
+
     ''' <summary>Delete, pressed after starting a new plan while plan 9047 is selected, asks for the plan it deletes.</summary>
     <Fact>
     Public Sub DeleteAsksForTheSelectedPlan()
